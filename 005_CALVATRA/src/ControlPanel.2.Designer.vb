@@ -1,0 +1,63 @@
+Partial Class ControlPanel
+    Inherits System.Windows.Forms.Form
+#Region "Windows Form Designer generated code "
+    Friend WithEvents DefaultButton As System.Windows.Forms.Button
+    Friend WithEvents SaveButton As System.Windows.Forms.Button
+    Friend WithEvents PlaybackGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents ContinuousPlayCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents PercentLabel As System.Windows.Forms.Label
+    Friend WithEvents PlaybackSpeedLabel As System.Windows.Forms.Label
+    Friend WithEvents PlaybackSpeedCaptionLabel As System.Windows.Forms.Label
+    Friend WithEvents ReverseButton As System.Windows.Forms.Button
+    Friend WithEvents PreviousButton As System.Windows.Forms.Button
+    Friend WithEvents NextButton As System.Windows.Forms.Button
+    Friend WithEvents PlayButton As System.Windows.Forms.Button
+    Friend WithEvents CurrentFrameLabel As System.Windows.Forms.Label
+    Friend WithEvents LastFrameLabel As System.Windows.Forms.Label
+    Friend WithEvents FirstFrameLabel As System.Windows.Forms.Label
+    Friend WithEvents SeekTrackBar As System.Windows.Forms.TrackBar
+    Friend WithEvents FrameBufferGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents PlayTimeLabel As System.Windows.Forms.Label
+    Friend WithEvents CacheResultsCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents TotalUsageLabel As System.Windows.Forms.Label
+    Friend WithEvents EachFrameLabel As System.Windows.Forms.Label
+    Friend WithEvents FramesLabel As System.Windows.Forms.Label
+    Friend WithEvents BufferSizeIntegerTextBox As CALVATRA.IntegerTextBox
+    Friend WithEvents BufferLabel As System.Windows.Forms.Label
+    Friend WithEvents NoiseTabHideButton As System.Windows.Forms.Button
+    Friend WithEvents VideoTabHideButton As System.Windows.Forms.Button
+    Friend WithEvents PlaybackStopButton As System.Windows.Forms.Button
+    Friend WithEvents SNRCountingLabel As System.Windows.Forms.Label
+    Friend WithEvents PhotodiodeAccessoryCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents TriggerOutputCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents TriggerPeriodLabel As System.Windows.Forms.Label
+    Friend WithEvents BitsLabel As System.Windows.Forms.Label
+    Friend WithEvents Bits10RadioButton As System.Windows.Forms.RadioButton
+    Friend WithEvents Bits8RadioButton As System.Windows.Forms.RadioButton
+    Friend WithEvents EnlargedReducedComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents TimesLabel As System.Windows.Forms.Label
+    Friend WithEvents ScalingFactorDoubleTextBox As CALVATRA.DoubleTextBox
+    Friend WithEvents OpticalScalingFactorGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents RegionOfInterestTabPage As System.Windows.Forms.TabPage
+    Friend WithEvents ROICenterGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents ROICenterXLabel As System.Windows.Forms.Label
+    Friend WithEvents ROICenterXDoubleTextBox As CALVATRA.DoubleTextBox
+    Friend WithEvents ROICenterYDoubleTextBox As CALVATRA.DoubleTextBox
+    Friend WithEvents ROICenterYLabel As System.Windows.Forms.Label
+    Friend WithEvents ROISizeXGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents ROISizeYDoubleTextBox As CALVATRA.DoubleTextBox
+    Friend WithEvents ROISizeXDoubleTextBox As CALVATRA.DoubleTextBox
+    Friend WithEvents ROISizeXLabel As System.Windows.Forms.Label
+    Friend WithEvents ROITabHideButton As System.Windows.Forms.Button
+    Friend WithEvents ROITrackingGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents ROIEnableCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents ROICenterComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents ROISizeYLabel As System.Windows.Forms.Label
+    Friend WithEvents FrameRateGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents FrameRateComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents GrabRate As System.Windows.Forms.Label
+    Friend WithEvents DisplayLabel As System.Windows.Forms.Label
+    Friend WithEvents GrabLabel As System.Windows.Forms.Label
+    Friend WithEvents DisplayRate As System.Windows.Forms.Label
+#End Region
+End Class
