@@ -1,0 +1,31 @@
+' Connects to the running program on this machine, prints its numeric values, sets the region of
+' interest and prints the frame number.
+Module Program
+    Sub Main()
+        Dim client As CALVATRAClientHLL
+        Try
+            client = New CALVATRAClientHLL()
+        Catch ex As Exception
+            client = Nothing
+        End Try
+        If client Is Nothing OrElse Not client.LowLevelClient.IsConnected Then
+            Console.WriteLine("The program is not running on this machine.")
+            Return
+        End If
+        client.RefreshNumericalValues()
+        Console.WriteLine("Peak:           {0} x {1}", client.PeakLocationX, client.PeakLocationY)
+        Console.WriteLine("Centroid:       {0} x {1}", client.CentroidLocationX, client.CentroidLocationY)
+        Console.WriteLine("4 Sigma:        {0} x {1}", client.FourSigmaX, client.FourSigmaY)
+        Console.WriteLine("Knife edge:     {0} x {1}", client.KnifeEdgeX, client.KnifeEdgeY)
+        Console.WriteLine("13.5% of peak:  {0} x {1}", client.PercentOfPeakX, client.PercentOfPeakY)
+        Console.WriteLine("Total power:    {0}", client.PropertyTotalPower)
+        Console.WriteLine("Azimuth:        {0}", client.Azimuth)
+        client.RegionOfInterestEnable = True
+        client.RegionOfInterestCenterX = 0
+        client.RegionOfInterestCenterY = 0
+        client.RegionOfInterestSizeX = 2
+        client.RegionOfInterestSizeY = 2
+        Console.WriteLine("Region of interest: {0} x {1} at ({2}, {3})", client.RegionOfInterestSizeX, client.RegionOfInterestSizeY, client.RegionOfInterestCenterX, client.RegionOfInterestCenterY)
+        Console.WriteLine("Frame number:   {0}", client.GetFrameNumber())
+    End Sub
+End Module
