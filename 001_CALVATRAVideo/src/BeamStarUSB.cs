@@ -256,6 +256,10 @@ public partial class BeamStarUSB : Camera
 			}
 			return mVideoFormatParameterList.GetKey(i);
 		}
+		set
+		{
+			SetVideoFormatKey(value);
+		}
 	}
 
 	public override int NumberOfBits
@@ -387,7 +391,11 @@ public partial class BeamStarUSB : Camera
 
 	public override int MaxPixelBits => 12;
 
-	public override object FrameRateKey => mEnumFrameRate;
+	public override object FrameRateKey
+	{
+		get => mEnumFrameRate;
+		set => SetFrameRateKey(value);
+	}
 
 	public override int GetDarkLevelSettingFromLevel(double darkLevelLevel)
 	{
@@ -420,13 +428,13 @@ public partial class BeamStarUSB : Camera
 
 	private unsafe void SetGainIncr(double* dIncr, AutoExposureStep AutoExposGainStep)
 	{
-		// Writes the auto-exposure gain step through the pointer: 1/3 for Third, 0.75 for Half and
-		// 1.0 for anything else.
-		if (AutoExposGainStep == AutoExposureStep.Third)
+		// Writes the auto-exposure gain step through the pointer: 1/3 for ShortStep, 0.75 for
+		// MediumStep and 1.0 for anything else.
+		if (AutoExposGainStep == AutoExposureStep.ShortStep)
 		{
 			*(double*)dIncr = 0.3333333333333333;
 		}
-		else if (AutoExposGainStep == AutoExposureStep.Half)
+		else if (AutoExposGainStep == AutoExposureStep.MediumStep)
 		{
 			*(double*)dIncr = 0.75;
 		}

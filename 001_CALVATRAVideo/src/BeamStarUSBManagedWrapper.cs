@@ -15,7 +15,7 @@ using System.Security;
 /// Holds only static interop declarations and the two native-facing callbacks; it keeps no state of
 /// its own.
 /// </summary>
-internal class Module
+internal partial class Module
 {
 	/// <summary>
 	/// The native text returned here is marshalled into a managed string as ANSI.

@@ -48,7 +48,20 @@ public enum CameraModel
     BC103 = 2,
     BC201 = 3,
     SP503U = 4,
-    SP620U = 5
+    SP620U = 5,
+    BeamStar2 = 6,
+    CameraKodak = 7,
+    CameraOrca_Pro = 8,
+    Dalsa4m60 = 9,
+    FMVU_03MTM = 10,
+    IXON = 11,
+    KOLA_01 = 12,
+    OOI = 13,
+    Pantera16 = 14,
+    Pryometrics_Thermal_Imager = 15,
+    PyrocamIIIHR = 16,
+    Sentry35 = 17,
+    Sentry45 = 18
 }
 
 [Serializable]

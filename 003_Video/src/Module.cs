@@ -10,7 +10,7 @@ using System;
 using System.Runtime.InteropServices;
 using System.Security;
 
-internal class Module
+internal partial class Module
 {
     /// <summary>
     /// SuppressUnmanagedCodeSecurity drops the per-call permission stack walk for these imports.

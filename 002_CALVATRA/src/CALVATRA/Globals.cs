@@ -92,6 +92,23 @@ namespace CALVATRA
             }
         }
 
+        /// <summary>
+        /// Describes the calling thread for the log: its name, or "Nothing" when it has none, its
+        /// managed id and whether it is a background thread.
+        /// </summary>
+        public static string ThreadString
+        {
+            get
+            {
+                Thread thread = Thread.CurrentThread;
+                string res = "Thread: " + (thread.Name == null ? "Nothing" : thread.Name) +
+                    ", ThreadId: " + thread.ManagedThreadId.ToString() +
+                    ", Background: " + thread.IsBackground.ToString();
+
+                return res;
+            }
+        }
+
         public static string[] Get1394Devices()
         {
             return null;
@@ -789,6 +806,138 @@ namespace CALVATRA
         }
 
         /// <summary>
+        /// Records an event such as a thread starting or ending, in the layout of the function
+        /// call line: time, "Event" and the name, Sender, Function, then ThreadString if
+        /// LogThreadInfo is set.
+        /// </summary>
+        public static void LogEventToErrorLog(string eventName, object classInstance, string function)
+        {
+            string eventString;
+
+            if (LogErrors == true)
+            {
+                eventString = NowString + ", Event: ";
+                try
+                {
+                    eventString = eventString + eventName;
+                }
+                catch
+                {
+                    eventString = eventString + "Nothing";
+                }
+                eventString = eventString + ", Sender: ";
+                try
+                {
+                    eventString = eventString + classInstance.ToString();
+                }
+                catch
+                {
+                    eventString = eventString + "Nothing";
+                }
+                eventString = eventString + ", Function: ";
+                try
+                {
+                    eventString = eventString + function;
+                }
+                catch
+                {
+                    eventString = eventString + "Nothing";
+                }
+                if (LogThreadInfo == true)
+                    eventString = eventString + ", " + ThreadString;
+                if (ErrorLogStream != null && ErrorLogStreamMutex.WaitOne(100) == true)
+                {
+                    ErrorLogStream.WriteLine(eventString);
+                    if (FlushLog == true)
+                        ErrorLogStream.Flush();
+                    ErrorLogStreamMutex.ReleaseMutex();
+                }
+            }
+        }
+
+        /// <summary>
+        /// Event line without a function name; the Function field stays empty.
+        /// </summary>
+        public static void LogEventToErrorLog(string eventName, object classInstance)
+        {
+            LogEventToErrorLog(eventName, classInstance, null);
+        }
+
+        /// <summary>
+        /// Logged once a wait for the named mutex is over: "Got Mutex" when it was obtained,
+        /// "Did not get Mutex" when the wait failed.
+        /// </summary>
+        public static void LogGotMutexToErrorLog(string mutexName, bool got, object classInstance, string function)
+        {
+            LogGotToErrorLog("Mutex ", mutexName, got, classInstance, function);
+        }
+
+        /// <summary>
+        /// Logged once a reader lock request is over; got is false when the request timed out.
+        /// It pairs with LogReaderLockRequestToErrorLog through the lock_ label.
+        /// </summary>
+        public static void LogGotReaderLockToErrorLog(string lock_, bool got, object classInstance, string function)
+        {
+            LogGotToErrorLog("ReaderLock ", lock_, got, classInstance, function);
+        }
+
+        /// <summary>
+        /// Writer-lock counterpart of LogGotReaderLockToErrorLog.
+        /// </summary>
+        public static void LogGotWriterLockToErrorLog(string lock_, bool got, object classInstance, string function)
+        {
+            LogGotToErrorLog("WriterLock ", lock_, got, classInstance, function);
+        }
+
+        /// <summary>
+        /// Shared body of the three Got methods; kind names what was waited for.
+        /// </summary>
+        private static void LogGotToErrorLog(string kind, string name, bool got, object classInstance, string function)
+        {
+            string gotString;
+
+            if (LogErrors == true)
+            {
+                gotString = NowString + (got ? ", Got " : ", Did not get ") + kind;
+                try
+                {
+                    gotString = gotString + name;
+                }
+                catch
+                {
+                    gotString = gotString + "Nothing";
+                }
+                gotString = gotString + ", Sender: ";
+                try
+                {
+                    gotString = gotString + classInstance.ToString();
+                }
+                catch
+                {
+                    gotString = gotString + "Nothing";
+                }
+                gotString = gotString + ", Function: ";
+                try
+                {
+                    gotString = gotString + function;
+                }
+                catch
+                {
+                    gotString = gotString + "Nothing";
+                }
+                if (LogThreadInfo == true)
+                    gotString = gotString + ", " + ThreadString;
+                if (ErrorLogStream != null && ErrorLogStreamMutex.WaitOne(100) == true)
+                {
+                    ErrorLogStream.WriteLine(gotString);
+                    if (FlushLog == true)
+                        ErrorLogStream.Flush();
+                    ErrorLogStreamMutex.ReleaseMutex();
+                }
+            }
+        }
+
+        /// <summary>
         /// Writes the current call stack as one multi-line block with no timestamp or thread text,
         /// so it can be tied to other entries only by the lines around it.
         /// </summary>
@@ -825,6 +974,22 @@ namespace CALVATRA
             sw.WriteLine(NowString + ", " + message);
             // Closing the writer also closes fn and flushes the line to disk.
             sw.Close();
+        }
+
+        /// <summary>
+        /// Same line as MessMessage, but the file under LogPath is opened once, on the first call,
+        /// and then kept open in swTeldelor2 with TeldelorLogOpen2 set to 1; later calls append to
+        /// that file whatever fileName they pass. Each line is flushed as it is written.
+        /// </summary>
+        public static void MessMessage2(string fileName, string message)
+        {
+            if (TeldelorLogOpen2 == 0)
+            {
+                swTeldelor2 = new StreamWriter(File.Open(LogPath + @"\" + fileName, FileMode.Append));
+                swTeldelor2.AutoFlush = true;
+                TeldelorLogOpen2 = 1;
+            }
+            swTeldelor2.WriteLine(NowString + ", " + message);
         }
 
         /// <summary>

@@ -12,8 +12,8 @@ namespace ColorTable
     public class ColorTable
     {
         /// <summary>
-        /// Packed as alpha, red, green, blue from the top byte down; the Table property hands out
-        /// this same array, not a copy.
+        /// Packed as alpha, blue, green, red from the top byte down, a COLORREF under the alpha
+        /// byte; the Table property hands out this same array, not a copy.
         /// </summary>
         uint[] mTable;
         int mSize;

@@ -137,6 +137,13 @@ namespace UtilFun
             return 1;
         }
 
+        public string BWLogTextFormat(double dValue)
+        // Formats a beam wander value for the text log: fixed point with one decimal, as the
+        // CSV log writes it; the caller pads it to its column.
+        {
+            return dValue.ToString("f1");
+        }
+
         // Protected methods.
         protected double StdDeviation(double dSum, double dSumSqr, int lCount)
         // Calculates the Standard Deviation of the supplied data set.

@@ -579,6 +579,38 @@ namespace CALVATRA.Video
 				return mStreaming;
 			}
 		}
+
+		/// <summary>
+		/// True while the frame averaging thread runs.
+		/// </summary>
+		/// <remarks>
+		/// Setting false tells the thread to end, wakes it and waits up to a second for it.
+		/// Setting true applies AveragingMethod again, which starts the thread if Averaging is
+		/// selected and none is running.
+		/// </remarks>
+		public bool AveragingThreadIsAlive
+		{
+			get
+			{
+				return ( mAveragingThread != null ) && mAveragingThread.IsAlive;
+			}
+			set
+			{
+				mContinueAveraging = value;
+				if ( value == true )
+				{
+					AveragingMethod = mAveragingMethod;
+				}
+				else if ( mAveragingReset != null )
+				{
+					mAveragingReset.Set();
+					if ( mAveragingThread != null )
+					{
+						mAveragingThread.Join( 1000 );
+					}
+				}
+			}
+		}
 		#endregion
 
 		#region Public Methods

@@ -8,7 +8,6 @@ using System.Runtime.InteropServices;
 using System.Drawing.Imaging;
 using ColorTable;
 using Microsoft.VisualC;
-using Chilkat;
 
 namespace CALVATRA.Video
 {

@@ -247,6 +247,55 @@ namespace CALVATRA.Video
 
 		////////////////////////////////  functions  //////////////////////////////////
 
+		/// <summary>
+		/// Largest raw value in the frame, before any scaling or background subtraction. The
+		/// 16-bit buffer is used when set, as in Pixel, and only the first Width values of each row
+		/// are read, so row padding never counts. Throws when neither buffer is set.
+		/// </summary>
+		public unsafe int GetRawPixelMaxValue()
+		{
+			int i, j, max = 0;
+
+			if(mRawPixel16 != null)
+			{	// 16 bit wide data
+				for(i = 0; i < mHeight; i++)
+				{
+					ushort* row = mRawPixel16 + mRawBytesPerRow * i / 2;
+					for(j = 0; j < mWidth; j++)
+					{
+						if(row[j] > max)
+						{
+							max = row[j];
+						}
+					}
+				}
+			}
+			else
+			{
+				if(mRawPixel8 != null)
+				{	// 8 bit wide data
+					for(i = 0; i < mHeight; i++)
+					{
+						byte* row = mRawPixel8 + mRawBytesPerRow * i;
+						for(j = 0; j < mWidth; j++)
+						{
+							if(row[j] > max)
+							{
+								max = row[j];
+							}
+						}
+					}
+				}
+				else
+				{
+					ApplicationException E = new ApplicationException("No non-zero pixel pointer");
+					E.Source = "Class SingleVideoFrame, Function GetRawPixelMaxValue";
+					throw E;
+				}
+			}
+			return max;
+		}
+
 		public override unsafe void GetObjectData (SerializationInfo info, StreamingContext context)
 		{
 			// These keys mirror those the serialization constructor reads; the reserved and count

@@ -230,7 +230,7 @@ namespace CALVATRA.Video {
             // Converts counts above zero into scaled intensity. For example, a multiplier of 1,
             // shutter time 0.01 and gain factor 10 give scale = 1/0.01/10*100 = 1000.
             double scale = mEnergyDensityMultiplier * (1.0 / shutterTime / gain) * 100.0;
-            if (method == ScalingMethod.Sampling) {
+            if (method == ScalingMethod.Decimation) {
                 // Values are filled only when there is no shift, the requested size equals the
                 // frame size times the scale factor (640 * 0.5 rounds to 320), and the frame
                 // divides evenly into cells. Otherwise the surface keeps its previous or zero
@@ -308,7 +308,7 @@ namespace CALVATRA.Video {
         /// Calculate the Two-dimensional "Tophat" power of the laser beam
         /// </summary>
         /// <param name="thresholdFraction">The cutoff fraction below which pixels are ignored.</param>
-        /// <returns>The horizontal and vertical waist sizes, sqrt(2) times the sigma.</returns>
+        /// <returns>The plateau's width and height (half-peak chords), power-density statistics and effective area.</returns>
         public TwoDTopHatResults GetTwoDTopHat(double thresholdFraction) {
             double fMaxY, fMaxX, fMinY, fMinX;
             // Full-frame extent in mm: ColtoX(0) is the left edge and RowtoY(0) is the top edge,
@@ -548,15 +548,14 @@ namespace CALVATRA.Video {
         /// </summary>
         /// <param name="axis">The axis we are measuring along.</param>
         /// <param name="thresholdFraction">The cutoff fraction.  Usually the background level, such as 0.003.</param>
-        /// <returns>Value is 2 * sigma.</returns>
+        /// <returns>Value is 2 * w, w = 2 * sigma (the four-sigma scale).</returns>
         public double GetBeamWidth(Axis axis, double thresholdFraction) {
             double fMaxY, fMaxX, fMinY, fMinX;
             fMinX = ColtoX(0);
             fMinY = RowtoY(0);
             fMaxX = ColtoX(Pixel.GetLength(1) - 1);
             fMaxY = RowtoY(Pixel.GetLength(0) - 1);
-            // Returns the region overload's result unchanged; the doc comment gives it as 2 *
-            // sigma.
+            // Returns the region overload's result unchanged; the doc comment gives it as 2 * w.
             return (GetBeamWidth(axis, thresholdFraction, fMinX, fMinY, fMaxX, fMaxY));
         }
 
@@ -700,7 +699,7 @@ namespace CALVATRA.Video {
         /// <summary>
         /// Gets the width of the spot containing the list percentage parameter in millimeters.
         /// </summary>
-        /// <param name="percent">For example, give the 86 percent width value as 0.86.  </param>
+        /// <param name="percent">For example, give the 86 percent width value as 86.  </param>
         /// <param name="axis">The axis.  X or Y.</param>
         /// <returns>The width of the spot in millimeters for the given X or Y.</returns>
         public double GetPercentOfPeak(double percent, Axis axis) {
@@ -709,8 +708,8 @@ namespace CALVATRA.Video {
             fMinY = RowtoY(0);
             fMaxX = ColtoX(Pixel.GetLength(1) - 1);
             fMaxY = RowtoY(Pixel.GetLength(0) - 1);
-            // The percent argument is a fraction, for example 0.86, and passes unchanged to the
-            // region overload.
+            // The percent argument is a percentage, for example 86 or 13.5335, and passes
+            // unchanged to the region overload.
             return (GetPercentOfPeak(percent, axis, fMinX, fMinY, fMaxX, fMaxY));
         }
 

@@ -85,6 +85,10 @@ namespace CALVATRA.Video
         protected AveragingMethods mAveragingMethod;
         protected int mNumberOfFramesToAverage;
         /// <summary>
+        /// Set when the averaging thread starts; BlockAverageCycle ends once it is cleared.
+        /// </summary>
+        protected bool mContinueAveraging;
+        /// <summary>
         /// Noise samples indexed [frame, row, column], allocated by CalculateSNR with mSNRnFrames
         /// frames of mSNRHeight by mSNRWidth values.
         /// </summary>
@@ -490,7 +494,7 @@ namespace CALVATRA.Video
             }
         }
         
-        public bool PhotodiodeBias
+        public virtual bool PhotodiodeBias
         {
             [return: MarshalAs(UnmanagedType.U1)]
             get
@@ -503,7 +507,7 @@ namespace CALVATRA.Video
             }
         }
         
-        public bool ExternalTrigger
+        public virtual bool ExternalTrigger
         {
             [return: MarshalAs(UnmanagedType.U1)]
             get
@@ -516,7 +520,7 @@ namespace CALVATRA.Video
             }
         }
         
-        public bool PreTrigger
+        public virtual bool PreTrigger
         {
             [return: MarshalAs(UnmanagedType.U1)]
             get
@@ -529,7 +533,7 @@ namespace CALVATRA.Video
             }
         }
         
-        public bool TriggerOutput
+        public virtual bool TriggerOutput
         {
             [return: MarshalAs(UnmanagedType.U1)]
             get
@@ -542,7 +546,7 @@ namespace CALVATRA.Video
             }
         }
         
-        public bool RisingEdge
+        public virtual bool RisingEdge
         {
             [return: MarshalAs(UnmanagedType.U1)]
             get
@@ -732,6 +736,7 @@ namespace CALVATRA.Video
                         // application exits.
                         this.mAveragingThread.IsBackground = true;
                         this.mAveragingThread.Priority = ThreadPriority.BelowNormal;
+                        this.mContinueAveraging = true;
                         if (Globals.LogErrors && Globals.LogThreadInfo)
                         {
                             Globals.LogEventToErrorLog("Next line starts thread \"calvatraFrameAveraging\"", this, "set_AveragingMethod");
@@ -807,6 +812,208 @@ namespace CALVATRA.Video
             }
         }
         
+        /// <summary>
+        /// Body of the averaging thread. Each wake-up by TriggerTheAveragingCycle adds the current
+        /// raw frame to the block being gathered. Once NumberOfFramesToAverage frames are in, the
+        /// block becomes the frame CurrentReadFrame returns, a new block starts and ImageReady is
+        /// raised. The thread ends when a wake-up finds Averaging no longer selected or
+        /// mContinueAveraging cleared.
+        /// </summary>
+        protected void BlockAverageCycle()
+        {
+            BlockAverageVideoFrame block = null;
+            SingleVideoFrame frame;
+
+            if (Globals.LogErrors && Globals.LogThreadInfo)
+            {
+                Globals.LogEventToErrorLog("ThreadIsStarting", this, "BlockAverageCycle");
+            }
+            while (true)
+            {
+                this.mAveragingReset.WaitOne();
+                if (!this.mContinueAveraging || (this.mAveragingMethod != AveragingMethods.Averaging))
+                {
+                    break;
+                }
+                frame = this.mCurrentRawVideoFrame;
+                if (frame == null)
+                {
+                    continue;
+                }
+                try
+                {
+                    frame.Lock.AcquireReaderLock(1000);
+                    try
+                    {
+                        // A new frame size starts a new block, so sums of different sizes never
+                        // mix.
+                        if ((block == null) || (block.Width != frame.Width) || (block.Height != frame.Height))
+                        {
+                            block = new BlockAverageVideoFrame();
+                            block.Width = frame.Width;
+                            block.Height = frame.Height;
+                            block.ZeroTheAccumulator();
+                        }
+                        block.GatherFrame(frame);
+                    }
+                    finally
+                    {
+                        frame.Lock.ReleaseReaderLock();
+                    }
+                    if (block.FrameCount >= Math.Max(this.mNumberOfFramesToAverage, 1))
+                    {
+                        // Only the latest finished block is kept in the average list.
+                        lock (this.mAverageFrame.SyncRoot)
+                        {
+                            this.mAverageFrame.Clear();
+                            this.mAverageFrame.Add(block.SerialNumber, block);
+                        }
+                        this.mCurrentBlockAverageVideoFrame = block;
+                        block = null;
+                        this.raise_ImageReady(this, EventArgs.Empty);
+                    }
+                }
+                catch (Exception e)
+                {
+                    if (Globals.LogErrors && Globals.LogExceptions)
+                    {
+                        Globals.LogExceptionToErrorLog(e, this, "BlockAverageCycle");
+                    }
+                }
+            }
+            if (Globals.LogErrors && Globals.LogThreadInfo)
+            {
+                Globals.LogEventToErrorLog("ThreadIsExiting", this, "BlockAverageCycle");
+            }
+        }
+
+        /// <summary>
+        /// Stores the centre patch of the current raw frame, mSNRHeight rows by mSNRWidth columns,
+        /// as the next noise sample and reports the count through SNRCount. The last of mSNRnFrames
+        /// samples clears mSNRFlag and reports two figures. HereIsSNR gets the temporal SNR: the
+        /// mean signal above the zero level divided by the rms of each pixel's deviation from its
+        /// own mean. HereIsFixedPatternNoise then gets the standard deviation of the per-pixel
+        /// means, in percent of that mean signal.
+        /// </summary>
+        protected void DoSNR()
+        {
+            VideoFrame frame = this.mCurrentRawVideoFrame;
+            short[,] pixel;
+            double zeroLevel;
+            int top, left, i, j, n;
+
+            if (frame == null)
+            {
+                return;
+            }
+            try
+            {
+                frame.Lock.AcquireReaderLock(1000);
+                try
+                {
+                    pixel = frame.Pixel;
+                    zeroLevel = frame.ZeroLevel;
+                    top = (pixel.GetLength(0) - this.mSNRHeight) / 2;
+                    left = (pixel.GetLength(1) - this.mSNRWidth) / 2;
+                    for (i = 0; i < this.mSNRHeight; i++)
+                    {
+                        for (j = 0; j < this.mSNRWidth; j++)
+                        {
+                            this.mNoiseData[this.mNoiseFrameIndex, i, j] = pixel[top + i, left + j];
+                        }
+                    }
+                }
+                finally
+                {
+                    frame.Lock.ReleaseReaderLock();
+                }
+                this.mNoiseFrameIndex++;
+                this.raise_SNRCount(this, new IntegerEventArgs(this.mNoiseFrameIndex));
+                if (this.mNoiseFrameIndex >= this.mSNRnFrames)
+                {
+                    double sum, sumSquares, mean, meanOfMeans = 0.0, temporalVariance = 0.0, spatialVariance = 0.0;
+                    int count = this.mSNRHeight * this.mSNRWidth;
+                    double[,] means = new double[this.mSNRHeight, this.mSNRWidth];
+
+                    this.mSNRFlag = false;
+                    for (i = 0; i < this.mSNRHeight; i++)
+                    {
+                        for (j = 0; j < this.mSNRWidth; j++)
+                        {
+                            sum = 0.0;
+                            sumSquares = 0.0;
+                            for (n = 0; n < this.mSNRnFrames; n++)
+                            {
+                                sum += this.mNoiseData[n, i, j];
+                                sumSquares += (double) this.mNoiseData[n, i, j] * this.mNoiseData[n, i, j];
+                            }
+                            mean = sum / this.mSNRnFrames;
+                            means[i, j] = mean;
+                            meanOfMeans += mean / count;
+                            temporalVariance += (sumSquares - sum * mean) / (this.mSNRnFrames - 1) / count;
+                        }
+                    }
+                    foreach (double m in means)
+                    {
+                        spatialVariance += (m - meanOfMeans) * (m - meanOfMeans) / (count - 1);
+                    }
+                    double signal = meanOfMeans - zeroLevel;
+                    this.raise_HereIsSNR(this, new DoubleEventArgs(signal / Math.Sqrt(temporalVariance)));
+                    this.raise_HereIsFixedPatternNoise(this, new DoubleEventArgs(100.0 * Math.Sqrt(spatialVariance) / signal));
+                }
+            }
+            catch (Exception e)
+            {
+                if (Globals.LogErrors && Globals.LogExceptions)
+                {
+                    Globals.LogExceptionToErrorLog(e, this, "DoSNR");
+                }
+            }
+        }
+
+        /// <summary>
+        /// Releases the frame collections before a source closes: each raw frame's unmanaged
+        /// pixels are freed under its writer lock, both lists are emptied and the current frames
+        /// are dropped, so CurrentReadFrame returns null afterwards.
+        /// </summary>
+        public void DeleteVideoFrameCollections()
+        {
+            this.mCurrentRawVideoFrame = null;
+            this.mCurrentBlockAverageVideoFrame = null;
+            if (this.mRawFrame != null)
+            {
+                foreach (object frame in this.mRawFrame.Values)
+                {
+                    SingleVideoFrame raw = frame as SingleVideoFrame;
+                    if (raw == null)
+                    {
+                        continue;
+                    }
+                    try
+                    {
+                        raw.Lock.AcquireWriterLock(1000);
+                        raw.DeleteUnmanagedHeap();
+                        raw.Lock.ReleaseWriterLock();
+                    }
+                    catch (ApplicationException e)
+                    {
+                        if (Globals.LogErrors && Globals.LogExceptions)
+                        {
+                            Globals.LogExceptionToErrorLog(e, this, "DeleteVideoFrameCollections");
+                        }
+                    }
+                }
+                this.mRawFrame.Clear();
+            }
+            if (this.mAverageFrame != null)
+            {
+                lock (this.mAverageFrame.SyncRoot)
+                {
+                    this.mAverageFrame.Clear();
+                }
+            }
+        }
+
         /// <summary>
         /// Synchronized locks this instance for the whole call, so the four raise methods exclude
         /// one another and handlers run on the caller's thread while holding that lock.

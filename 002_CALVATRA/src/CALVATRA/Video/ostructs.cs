@@ -142,13 +142,12 @@ namespace CALVATRA.Video
         public Bitmap Bmp;
 
         /// <summary>
-        /// GC.SuppressFinalize stops the garbage collector from running the finalizer later, so the
-        /// direct Finalize call here is the one cleanup run.
+        /// GC.SuppressFinalize stops the garbage collector from running the finalizer later. The
+        /// class defines no finalizer of its own, so there is no further cleanup to run here.
         /// </summary>
         public void __dtor()
         {
             GC.SuppressFinalize(this);
-            Finalize();
         }
     }
 
@@ -387,10 +386,10 @@ namespace CALVATRA.Video
                 mGain = 0;
             }
             // A zero from either path is replaced by the Physical value of the matching setting,
-            // so Setting must reach the CameraShutter and Gain indices. A stream without
+            // so Setting must reach the Shutter and Gain indices. A stream without
             // ShutterTime whose shutter setting has Physical 2.5 yields ShutterTime 2.5.
             if(mShutterTime == 0)
-                mShutterTime = ((SettingStruct)mSetting[(int)CameraProperty.CameraShutter]).Physical;
+                mShutterTime = ((SettingStruct)mSetting[(int)CameraProperty.Shutter]).Physical;
             if(mGain == 0)
                 mGain = ((SettingStruct)mSetting[(int)CameraProperty.Gain]).Physical;
             info.GetInt32("Reserved10");
@@ -549,12 +548,12 @@ namespace CALVATRA.Video
         #endregion
 
         /// <summary>
-        /// Same pattern as BitmapStruct: the finalizer is suppressed, then run once directly.
+        /// Same pattern as BitmapStruct: the finalizer is suppressed, and with no finalizer of its
+        /// own there is nothing further to run.
         /// </summary>
         public void __dtor()
         {
             GC.SuppressFinalize(this);
-            Finalize();
         }
     };
     #endregion

@@ -109,6 +109,10 @@ namespace CALVATRA.Video
 
         return mVideoFormatParameterList.GetKey(i);
       }
+      set
+      {
+        SetVideoFormatKey(value);
+      }
     }
 
     public override int NumberOfBits
@@ -198,6 +202,10 @@ namespace CALVATRA.Video
       {
         return mEnumFrameRate;
       }
+      set
+      {
+        SetFrameRateKey(value);
+      }
     }
 
     public override int GetDarkLevelSettingFromLevel(double darkLevelLevel)
@@ -284,14 +292,15 @@ namespace CALVATRA.Video
 
     void SetGainIncr(double* dIncr, AutoExposureStep AutoExposGainStep)
     {
-      // The step is returned through the pointer; any step other than AESTEP1 or AESTEP2 gets 1.0.
-      if (AutoExposGainStep == AutoExposureStep.AESTEP1)
+      // The step is returned through the pointer; any step other than ShortStep or MediumStep gets
+      // 1.0.
+      if (AutoExposGainStep == AutoExposureStep.ShortStep)
       {
         *dIncr = 0.3333333333333333;
         return;
       }
 
-      if (AutoExposGainStep == AutoExposureStep.AESTEP2)
+      if (AutoExposGainStep == AutoExposureStep.MediumStep)
       {
         *dIncr = 0.75;
         return;
@@ -569,7 +578,7 @@ namespace CALVATRA.Video
         if (CALVATRA.Globals.LogErrors && CALVATRA.Globals.LogCameraFunctionCalls)
           CALVATRA.Globals.LogFunctionCallToErrorLog("flycaptureSetCameraRegister", this, "PutIO 0");
 
-        status = Module.flycaptureSetCameraRegister(*(int*)mContext, 0x1110U, setting);
+        status = Module.flycaptureSetCameraRegister(*mContext, 0x1110U, setting);
 
         if (CALVATRA.Globals.LogErrors && (CALVATRA.Globals.LogReturnsFromCameraFunctionCalls || status != 0))
           CALVATRA.Globals.LogFunctionReturnToErrorLog("flycaptureSetCameraRegister", Module.flycaptureErrorToString(status), this, "PutIO 0");
@@ -580,7 +589,7 @@ namespace CALVATRA.Video
         if (CALVATRA.Globals.LogErrors && CALVATRA.Globals.LogCameraFunctionCalls)
           CALVATRA.Globals.LogFunctionCallToErrorLog("flycaptureSetCameraRegister", this, "PutIO 1");
 
-        status = Module.flycaptureSetCameraRegister(*(int*)mContext, 0x1120U, setting);
+        status = Module.flycaptureSetCameraRegister(*mContext, 0x1120U, setting);
 
         if (CALVATRA.Globals.LogErrors && (CALVATRA.Globals.LogReturnsFromCameraFunctionCalls || status != 0))
           CALVATRA.Globals.LogFunctionReturnToErrorLog("flycaptureSetCameraRegister", Module.flycaptureErrorToString(status), this, "PutIO 1");
@@ -591,7 +600,7 @@ namespace CALVATRA.Video
         if (CALVATRA.Globals.LogErrors && CALVATRA.Globals.LogCameraFunctionCalls)
           CALVATRA.Globals.LogFunctionCallToErrorLog("flycaptureSetCameraRegister", this, "PutIO 2");
 
-        status = Module.flycaptureSetCameraRegister(*(int*)mContext, 0x1130U, setting);
+        status = Module.flycaptureSetCameraRegister(*mContext, 0x1130U, setting);
 
         if (CALVATRA.Globals.LogErrors && (CALVATRA.Globals.LogReturnsFromCameraFunctionCalls || status != 0))
           CALVATRA.Globals.LogFunctionReturnToErrorLog("flycaptureSetCameraRegister", Module.flycaptureErrorToString(status), this, "PutIO 2");
@@ -629,7 +638,7 @@ namespace CALVATRA.Video
         if (CALVATRA.Globals.LogErrors && CALVATRA.Globals.LogCameraFunctionCalls)
           CALVATRA.Globals.LogFunctionCallToErrorLog("flycaptureSetCameraRegister", this, "PutIOtoAsyncTrigger 0");
 
-        status = Module.flycaptureSetCameraRegister(*(int*)mContext, 0x1110U, setting);
+        status = Module.flycaptureSetCameraRegister(*mContext, 0x1110U, setting);
 
         if (CALVATRA.Globals.LogErrors && (CALVATRA.Globals.LogReturnsFromCameraFunctionCalls || status != 0))
           CALVATRA.Globals.LogFunctionReturnToErrorLog("flycaptureSetCameraRegister", Module.flycaptureErrorToString(status), this, "PutIOtoAsyncTrigger 0");
@@ -640,7 +649,7 @@ namespace CALVATRA.Video
         if (CALVATRA.Globals.LogErrors && CALVATRA.Globals.LogCameraFunctionCalls)
           CALVATRA.Globals.LogFunctionCallToErrorLog("flycaptureSetCameraRegister", this, "PutIOtoAsyncTrigger 1");
 
-        status = Module.flycaptureSetCameraRegister(*(int*)mContext, 0x1120U, setting);
+        status = Module.flycaptureSetCameraRegister(*mContext, 0x1120U, setting);
 
         if (CALVATRA.Globals.LogErrors && (CALVATRA.Globals.LogReturnsFromCameraFunctionCalls || status != 0))
           CALVATRA.Globals.LogFunctionReturnToErrorLog("flycaptureSetCameraRegister", Module.flycaptureErrorToString(status), this, "PutIOtoAsyncTrigger 1");
@@ -651,7 +660,7 @@ namespace CALVATRA.Video
         if (CALVATRA.Globals.LogErrors && CALVATRA.Globals.LogCameraFunctionCalls)
           CALVATRA.Globals.LogFunctionCallToErrorLog("flycaptureSetCameraRegister", this, "PutIOtoAsyncTrigger 2");
 
-        status = Module.flycaptureSetCameraRegister(*(int*)mContext, 0x1130U, setting);
+        status = Module.flycaptureSetCameraRegister(*mContext, 0x1130U, setting);
 
         if (CALVATRA.Globals.LogErrors && (CALVATRA.Globals.LogReturnsFromCameraFunctionCalls || status != 0))
           CALVATRA.Globals.LogFunctionReturnToErrorLog("flycaptureSetCameraRegister", Module.flycaptureErrorToString(status), this, "PutIOtoAsyncTrigger 2");
@@ -692,7 +701,7 @@ namespace CALVATRA.Video
 
         // The line's mode register is written before the duration register 4 bytes above it, so
         // each line is switched to the 0x80030000 mode and then given its length.
-        status = Module.flycaptureSetCameraRegister(*(int*)mContext, 0x1110U, 0x80030000U);
+        status = Module.flycaptureSetCameraRegister(*mContext, 0x1110U, 0x80030000U);
 
         if (CALVATRA.Globals.LogErrors && (CALVATRA.Globals.LogReturnsFromCameraFunctionCalls || status != 0))
           CALVATRA.Globals.LogFunctionReturnToErrorLog("flycaptureSetCameraRegister", Module.flycaptureErrorToString(status), this, "PutIOtoStrobe 0");
@@ -700,7 +709,7 @@ namespace CALVATRA.Video
         if (CALVATRA.Globals.LogErrors && CALVATRA.Globals.LogCameraFunctionCalls)
           CALVATRA.Globals.LogFunctionCallToErrorLog("flycaptureSetCameraRegister", this, "PutIOtoStrobe 1");
 
-        status = Module.flycaptureSetCameraRegister(*(int*)mContext, 0x1114U, roundedData);
+        status = Module.flycaptureSetCameraRegister(*mContext, 0x1114U, roundedData);
 
         if (CALVATRA.Globals.LogErrors && (CALVATRA.Globals.LogReturnsFromCameraFunctionCalls || status != 0))
           CALVATRA.Globals.LogFunctionReturnToErrorLog("flycaptureSetCameraRegister", Module.flycaptureErrorToString(status), this, "PutIOtoStrobe 1");
@@ -711,7 +720,7 @@ namespace CALVATRA.Video
         if (CALVATRA.Globals.LogErrors && CALVATRA.Globals.LogCameraFunctionCalls)
           CALVATRA.Globals.LogFunctionCallToErrorLog("flycaptureSetCameraRegister", this, "PutIOtoStrobe 2");
 
-        status = Module.flycaptureSetCameraRegister(*(int*)mContext, 0x1120U, 0x80030000U);
+        status = Module.flycaptureSetCameraRegister(*mContext, 0x1120U, 0x80030000U);
 
         if (CALVATRA.Globals.LogErrors && (CALVATRA.Globals.LogReturnsFromCameraFunctionCalls || status != 0))
           CALVATRA.Globals.LogFunctionReturnToErrorLog("flycaptureSetCameraRegister", Module.flycaptureErrorToString(status), this, "PutIOtoStrobe 2");
@@ -719,7 +728,7 @@ namespace CALVATRA.Video
         if (CALVATRA.Globals.LogErrors && CALVATRA.Globals.LogCameraFunctionCalls)
           CALVATRA.Globals.LogFunctionCallToErrorLog("flycaptureSetCameraRegister", this, "PutIOtoStrobe 3");
 
-        status = Module.flycaptureSetCameraRegister(*(int*)mContext, 0x1124U, roundedData);
+        status = Module.flycaptureSetCameraRegister(*mContext, 0x1124U, roundedData);
 
         if (CALVATRA.Globals.LogErrors && (CALVATRA.Globals.LogReturnsFromCameraFunctionCalls || status != 0))
           CALVATRA.Globals.LogFunctionReturnToErrorLog("flycaptureSetCameraRegister", Module.flycaptureErrorToString(status), this, "PutIOtoStrobe 3");
@@ -730,7 +739,7 @@ namespace CALVATRA.Video
         if (CALVATRA.Globals.LogErrors && CALVATRA.Globals.LogCameraFunctionCalls)
           CALVATRA.Globals.LogFunctionCallToErrorLog("flycaptureSetCameraRegister", this, "PutIOtoStrobe 4");
 
-        status = Module.flycaptureSetCameraRegister(*(int*)mContext, 0x1130U, 0x80030000U);
+        status = Module.flycaptureSetCameraRegister(*mContext, 0x1130U, 0x80030000U);
 
         if (CALVATRA.Globals.LogErrors && (CALVATRA.Globals.LogReturnsFromCameraFunctionCalls || status != 0))
           CALVATRA.Globals.LogFunctionReturnToErrorLog("flycaptureSetCameraRegister", Module.flycaptureErrorToString(status), this, "PutIOtoStrobe 4");
@@ -738,7 +747,7 @@ namespace CALVATRA.Video
         if (CALVATRA.Globals.LogErrors && CALVATRA.Globals.LogCameraFunctionCalls)
           CALVATRA.Globals.LogFunctionCallToErrorLog("flycaptureSetCameraRegister", this, "PutIOtoStrobe 5");
 
-        status = Module.flycaptureSetCameraRegister(*(int*)mContext, 0x1134U, roundedData);
+        status = Module.flycaptureSetCameraRegister(*mContext, 0x1134U, roundedData);
 
         if (CALVATRA.Globals.LogErrors && (CALVATRA.Globals.LogReturnsFromCameraFunctionCalls || status != 0))
           CALVATRA.Globals.LogFunctionReturnToErrorLog("flycaptureSetCameraRegister", Module.flycaptureErrorToString(status), this, "PutIOtoStrobe 5");
@@ -800,8 +809,8 @@ namespace CALVATRA.Video
     int mGrabTriesAllowed;
     BooleanEventHandler mHBusEvent;
     /// <summary>
-    /// Every register write dereferences the first int at this pointer as the camera handle, so it
-    /// must stay valid until Close sets it to null.
+    /// Every register write passes the context stored at this pointer, so it must stay valid until
+    /// Close sets it to null.
     /// </summary>
     void** mContext;
     int mEnumVideoFormat;
