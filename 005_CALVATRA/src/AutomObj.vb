@@ -47,7 +47,7 @@ Friend Class AutomationGaussian
 	Protected mSupervisor As ControlPanel
 	
 	''' <summary>
-	''' With these defaults, a fresh object fits an X-axis Column_Integral profile over the full
+	''' With these defaults, a fresh object fits an X-axis Line profile over the full
 	''' frame, aligned to the default cursors, with baseline subtraction and Best modulation.
 	''' </summary>
 	Sub New(ByVal supervisor As ControlPanel)
@@ -63,7 +63,7 @@ Friend Class AutomationGaussian
 		m_dManualY = 0
 		m_dDefaultCursorX = 0
 		m_dDefaultCursorY = 0
-		m_nProfileType = ProfileType.Column_Integral
+		m_nProfileType = ProfileType.Line
 		m_nMeasurementLimits = GlobAutom.MeasurementLimitsEnum.FullFrame
 		m_nModulationMode = GlobAutom.ModulationModeEnum.Best
 		
@@ -192,7 +192,7 @@ Friend Class AutomationGaussian
 	
 	''' <summary>
 	''' Accepts 0 and 1 only and stores the value as a ProfileType. GetPlotData builds a profile
-	''' only for Column_Integral and Sum, and fails for any other type.
+	''' only for Line and Sum, and fails for any other type.
 	''' </summary>
 	Public Function SetProfileType(ByVal nValue As Integer) As Integer
 		
@@ -452,7 +452,7 @@ Friend Class AutomationGaussian
 			dPercent = 0
 			autoSubtractBaseline = (m_nAutoSubtractBaseline = 1)
 			
-			Dim aper As Aperture.a
+			Dim aper As Aperture.ApertureBase
 			aper = mSupervisor.RegionOfInterest.GetAperture(frame)
 			
 			' The cursor cache has to be refreshed before GetPlotData and GetOffsets run, because
@@ -469,9 +469,9 @@ Friend Class AutomationGaussian
 				Exit Function
 			End If
 			
-			' Offsets are only computed for Column_Integral. For Sum they are passed to the fit as
+			' Offsets are only computed for Line profiles. For Sum they are passed to the fit as
 			' 0, the default of an unassigned Double.
-			If m_nProfileType = ProfileType.Column_Integral Then 
+			If m_nProfileType = ProfileType.Line Then 
 				' The offsets come from the same source the fit uses: the aperture under ROI
 				' limits, and the whole frame otherwise.
 				If m_nMeasurementLimits = GlobAutom.MeasurementLimitsEnum.ROI Then 
@@ -519,12 +519,12 @@ Friend Class AutomationGaussian
 		
 		Try
 			
-			Dim aper As Aperture.a
+			Dim aper As Aperture.ApertureBase
 			aper = mSupervisor.RegionOfInterest.GetAperture(frame)
 			
 			profileAxis = GetCurrentAxis(m_nAxis)
 			
-			If m_nProfileType = ProfileType.Column_Integral Then 
+			If m_nProfileType = ProfileType.Line Then 
 				GetOffsets(aper, offsetX, offsetY)
 				
 				If m_nMeasurementLimits = GlobAutom.MeasurementLimitsEnum.ROI Then 
@@ -561,21 +561,21 @@ Friend Class AutomationGaussian
 	End Function
 	
 	''' <summary>
-	''' Values outside the enum fall through to the initial HORZ1D, so an unknown axis behaves like
+	''' Values outside the enum fall through to the initial Axis.X, so an unknown axis behaves like
 	''' X.
 	''' </summary>
 	Public Function GetCurrentAxis(ByVal nAxis As GlobAutom.AxisEnum) As Axis
 		
-		GetCurrentAxis = Axis.HORZ1D
+		GetCurrentAxis = Axis.X
 		
 		If nAxis = GlobAutom.AxisEnum.X Then 
-			GetCurrentAxis = Axis.HORZ1D
+			GetCurrentAxis = Axis.X
 		ElseIf nAxis = GlobAutom.AxisEnum.Y Then 
-			GetCurrentAxis = Axis.VERT1D
+			GetCurrentAxis = Axis.Y
 		ElseIf nAxis = GlobAutom.AxisEnum.Major Then 
-			GetCurrentAxis = Axis.MAJOR
+			GetCurrentAxis = Axis.EllipseMajor
 		ElseIf nAxis = GlobAutom.AxisEnum.Minor Then 
-			GetCurrentAxis = Axis.MINOR
+			GetCurrentAxis = Axis.EllipseMinor
 		End If
 		
 	End Function
@@ -592,13 +592,13 @@ Friend Class AutomationGaussian
 			
 		ElseIf m_nAlignTo = GlobAutom.AlignToEnum.Centroid Then 
 			
-			ofx = frame.GetCentroidLocation(Axis.HORZ1D, 0.007)
-			ofy = frame.GetCentroidLocation(Axis.VERT1D, 0.007)
+			ofx = frame.GetCentroidLocation(Axis.X, 0.007)
+			ofy = frame.GetCentroidLocation(Axis.Y, 0.007)
 			
 		ElseIf m_nAlignTo = GlobAutom.AlignToEnum.Peak Then 
 			
-			ofx = frame.GetPeakLocation(Axis.HORZ1D)
-			ofy = frame.GetPeakLocation(Axis.VERT1D)
+			ofx = frame.GetPeakLocation(Axis.X)
+			ofy = frame.GetPeakLocation(Axis.Y)
 			
 		ElseIf m_nAlignTo = GlobAutom.AlignToEnum.Manual Then 
 			
@@ -617,7 +617,7 @@ Friend Class AutomationGaussian
 	''' Makes the same choice as the frame overload but measures the centroid and peak within the
 	''' aperture. Cursors and Manual give identical results in both overloads.
 	''' </summary>
-	Public Sub GetOffsets(ByVal region As Aperture.a, ByRef ofx As Double, ByRef ofy As Double)
+	Public Sub GetOffsets(ByVal region As Aperture.ApertureBase, ByRef ofx As Double, ByRef ofy As Double)
 		
 		If m_nAlignTo = GlobAutom.AlignToEnum.Cursors Then 
 			ofx = m_dDefaultCursorX
@@ -625,13 +625,13 @@ Friend Class AutomationGaussian
 			
 		ElseIf m_nAlignTo = GlobAutom.AlignToEnum.Centroid Then 
 			
-			ofx = region.GetCentroidLocation(Axis.HORZ1D, 0.007)
-			ofy = region.GetCentroidLocation(Axis.VERT1D, 0.007)
+			ofx = region.GetCentroidLocation(Axis.X, 0.007)
+			ofy = region.GetCentroidLocation(Axis.Y, 0.007)
 			
 		ElseIf m_nAlignTo = GlobAutom.AlignToEnum.Peak Then 
 			
-			ofx = region.GetPeakLocation(Axis.HORZ1D)
-			ofy = region.GetPeakLocation(Axis.VERT1D)
+			ofx = region.GetPeakLocation(Axis.X)
+			ofy = region.GetPeakLocation(Axis.Y)
 			
 		ElseIf m_nAlignTo = GlobAutom.AlignToEnum.Manual Then 
 			

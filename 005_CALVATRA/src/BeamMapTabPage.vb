@@ -60,6 +60,6 @@ Friend Class BeamMapTabPage
 
     Private Sub HelpLinkLabel_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles HelpLinkLabel.LinkClicked
         ' The help file is looked up in the Help folder under the application's startup directory.
-        Help.ShowHelp(Me, Application.StartupPath + "\Help\2DDisplayMouse.chm")
+        Help.ShowHelp(Me, System.Windows.Forms.Application.StartupPath + "\Help\2DDisplayMouse.chm")
     End Sub
 End Class

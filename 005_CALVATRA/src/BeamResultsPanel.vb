@@ -64,7 +64,7 @@ Friend Class BeamResultsPanel
     ''' TP=;PP=;CL=x,y;PL=x,y; then, for 4S, KE, 13 and the settable percent,
     ''' widthX,widthY,centerX,centerY;.
     ''' </summary>
-    Friend Overridable Sub Update(ByVal region As Aperture.MeasurementRegion)
+    Friend Overridable Sub Update(ByVal region As Aperture.ApertureBase)
         Dim hdg, valstr As String
         Dim sb As StringBuilder = New StringBuilder
         Dim val As Double

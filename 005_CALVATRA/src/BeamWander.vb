@@ -1341,7 +1341,7 @@ InitUnpackErr1:
     Private Sub GetBeamWanderData(ByVal frame As Video.VideoFrame)
         Dim dbXCentroidLocationInRadians, dbYCentroidLocationInRadians As Double
 
-        Dim ap As Aperture.Aperture = mSupervisor.RegionOfInterest.GetAperture(frame)
+        Dim ap As Aperture.ApertureBase = mSupervisor.RegionOfInterest.GetAperture(frame)
 
         dbXCentroidLocationInRadians = ap.GetCentroidLocation(Axis.X, 0.007)
         dbYCentroidLocationInRadians = ap.GetCentroidLocation(Axis.Y, 0.007)
@@ -2343,7 +2343,7 @@ InitUnpackErr1:
     ''' </summary>
     Friend Overrides Function ReportGetInfoText(ByVal ReportSettings As Report.strcReportSettings, ByRef DisplayInfo As Report.strcReportGetInfoText) As Boolean
 
-        If (ReportSettings.ReportType = Report.ReportTypeEnum.rptFull) Then
+        If (ReportSettings.ReportType = Report.ReportTypeEnum.Full) Then
             Dim bOK As Boolean
             bOK = ReportGetInfoTextFull(ReportSettings, DisplayInfo)
             Return bOK
@@ -2388,7 +2388,7 @@ InitUnpackErr1:
         mLabelsToDisplay.bMeanCentroid Or mLabelsToDisplay.bStdDev Or _
         mLabelsToDisplay.bDistanceFromMean Or mLabelsToDisplay.bLargestPtToPt
 
-        If (ReportSettings.ReportFormat = Report.ReportFormatEnum.rptFrmtFormatted) Then
+        If (ReportSettings.ReportFormat = Report.ReportFormatEnum.Text) Then
             Call Util.ReportFillArrayOfColumnLength(arrstrDisplayCurrentValues, 2, arrbytCharLength)
             If (bAtLeastOneLine) Then
                 For y = 0 To arrstrDisplayCurrentValues.GetUpperBound(0)

@@ -49,7 +49,7 @@ Friend Class CWAX2DGraph
     Protected mCloseMutex As New Mutex
     ''' <summary>
     ''' Filled by GetPlotData. The first index is the column: 0 is the position in mm, and 1 onward
-    ''' are profile values, for example the X and Y profiles in AllXY. The second index is the
+    ''' are profile values, for example the X and Y profiles in BothXY. The second index is the
     ''' sample. It is Nothing when no axis is selected or the combination has no profile.
     ''' </summary>
     Protected mPlotData(,) As Double
@@ -274,9 +274,9 @@ Friend Class CWAX2DGraph
             If Value = ProfileTypes.Line Then
                 mPpBase.LineProfileRadioButton.Checked = True
                 Select Case mCurrentAxis
-                    Case Axis.None, Axis.XX, Axis.YY, Axis.AllXY
+                    Case Axis.None, Axis.X, Axis.Y, Axis.BothXY
                         mPpBase.AlignToGroupBox.Enabled = True
-                    Case Axis.Major, Axis.Minor, Axis.AllMajMin
+                    Case Axis.EllipseMajor, Axis.EllipseMinor, Axis.BothMajorMinor
 
                         mPpBase.AlignToGroupBox.Enabled = False
                 End Select
@@ -339,25 +339,25 @@ Friend Class CWAX2DGraph
     End Property
     ''' <summary>
     ''' Maps the four flags to one mode. The X and Y flags are tested first, so any X or Y selection
-    ''' hides Major and Minor. For example, X plus Major gives XX, X plus Y gives AllXY, Major plus
-    ''' Minor gives AllMajMin, and no flags give None.
+    ''' hides Major and Minor. For example, X plus Major gives X, X plus Y gives BothXY, Major plus
+    ''' Minor gives BothMajorMinor, and no flags give None.
     ''' </summary>
     Private Sub UpdateCurrentAxis()
         If (Not mAxisX And Not mAxisY And Not mAxisMajor And Not mAxisMinor) Then
             mCurrentAxis = Axis.None
         Else
             If mAxisX And mAxisY Then
-                mCurrentAxis = Axis.AllXY
+                mCurrentAxis = Axis.BothXY
             ElseIf mAxisX Then
-                mCurrentAxis = Axis.XX
+                mCurrentAxis = Axis.X
             ElseIf mAxisY Then
-                mCurrentAxis = Axis.YY
+                mCurrentAxis = Axis.Y
             ElseIf mAxisMajor And mAxisMinor Then
-                mCurrentAxis = Axis.AllMajMin
+                mCurrentAxis = Axis.BothMajorMinor
             ElseIf mAxisMajor Then
-                mCurrentAxis = Axis.Major
+                mCurrentAxis = Axis.EllipseMajor
             ElseIf mAxisMinor Then
-                mCurrentAxis = Axis.Minor
+                mCurrentAxis = Axis.EllipseMinor
             Else
                 mCurrentAxis = Axis.None
             End If
@@ -620,7 +620,7 @@ Friend Class CWAX2DGraph
     ''' boxes and keeps the axis on autoscale.
     ''' </summary>
     Protected Sub GetPlotData(ByVal frame As Object)
-        Dim ap As Aperture.a
+        Dim ap As Aperture.ApertureBase
         Dim plotDataMax, newSignificantDigit, roundedMax As Double
         Dim plotYMax As Double
         Dim tempPowerDensity As Double
@@ -673,7 +673,7 @@ Friend Class CWAX2DGraph
             End If
 
 
-            ' Origin that the single-axis and AllXY line profiles pass through; AllMajMin ignores
+            ' Origin that the single-axis and BothXY line profiles pass through; BothMajorMinor ignores
             ' it. It stays at 0,0 when no alignment button is checked.
             xZero = 0
             yZero = 0
@@ -681,23 +681,23 @@ Friend Class CWAX2DGraph
                 xZero = Boss.DefaultCursor.X
                 yZero = Boss.DefaultCursor.Y
             ElseIf mPpBase.AlignToCentroidRadioButton.Checked Then
-                xZero = ap.GetCentroidLocation(Axis.XX, 0.007)
-                yZero = ap.GetCentroidLocation(Axis.YY, 0.007)
+                xZero = ap.GetCentroidLocation(Axis.X, 0.007)
+                yZero = ap.GetCentroidLocation(Axis.Y, 0.007)
             ElseIf mPpBase.AlignToPeakRadioButton.Checked Then
-                xZero = ap.GetPeakLocation(Axis.XX)
-                yZero = ap.GetPeakLocation(Axis.YY)
+                xZero = ap.GetPeakLocation(Axis.X)
+                yZero = ap.GetPeakLocation(Axis.Y)
             ElseIf mPpBase.ManualControlRadioButton.Checked Then
                 xZero = mPpBase.XDoubleTextBox.Value
                 yZero = mPpBase.YDoubleTextBox.Value
             End If
-            ' Every mode has a line profile. AllXY and AllMajMin return two value columns that
+            ' Every mode has a line profile. BothXY and BothMajorMinor return two value columns that
             ' share one position column, and None leaves mPlotData as Nothing.
             Select Case mCurrentAxis
-                Case Axis.XX, Axis.YY, Axis.Major, Axis.Minor
+                Case Axis.X, Axis.Y, Axis.EllipseMajor, Axis.EllipseMinor
                     mPlotData = ap.GetLineProfile(mCurrentAxis, xZero, yZero)
-                Case Axis.AllXY
+                Case Axis.BothXY
                     mPlotData = ap.GetXYLineProfile(xZero, yZero)
-                Case Axis.AllMajMin
+                Case Axis.BothMajorMinor
                     mPlotData = ap.GetMajorMinorLineProfile()
                 Case Else
                     mPlotData = Nothing
@@ -723,7 +723,7 @@ Friend Class CWAX2DGraph
             End If
             ' Sum profiles exist only for single axes. Any pair mode, or None, yields Nothing.
             Select Case mCurrentAxis
-                Case Axis.XX, Axis.YY, Axis.Major, Axis.Minor
+                Case Axis.X, Axis.Y, Axis.EllipseMajor, Axis.EllipseMinor
                     mPlotData = ap.GetSumProfile(mCurrentAxis)
                 Case Else
                     mPlotData = Nothing
@@ -917,13 +917,13 @@ Friend Class CWAX2DGraph
                 If gauss Then
                     'line for axis, power density and count fitted to gaussian
                     Select Case mCurrentAxis
-                        Case Axis.XX
+                        Case Axis.X
                             returnString = "X"
-                        Case Axis.YY
+                        Case Axis.Y
                             returnString = "Y"
-                        Case Axis.Major
+                        Case Axis.EllipseMajor
                             returnString = "Major"
-                        Case Axis.Minor
+                        Case Axis.EllipseMinor
                             returnString = "Minor"
                     End Select
                     If bSaveToCSV Then
@@ -955,13 +955,13 @@ Friend Class CWAX2DGraph
                     'line for axis, power density and the two flat top fits
                     colWidth(2) = 17
                     Select Case mCurrentAxis
-                        Case Axis.XX
+                        Case Axis.X
                             returnString = "X"
-                        Case Axis.YY
+                        Case Axis.Y
                             returnString = "Y"
-                        Case Axis.Major
+                        Case Axis.EllipseMajor
                             returnString = "Major"
-                        Case Axis.Minor
+                        Case Axis.EllipseMinor
                             returnString = "Minor"
                     End Select
                     If bSaveToCSV Then
@@ -996,7 +996,7 @@ Friend Class CWAX2DGraph
                         ' Header cells are named by column index: 0 is the position, 1 the first
                         ' profile, and 2 the second profile in the pair modes.
                         Select Case mCurrentAxis
-                            Case Axis.AllXY
+                            Case Axis.BothXY
                                 If ii = 0 Then
                                     returnString = "Position"
                                 ElseIf ii = 1 Then
@@ -1004,7 +1004,7 @@ Friend Class CWAX2DGraph
                                 Else
                                     returnString = "Y Profile"
                                 End If
-                            Case Axis.AllMajMin
+                            Case Axis.BothMajorMinor
                                 If ii = 0 Then
                                     returnString = "Position"
                                 ElseIf ii = 1 Then
@@ -1012,25 +1012,25 @@ Friend Class CWAX2DGraph
                                 Else
                                     returnString = "Minor Profile"
                                 End If
-                            Case Axis.XX
+                            Case Axis.X
                                 If ii = 0 Then
                                     returnString = "X"
                                 Else
                                     returnString = "Power Density"
                                 End If
-                            Case Axis.YY
+                            Case Axis.Y
                                 If ii = 0 Then
                                     returnString = "Y"
                                 Else
                                     returnString = "Power Density"
                                 End If
-                            Case Axis.Major
+                            Case Axis.EllipseMajor
                                 If ii = 0 Then
                                     returnString = "Major"
                                 Else
                                     returnString = "Power Density"
                                 End If
-                            Case Axis.Minor
+                            Case Axis.EllipseMinor
                                 If ii = 0 Then
                                     returnString = "Minor"
                                 Else
@@ -1149,22 +1149,22 @@ Friend Class CWAX2DGraph
                 Case Axis.None
                     AxCWGraph1.Caption = ""
                     AxCWGraph1.Axes.Item(1).Caption = ""
-                Case Axis.XX
+                Case Axis.X
                     AxCWGraph1.Caption = "Horizontal Line Profile"
                     AxCWGraph1.Axes.Item(1).Caption = "X-Position (mm)"
-                Case Axis.YY
+                Case Axis.Y
                     AxCWGraph1.Caption = "Vertical Line Profile"
                     AxCWGraph1.Axes.Item(1).Caption = "Y-Position (mm)"
-                Case Axis.AllXY
+                Case Axis.BothXY
                     AxCWGraph1.Caption = "XY Line Profile"
                     AxCWGraph1.Axes.Item(1).Caption = "Position (mm)"
-                Case Axis.Major
+                Case Axis.EllipseMajor
                     AxCWGraph1.Caption = "Major Line Profile"
                     AxCWGraph1.Axes.Item(1).Caption = "Major-Position (mm)"
-                Case Axis.Minor
+                Case Axis.EllipseMinor
                     AxCWGraph1.Caption = "Minor Line Profile"
                     AxCWGraph1.Axes.Item(1).Caption = "Minor-Position (mm)"
-                Case Axis.AllMajMin
+                Case Axis.BothMajorMinor
                     AxCWGraph1.Caption = "Major-Minor Line Profile"
                     AxCWGraph1.Axes.Item(1).Caption = "Position (mm)"
                 Case Else
@@ -1176,17 +1176,17 @@ Friend Class CWAX2DGraph
                 Case Axis.None
                     AxCWGraph1.Caption = ""
                     AxCWGraph1.Axes.Item(1).Caption = ""
-                Case Axis.XX
+                Case Axis.X
                     AxCWGraph1.Caption = "Horizontal Sum Profile"
 
                     AxCWGraph1.Axes.Item(1).Caption = "X-Position (mm)"
-                Case Axis.YY
+                Case Axis.Y
                     AxCWGraph1.Caption = "Vertical Sum Profile"
                     AxCWGraph1.Axes.Item(1).Caption = "Y-Position (mm)"
-                Case Axis.Major
+                Case Axis.EllipseMajor
                     AxCWGraph1.Caption = "Major Sum Profile"
                     AxCWGraph1.Axes.Item(1).Caption = "Major-Position (mm)"
-                Case Axis.Minor
+                Case Axis.EllipseMinor
                     AxCWGraph1.Caption = "Minor Sum Profile"
                     AxCWGraph1.Axes.Item(1).Caption = "Minor-Position (mm)"
                 Case Else

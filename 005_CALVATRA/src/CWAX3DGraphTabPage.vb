@@ -560,8 +560,8 @@ Partial Class CWAX3DGraphTabPage
         WireDensityMethodLabel.Text = "Decimation"
     End Sub
     Private Sub MenuInterpolation_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuInterpolation.Click
-        ' The Interpolation scaling method appears as "Averaging" in both the menu and the label.
-        mBoss.ScaleMethod = ScalingMethod.Interpolation
+        ' The Interpolation menu item sets the Averaging method, the name both the menu and the label show.
+        mBoss.ScaleMethod = ScalingMethod.Averaging
         WireDensityMethodLabel.Text = "Averaging"
     End Sub
     Private Sub WireDensityMethodLabel_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles WireDensityMethodLabel.LinkClicked

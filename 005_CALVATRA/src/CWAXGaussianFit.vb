@@ -741,7 +741,7 @@ Friend Class CWAXGaussianFit
                 MyBase.Update(frame)
 
                 ' get handle to the aperture object in our frame buffer
-                Dim ap As Aperture.ApertureData = Me.mSupervisor.RegionOfInterest.GetAperture(frame)
+                Dim ap As Aperture.ApertureBase = Me.mSupervisor.RegionOfInterest.GetAperture(frame)
 
                 ' lock data
                 Dim bGotMutex As Boolean = Me.mCloseMutex.WaitOne(0, False)
@@ -1124,7 +1124,7 @@ Friend Class CWAXGaussianFit
     Friend Overrides Function ReportGetInfoText(ByVal ReportSettings As Report.strcReportSettings, ByRef DisplayInfo As Report.strcReportGetInfoText) As Boolean
         ' FullReport lists every shown readout; every other report type goes to the pass/fail
         ' report.
-        If ReportSettings.ReportType = Report.ReportTypeEnum.FullReport Then
+        If ReportSettings.ReportType = Report.ReportTypeEnum.Full Then
             Return ReportGetInfoTextFull(ReportSettings, DisplayInfo)
         Else
             Return ReportGetInfoTextPassFail(ReportSettings, DisplayInfo)
@@ -1495,7 +1495,7 @@ Friend Class CWAXGaussianFit
     Public Overrides Function ApplyMasterSettings(Optional ByVal bStartup As Boolean = False) As Object
         If (gl_bMasterControl = True) Then
             ' set the local master controls from the global master
-            If (gl_MasterAlignment = AxisAligned.CWLineChartMinor) Then
+            If (gl_MasterAlignment = AxisAligned.DefaultXY) Then
                 ' transfer axis to global master
                 If (bStartup = False) Then
                     ' Outside startup, the Major/Minor choice carries over to X/Y so the selected
@@ -1509,7 +1509,7 @@ Friend Class CWAXGaussianFit
 
                 mPp.MinorRadioButton.Checked = False
                 mPp.MajorRadioButton.Checked = False
-            ElseIf (gl_MasterAlignment = AxisAligned.CWLineChartMajor) Then
+            ElseIf (gl_MasterAlignment = AxisAligned.MajorMinor) Then
                 ' transfer axis from global master
                 If (bStartup = False) Then
                     ' The reverse transfer: X/Y carry over to Major/Minor, defaulting to Major
@@ -1526,10 +1526,10 @@ Friend Class CWAXGaussianFit
 
             ' The enabled states are applied after the transfer, so the pair left usable always
             ' holds a selection when master control is on.
-            mPp.MinorRadioButton.Enabled = (gl_MasterAlignment = AxisAligned.CWLineChartMajor)
-            mPp.MajorRadioButton.Enabled = (gl_MasterAlignment = AxisAligned.CWLineChartMajor)
-            mPp.XRadioButton.Enabled = (gl_MasterAlignment = AxisAligned.CWLineChartMinor)
-            mPp.YRadioButton.Enabled = (gl_MasterAlignment = AxisAligned.CWLineChartMinor)
+            mPp.MinorRadioButton.Enabled = (gl_MasterAlignment = AxisAligned.MajorMinor)
+            mPp.MajorRadioButton.Enabled = (gl_MasterAlignment = AxisAligned.MajorMinor)
+            mPp.XRadioButton.Enabled = (gl_MasterAlignment = AxisAligned.DefaultXY)
+            mPp.YRadioButton.Enabled = (gl_MasterAlignment = AxisAligned.DefaultXY)
         Else
             ' With master control off, every axis button is usable and the current selections are
             ' kept.

@@ -218,7 +218,7 @@ Partial Friend Class CWAXProfileGraph
             Dim major As Boolean
             Dim minor As Boolean
 
-            If gl_MasterAlignment = AxisAligned.Cursors Then
+            If gl_MasterAlignment = AxisAligned.DefaultXY Then
                 If Not bStartup Then
                     major = mPp.EllipseMajorCheckBox.Checked
                     minor = mPp.EllipseMinorCheckBox.Checked
@@ -231,7 +231,7 @@ Partial Friend Class CWAXProfileGraph
 
                 mPp.EllipseMajorCheckBox.Checked = False
                 mPp.EllipseMinorCheckBox.Checked = False
-            ElseIf gl_MasterAlignment = AxisAligned.Ellipse Then
+            ElseIf gl_MasterAlignment = AxisAligned.MajorMinor Then
                 If Not bStartup Then
                     major = mPp.XCheckBox.Checked
                     minor = mPp.YCheckBox.Checked
@@ -248,10 +248,10 @@ Partial Friend Class CWAXProfileGraph
 
             ' Only the pair that matches the master alignment stays enabled. If the alignment is
             ' neither Cursors nor Ellipse, all four boxes are disabled and no checks change.
-            mPp.EllipseMajorCheckBox.Enabled = (gl_MasterAlignment = AxisAligned.Ellipse)
-            mPp.EllipseMinorCheckBox.Enabled = (gl_MasterAlignment = AxisAligned.Ellipse)
-            mPp.XCheckBox.Enabled = (gl_MasterAlignment = AxisAligned.Cursors)
-            mPp.YCheckBox.Enabled = (gl_MasterAlignment = AxisAligned.Cursors)
+            mPp.EllipseMajorCheckBox.Enabled = (gl_MasterAlignment = AxisAligned.MajorMinor)
+            mPp.EllipseMinorCheckBox.Enabled = (gl_MasterAlignment = AxisAligned.MajorMinor)
+            mPp.XCheckBox.Enabled = (gl_MasterAlignment = AxisAligned.DefaultXY)
+            mPp.YCheckBox.Enabled = (gl_MasterAlignment = AxisAligned.DefaultXY)
         Else
             ' With master control off, the user may choose any axes, and the current checks are
             ' kept.

@@ -1355,7 +1355,7 @@ ClearUnusedRows:
     ''' </summary>
     Friend Overrides Function ReportGetInfoText(ByVal ReportSettings As Report.strcReportSettings, ByRef DisplayInfo As Report.strcReportGetInfoText) As Boolean
 
-        If ReportSettings.ReportType = Report.ReportTypeEnum.Report_FullReport Then
+        If ReportSettings.ReportType = Report.ReportTypeEnum.Full Then
             Return ReportGetInfoTextFull(ReportSettings, DisplayInfo)
         Else
             Return ReportGetInfoTextPassFail(ReportSettings, DisplayInfo)
@@ -1396,7 +1396,7 @@ ClearUnusedRows:
         s = ReportBuildAlignTo()
         DisplayInfo.strTitle = DisplayInfo.strTitle & s & ")"
 
-        If ReportSettings.ReportFormat = Report.ReportFormatEnum.Report_FixedFont Then
+        If ReportSettings.ReportFormat = Report.ReportFormatEnum.Text Then
             'Fill Table, Fixed Font
             Util.ReportFillArrayOfColumnLength(mGrid, 2, nMaxColWidth)      'Add Report Formatting function to pack table.
             For i = mGrid.GetLowerBound(0) To mGrid.GetUpperBound(0)
@@ -1504,7 +1504,7 @@ ClearUnusedRows:
         s = ReportBuildAlignTo()
         DisplayInfo.strTitle = DisplayInfo.strTitle & s & ")"
 
-        If ReportSettings.ReportFormat = Report.ReportFormatEnum.Report_FixedFont Then
+        If ReportSettings.ReportFormat = Report.ReportFormatEnum.Text Then
             'Fill Table, Fixed Font
             Util.ReportFillArrayOfColumnLength(mGrid, 2, nMaxColWidth)      'Add Report Formatting function to pack table.
             For i = mGrid.GetLowerBound(0) To mGrid.GetUpperBound(0)
@@ -1683,7 +1683,7 @@ ClearUnusedRows:
     Public Overrides Function ApplyMasterSettings(Optional ByVal bStartup As Boolean = False) As Object
 
         If gl_bMasterControl Then
-            If gl_MasterAlignment = AxisAligned.X_Axis_Aligned Then
+            If gl_MasterAlignment = AxisAligned.DefaultXY Then
                 If Not bStartup Then
                     ' Carries Major onto X and Minor onto Y. If neither ends up checked, X is
                     ' checked so that one axis stays selected.
@@ -1695,7 +1695,7 @@ ClearUnusedRows:
                 mPp.MinorRadioButton.Checked = False
                 mPp.MajorRadioButton.Checked = False
 
-            ElseIf gl_MasterAlignment = AxisAligned.Principle_Axis_Aligned Then
+            ElseIf gl_MasterAlignment = AxisAligned.MajorMinor Then
                 If Not bStartup Then
                     ' The reverse mapping: X onto Major and Y onto Minor, defaulting to Major
                     ' when neither ends up checked.
@@ -1709,10 +1709,10 @@ ClearUnusedRows:
 
             End If
             ' Only the pair matching the master alignment stays enabled.
-            mPp.MinorRadioButton.Enabled = (gl_MasterAlignment = AxisAligned.Principle_Axis_Aligned)
-            mPp.MajorRadioButton.Enabled = (gl_MasterAlignment = AxisAligned.Principle_Axis_Aligned)
-            mPp.XRadioButton.Enabled = (gl_MasterAlignment = AxisAligned.X_Axis_Aligned)
-            mPp.YRadioButton.Enabled = (gl_MasterAlignment = AxisAligned.X_Axis_Aligned)
+            mPp.MinorRadioButton.Enabled = (gl_MasterAlignment = AxisAligned.MajorMinor)
+            mPp.MajorRadioButton.Enabled = (gl_MasterAlignment = AxisAligned.MajorMinor)
+            mPp.XRadioButton.Enabled = (gl_MasterAlignment = AxisAligned.DefaultXY)
+            mPp.YRadioButton.Enabled = (gl_MasterAlignment = AxisAligned.DefaultXY)
         Else
             mPp.MinorRadioButton.Enabled = True
             mPp.MajorRadioButton.Enabled = True

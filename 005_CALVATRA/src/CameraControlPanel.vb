@@ -624,7 +624,7 @@ Friend Class CameraControlPanel
                 display2D.ShowDefaultCursors = True
                 ' Under master control with major alignment, the beam map and the two profile
                 ' graphs are switched to major/minor axes.
-                If (gl_bMasterControl And gl_MasterAlignment = AxisAligned.Major) Then
+                If (gl_bMasterControl And gl_MasterAlignment = AxisAligned.MajorMinor) Then
                     display2D.MajorMinor = True
                 End If
                 Dim resgraph1 As CWAXProfileGraph = AddCWAXGraph(Nothing)
@@ -634,7 +634,7 @@ Friend Class CameraControlPanel
                 resgraph1.Height = Layout.Profile1.Height
                 resgraph1.ProfileType = CWAX2DGraph.ProfileTypes.Line
                 resgraph1.AxisX = True
-                If (gl_bMasterControl And gl_MasterAlignment = AxisAligned.Major) Then
+                If (gl_bMasterControl And gl_MasterAlignment = AxisAligned.MajorMinor) Then
                     resgraph1.AxisMajor = True
                 End If
                 Dim resgraph2 As CWAXProfileGraph = AddCWAXGraph(Nothing)
@@ -645,7 +645,7 @@ Friend Class CameraControlPanel
                 resgraph2.ProfileType = CWAX2DGraph.ProfileTypes.Line
                 resgraph2.AxisX = False
                 resgraph2.AxisY = True
-                If (gl_bMasterControl And gl_MasterAlignment = AxisAligned.Major) Then
+                If (gl_bMasterControl And gl_MasterAlignment = AxisAligned.MajorMinor) Then
                     resgraph2.AxisMinor = True
                 End If
                 Dim restable As ResultsTable = AddResultsTable(Nothing)
@@ -1061,7 +1061,7 @@ Friend Class CameraControlPanel
             ' Master display settings are applied to every display, including those Startup has
             ' just created.
             Call ApplyMasterSettingsToAllDisplays(True)
-            If (gl_bMasterControl And gl_MasterAlignment = AxisAligned.Minor) Then
+            If (gl_bMasterControl And gl_MasterAlignment = AxisAligned.DefaultXY) Then
                 Call EnableDisableDistinctOpticalScalingFactor(True)
             Else
                 Call EnableDisableDistinctOpticalScalingFactor(False)
@@ -1463,7 +1463,7 @@ Friend Class CameraControlPanel
         End If
         Call DisplayOpticalScalingFactorControls(dispmode)
         ' For this model the whole trigger group is hidden.
-        If mVideoSource.Model = CameraModel.BC_201 Then
+        If mVideoSource.Model = CameraModel.BC201 Then
             'FYI external trigger checkbox is invisible
             TriggerGroupBox.Hide()
             SingleShotCheckBox.Enabled = True

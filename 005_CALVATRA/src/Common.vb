@@ -53,7 +53,7 @@ Module Common
         gl_bStartUpWithLast = True
         gl_bCsvLocalCulture = True
         gl_bMasterControl = True
-        gl_MasterAlignment = AxisAligned.SelfAligned
+        gl_MasterAlignment = AxisAligned.DefaultXY
         gl_EnteringExtTriggerPref = EnteringExtTrigger.SetShutter
         gl_dDefaultSettablePercentOfPeak = 50.0
         If (Not IsNothing(AppKey)) Then
@@ -76,7 +76,7 @@ Module Common
             ' The stored value is turned into a string and parsed. Enum.Parse accepts either a
             ' member name or a number, so the integer written by SetApplicationDataToReg is read
             ' back by its numeric value.
-            gl_MasterAlignment = CType([Enum].Parse(GetType(AxisAligned), CStr(AppKey.GetValue("MasterAlignment", AxisAligned.SelfAligned))), AxisAligned)
+            gl_MasterAlignment = CType([Enum].Parse(GetType(AxisAligned), CStr(AppKey.GetValue("MasterAlignment", AxisAligned.DefaultXY))), AxisAligned)
             gl_EnteringExtTriggerPref = CType([Enum].Parse(GetType(EnteringExtTrigger), CStr(AppKey.GetValue("EnteringExtTrigger", EnteringExtTrigger.SetShutter))), EnteringExtTrigger)
             Dim strPercentOfPeak As String = CStr(AppKey.GetValue("DefaultSettablePercentOfPeak", "50.0"))
             gl_dDefaultSettablePercentOfPeak = Convert.ToDouble(strPercentOfPeak)
@@ -122,9 +122,9 @@ Module Common
         End If
         AppKey.SetValue("MasterControl", value)
 
-        ' Saved as 0 for SelfAligned and 1 for any other member. On reading, Enum.Parse turns that
+        ' Saved as 0 for DefaultXY and 1 for any other member. On reading, Enum.Parse turns that
         ' number back into the member with the same numeric value.
-        If (gl_MasterAlignment = AxisAligned.SelfAligned) Then
+        If (gl_MasterAlignment = AxisAligned.DefaultXY) Then
             value = 0
         Else
             value = 1
@@ -164,27 +164,27 @@ Module Common
         RegKey = Common.gl_BeamStarPathInRegStr & "\Report"
 
         ' ReportType
-        ReportSettings.ReportType = Report.ReportTypeEnum.ReportAndCalibrationInfoAndVideo
+        ReportSettings.ReportType = Report.ReportTypeEnum.Full
         AppKey = Registry.CurrentUser.OpenSubKey(RegKey, True)
         If (Not IsNothing(AppKey)) Then
             value = CInt(AppKey.GetValue("Report Type", 0))
             ' A number outside the range, say a hand-edited 99, falls back to the default instead
             ' of becoming an undefined enum value. The test assumes
-            ' ReportAndCalibrationInfoAndVideo and ReportOnly are the lowest and highest members.
-            If (value < Report.ReportTypeEnum.ReportAndCalibrationInfoAndVideo Or value > Report.ReportTypeEnum.ReportOnly) Then
-                value = Report.ReportTypeEnum.ReportAndCalibrationInfoAndVideo
+            ' Full and Pass_Fail are the lowest and highest members.
+            If (value < Report.ReportTypeEnum.Full Or value > Report.ReportTypeEnum.Pass_Fail) Then
+                value = Report.ReportTypeEnum.Full
             End If
             ReportSettings.ReportType = CType(value, Report.ReportTypeEnum)
         End If
 
         ' ReportFormat
-        ReportSettings.ReportFormat = Report.ReportFormatEnum.Html
+        ReportSettings.ReportFormat = Report.ReportFormatEnum.Graphic
         If (Not IsNothing(AppKey)) Then
             value = CInt(AppKey.GetValue("Report Format", 1))
-            ' Valid formats run from 0 through Text. Anything else, including a negative number,
-            ' reverts to Html.
-            If (value < 0 Or value > Report.ReportFormatEnum.Text) Then
-                value = Report.ReportFormatEnum.Html
+            ' Valid formats run from 0 through Mixed. Anything else, including a negative number,
+            ' reverts to Graphic.
+            If (value < 0 Or value > Report.ReportFormatEnum.Mixed) Then
+                value = Report.ReportFormatEnum.Graphic
             End If
             ReportSettings.ReportFormat = CType(value, Report.ReportFormatEnum)
         End If

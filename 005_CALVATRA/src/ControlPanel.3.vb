@@ -700,7 +700,7 @@ Partial Friend Class ControlPanel
         mVideoSource.CurrentRawVideoFrame = svf
         'There are now two different snr management cycles depending on the
         'averaging mode
-        If mVideoSource.AveragingMethod = AveragingMethods.eFrameCount Then
+        If mVideoSource.AveragingMethod = AveragingMethods.NoAveraging Then
 
             ' In frame-count mode the raw frame itself becomes the displayed frame. The SNR cycle
             ' then runs before TriggerTheUpdate signals waiters and refreshes LastFrameIndex.
@@ -712,7 +712,7 @@ Partial Friend Class ControlPanel
 
             'update the display in the derived class
             TriggerTheUpdate()
-        ElseIf mVideoSource.AveragingMethod = AveragingMethods.eTimeAveraging Then
+        ElseIf mVideoSource.AveragingMethod = AveragingMethods.Averaging Then
             'Throw set to null the current but let the video source signal
             mThisFrame = Nothing
             'Trigger the signal that a new frame is being used for averaging

@@ -129,15 +129,15 @@ Partial Friend Class ControlPanel
             thisFrame_.SubtractBackground = SubtractReferenceCheckBox.Checked
             Me.mVideoSource.CurrentRawVideoFrame = thisFrame_
 
-            ' SingleFrame pins this frame for Cycle and starts an SNR pass plus a display update.
-            ' OverTime clears the pinned frame so Cycle follows the averaged read frame. Any other
+            ' NoAveraging pins this frame for Cycle and starts an SNR pass plus a display update.
+            ' Averaging clears the pinned frame so Cycle follows the averaged read frame. Any other
             ' averaging method only sets the raw frame.
             Select Case mVideoSource.AveragingMethod
-                Case Global.AveragingMethods.SingleFrame
+                Case Global.AveragingMethods.NoAveraging
                     mThisFrame = thisFrame_
                     Me.mVideoSource.TriggerSNRCycle()
                     TriggerTheUpdate()
-                Case Global.AveragingMethods.OverTime
+                Case Global.AveragingMethods.Averaging
                     mThisFrame = Nothing
                     Me.mVideoSource.TriggerTheAveragingCycle()
                 Case Else
@@ -146,9 +146,9 @@ Partial Friend Class ControlPanel
             ' Exposure and gain controls are refreshed only while their tab is showing, because
             ' each recorded frame may carry different camera settings.
             If TabControl1.SelectedTab Is CameraExposureTabPage Then
-                RefreshControl(Global.CameraProperty.ExposureTime_ms)
-                RefreshControl(Global.CameraProperty.Gain_Percent)
-                RefreshControl(Global.CameraProperty.GainBoost_dB)
+                RefreshControl(Global.CameraProperty.Shutter)
+                RefreshControl(Global.CameraProperty.Gain)
+                RefreshControl(Global.CameraProperty.DarkLevel)
             End If
             ' The published frame becomes the starting point of the next search and the UI's
             ' selected frame.
@@ -257,19 +257,19 @@ Partial Friend Class ControlPanel
             mVideoSource.CurrentRawVideoFrame = thisFrame_
 
             Select Case mVideoSource.AveragingMethod
-                Case Global.AveragingMethods.SingleFrame
+                Case Global.AveragingMethods.NoAveraging
                     mThisFrame = thisFrame_
                     mVideoSource.TriggerSNRCycle()
                     TriggerTheUpdate()
-                Case Global.AveragingMethods.OverTime
+                Case Global.AveragingMethods.Averaging
                     mThisFrame = Nothing
                     Me.mVideoSource.TriggerTheAveragingCycle()
                 Case Else
             End Select
             If TabControl1.SelectedTab Is CameraExposureTabPage Then
-                RefreshControl(Global.CameraProperty.ExposureTime_ms)
-                RefreshControl(Global.CameraProperty.Gain_Percent)
-                RefreshControl(Global.CameraProperty.GainBoost_dB)
+                RefreshControl(Global.CameraProperty.Shutter)
+                RefreshControl(Global.CameraProperty.Gain)
+                RefreshControl(Global.CameraProperty.DarkLevel)
             End If
             thisFrameNumber_ = loopthis
             SelectedFrame = thisFrameNumber_
@@ -543,7 +543,7 @@ Partial Friend Class ControlPanel
     ''' Same naming and registration scheme as Add2DDisplay, applied to a profile graph. No cursor
     ''' event is raised.
     ''' </summary>
-    Protected Function AddCWAXGraph(ByVal frame As CALVATRA.Video.VideoFrame) As CWAXProfileGraph
+    Protected Function AddCWAXGraph(Optional ByVal frame As CALVATRA.Video.VideoFrame = Nothing) As CWAXProfileGraph
         Dim stri As String = "Profile Graph"
         Dim i As Integer = 0
         Dim str As String
@@ -576,7 +576,7 @@ Partial Friend Class ControlPanel
     ''' Same numbered-title scheme. Unlike most of the other windows, no master settings are applied
     ''' after registration.
     ''' </summary>
-    Protected Function AddCWAX3DGraph(ByVal frame As CALVATRA.Video.VideoFrame) As CWAX3DGraph
+    Protected Function AddCWAX3DGraph(Optional ByVal frame As CALVATRA.Video.VideoFrame = Nothing) As CWAX3DGraph
         Dim stri As String = "3D Display"
         Dim i As Integer = 0
         Dim str As String
@@ -608,7 +608,7 @@ Partial Friend Class ControlPanel
     ''' Same scheme for a numerical results table. Master settings are applied with True, as for the
     ''' 2D and profile windows.
     ''' </summary>
-    Protected Function AddResultsTable(ByVal frame As CALVATRA.Video.VideoFrame) As ResultsTable
+    Protected Function AddResultsTable(Optional ByVal frame As CALVATRA.Video.VideoFrame = Nothing) As ResultsTable
         Dim stri As String = "Numerical Values"
         Dim i As Integer = 0
         Dim str As String
@@ -640,7 +640,7 @@ Partial Friend Class ControlPanel
     ''' <summary>
     ''' Same scheme for a Gaussian fit window. Here the master settings are applied with False.
     ''' </summary>
-    Protected Function AddCWAXGaussianFit(ByVal frame As CALVATRA.Video.VideoFrame) As CWAXGaussianFit
+    Protected Function AddCWAXGaussianFit(Optional ByVal frame As CALVATRA.Video.VideoFrame = Nothing) As CWAXGaussianFit
         Dim stri As String = "1D Gaussian Fit"
         Dim i As Integer = 0
         Dim str As String
@@ -672,7 +672,7 @@ Partial Friend Class ControlPanel
     ''' <summary>
     ''' Same scheme for a top-hat fit window, also applying the master settings with False.
     ''' </summary>
-    Protected Function AddCWAXTopHatFit(ByVal frame As CALVATRA.Video.VideoFrame) As CWAXTopHatFit
+    Protected Function AddCWAXTopHatFit(Optional ByVal frame As CALVATRA.Video.VideoFrame = Nothing) As CWAXTopHatFit
         Dim stri As String = "1D Top Hat Fit"
         Dim i As Integer = 0
         Dim str As String
@@ -728,7 +728,7 @@ Partial Friend Class ControlPanel
     ''' Single-instance like AddMSquare, under the key "Double Peak". It returns Nothing when one is
     ''' already open.
     ''' </summary>
-    Protected Function AddDoublepeak(ByVal frame As CALVATRA.Video.VideoFrame) As DoublePeak
+    Protected Function AddDoublepeak(Optional ByVal frame As CALVATRA.Video.VideoFrame = Nothing) As DoublePeak
         Dim str As String = "Double Peak"
         If Not mSControlObject.ContainsKey(str) Then
             Dim dp As New DoublePeak(Me)
@@ -755,7 +755,7 @@ Partial Friend Class ControlPanel
     ''' <summary>
     ''' Same numbered-title scheme for a beam-wander window, with no master settings applied.
     ''' </summary>
-    Protected Function AddBeamWander(ByVal frame As CALVATRA.Video.VideoFrame) As BeamWander
+    Protected Function AddBeamWander(Optional ByVal frame As CALVATRA.Video.VideoFrame = Nothing) As BeamWander
         Dim stri As String = "Beam Wander"
         Dim i As Integer = 0
         Dim str As String

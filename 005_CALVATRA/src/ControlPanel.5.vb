@@ -8,7 +8,7 @@ Partial Friend Class ControlPanel
     ''' Raised last by both scaling-factor handlers, after the ROI boxes and both stored factors are
     ''' updated, so a handler that calls getScalingFactor reads the new values.
     ''' </summary>
-    Private Event RegionOfInterestChangedEvent As RegionOfInterestChangedEventEventHandler
+    Friend Event RegionOfInterestChangedEvent As RegionOfInterestChangedEventEventHandler
 
     ' Cameras can have several display methods. This collection is used to manage them.
 
@@ -713,15 +713,15 @@ Partial Friend Class ControlPanel
 
     ''' <summary>
     ''' Sends the chosen method to the video source and enables the frame-count controls only for
-    ''' Frames, sending the count only in that case.
+    ''' Averaging, sending the count only in that case.
     ''' </summary>
     Private Sub AverageFramesComboBox_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AverageFramesComboBox.SelectedIndexChanged
         Dim aveMode As AveragingMethods
         aveMode = CType(AverageFramesComboBox.SelectedIndex, AveragingMethods)
         mVideoSource.AveragingMethod = aveMode
-        AverageFramesNumericUpDown.Enabled = aveMode = AveragingMethods.Frames
-        FramesLabel1.Enabled = aveMode = AveragingMethods.Frames
-        If aveMode = AveragingMethods.Frames Then mVideoSource.NumberOfFramesToAverage = CInt(AverageFramesNumericUpDown.Value)
+        AverageFramesNumericUpDown.Enabled = aveMode = AveragingMethods.Averaging
+        FramesLabel1.Enabled = aveMode = AveragingMethods.Averaging
+        If aveMode = AveragingMethods.Averaging Then mVideoSource.NumberOfFramesToAverage = CInt(AverageFramesNumericUpDown.Value)
     End Sub
 
     ''' <summary>

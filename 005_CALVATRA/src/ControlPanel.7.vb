@@ -293,7 +293,7 @@ Partial Friend Class ControlPanel
 		
 		' The scratch folder sits under the application's startup folder. A failure to create it
 		' is only logged, and the later file copies then fail and are logged on their own.
-		mstrTmpDir27 = Application.StartupPath & "\\" & "tmp027" & "\\"
+		mstrTmpDir27 = System.Windows.Forms.Application.StartupPath & "\\" & "tmp027" & "\\"
 		
 		If System.IO.Directory.Exists(mstrTmpDir27) = False Then
 			Try
@@ -332,8 +332,8 @@ Partial Friend Class ControlPanel
 		Try
 			' Ensures the default "Reports" folder exists, because it is used as the save dialog's
 			' starting folder whenever the remembered folder is empty or missing.
-			If Directory.Exists(Application.StartupPath & "\Reports") = False Then
-				Directory.CreateDirectory(Application.StartupPath & "\Reports")
+			If Directory.Exists(System.Windows.Forms.Application.StartupPath & "\Reports") = False Then
+				Directory.CreateDirectory(System.Windows.Forms.Application.StartupPath & "\Reports")
 			End If
 		Catch ex As Exception
 			If Globals.LogErrors And Globals.LogExceptions Then Globals.LogExceptionToErrorLog(ex, Me, "CreateReport 2")
@@ -348,10 +348,10 @@ Partial Friend Class ControlPanel
             ' the two HTML formats lead to the HTML writer; every other format uses the text
             ' writer.
             Call Common.SetReportSettingsToReg(mReportSettings, ViewGeneratedReport)
-            If mReportSettings.ReportFormat = Report.ReportFormatEnum.RF_HTML_IMAGES Or mReportSettings.ReportFormat = Report.ReportFormatEnum.RF_HTML_IMAGES_NUMBERS Then
-                mReportSettings.FileType = Report.ReportFileEnum.RF_HTML
+            If mReportSettings.ReportFormat = Report.ReportFormatEnum.Graphic Or mReportSettings.ReportFormat = Report.ReportFormatEnum.Mixed Then
+                mReportSettings.FileType = Report.ReportFileEnum.Mht
             Else
-                mReportSettings.FileType = Report.ReportFileEnum.RF_TEXT
+                mReportSettings.FileType = Report.ReportFileEnum.Text
             End If
 		Else
 			If System.IO.Directory.Exists(mstrTmpDir27) Then
@@ -370,7 +370,7 @@ Partial Friend Class ControlPanel
         sSaveReport = New SaveFileDialog
 		' Only RF_TEXT_NUMBERS offers a .txt file. Every other format is saved as a single-file
 		' .mht web archive.
-		If mReportSettings.ReportFormat = Report.ReportFormatEnum.RF_TEXT_NUMBERS Then
+		If mReportSettings.ReportFormat = Report.ReportFormatEnum.Text Then
 			sSaveReport.Filter = "Text Files (*.txt)|*.txt"
             sSaveReport.FileName = "Report.txt"
 		Else
@@ -382,7 +382,7 @@ Partial Friend Class ControlPanel
 		If strFileNotesPath <> "" Then
 			Try
                 If Directory.Exists(strFileNotesPath) = False Then
-                    sSaveReport.InitialDirectory = Application.StartupPath & "\Reports"
+                    sSaveReport.InitialDirectory = System.Windows.Forms.Application.StartupPath & "\Reports"
                 Else
                     sSaveReport.InitialDirectory = strFileNotesPath
                 End If
@@ -390,7 +390,7 @@ Partial Friend Class ControlPanel
 				If Globals.LogErrors And Globals.LogExceptions Then Globals.LogExceptionToErrorLog(ex, Me, "CreateReport 4")
 			End Try
 		Else
-			sSaveReport.InitialDirectory = Application.StartupPath & "\Reports"
+			sSaveReport.InitialDirectory = System.Windows.Forms.Application.StartupPath & "\Reports"
 		End If
         If sSaveReport.ShowDialog = DialogResult.OK Then
             Dim reportfile As String
@@ -400,7 +400,7 @@ Partial Friend Class ControlPanel
             If Util.GetPathAndFileName(sSaveReport.FileName, reportdirectory, reportfile) = True Then
                 Common.SetReportPathSettingsToReg(reportdirectory)
             End If
-            If mReportSettings.FileType = Report.ReportFileEnum.RF_HTML Then
+            If mReportSettings.FileType = Report.ReportFileEnum.Mht Then
                 mReportHtml.SetReportFileName(sSaveReport.FileName)
             Else
                 mReportText.SetReportFileName(sSaveReport.FileName)
@@ -429,7 +429,7 @@ Partial Friend Class ControlPanel
 			If ViewGeneratedReport Then
                 Dim proc As Process
                 Dim FileName As String
-                If mReportSettings.FileType = Report.ReportFileEnum.RF_HTML Then
+                If mReportSettings.FileType = Report.ReportFileEnum.Mht Then
                     FileName = mReportHtml.GetReportFileName()
                 Else
                     FileName = mReportText.GetReportFileName()
@@ -450,7 +450,7 @@ Partial Friend Class ControlPanel
     ''' failure. The text path only builds the text file.
     ''' </summary>
     Private Function BuildReportFile(ByVal HeaderInfo As Report.strcHeaderInfo) As Boolean
-        If mReportSettings.FileType = Report.ReportFileEnum.RF_HTML Then
+        If mReportSettings.FileType = Report.ReportFileEnum.Mht Then
             If ReportBuildHtmlFile(HeaderInfo) = False Then
                 Return False
             End If
@@ -540,10 +540,10 @@ Partial Friend Class ControlPanel
 			Try
 				ControlObject = mSControlObject.GetByIndex(nIndexControlD)
 				ControlD = CType(ControlObject, Display)
-				' With RT_IMAGE every display of a known type is listed. Otherwise a display is
+				' With a Full report every display of a known type is listed. Otherwise a display is
 				' listed only if ReportGetInfoText returns True for the current settings. Displays
 				' of other types are never reported.
-				If mReportSettings.ReportType = Report.ReportTypeEnum.RT_IMAGE Then
+				If mReportSettings.ReportType = Report.ReportTypeEnum.Full Then
 					If TypeOf ControlD Is TwoDPicture Then
 						' SortedList.Add throws on a duplicate key. If two 2D displays are both
 						' captioned "Image 1", the second Add throws, the general Catch logs it
@@ -654,7 +654,7 @@ Partial Friend Class ControlPanel
 		
         ' Text sections are written only for RF_HTML_IMAGES_NUMBERS. 3D displays and line profiles
         ' have graphic sections but no text section.
-        If (mReportSettings.ReportFormat = Report.ReportFormatEnum.RF_HTML_IMAGES_NUMBERS) Then
+        If (mReportSettings.ReportFormat = Report.ReportFormatEnum.Mixed) Then
 			If Not ReportBuildSectionTextPart("2D Displays", scTwoDClass) Then
 				Return False
 			End If

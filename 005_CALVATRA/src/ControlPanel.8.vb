@@ -49,7 +49,7 @@ Partial Class ControlPanel
         ''' size boxes 4.0 and 3.0 give a 4 by 3 rectangle centered at (1, 2). The edge setters and
         ''' the report call this with Nothing as the frame.
         ''' </summary>
-        Friend Function GetAperture(ByVal frame As Video.VideoFrame) As Aperture.a
+        Friend Function GetAperture(ByVal frame As Video.VideoFrame) As Aperture.ApertureBase
             Dim aperture_ As New Aperture.RectangleAperture(frame)
             If mcp.ROIEnableCheckBox.Checked Then
                 aperture_.Center = New Aperture.DPoint( _
@@ -92,7 +92,7 @@ Partial Class ControlPanel
         ''' </summary>
         Friend WriteOnly Property Left() As Double
             Set(ByVal Value As Double)
-                Dim aperture_ As Aperture.a = GetAperture(Nothing)
+                Dim aperture_ As Aperture.ApertureBase = GetAperture(Nothing)
                 aperture_.Anchor = AnchorType.TopLeft
                 aperture_.Width = aperture_.Left - Value + aperture_.Width
                 aperture_.Left = Value
@@ -118,7 +118,7 @@ Partial Class ControlPanel
         ''' </summary>
         Friend WriteOnly Property Right() As Double
             Set(ByVal Value As Double)
-                Dim aperture_ As Aperture.a = GetAperture(Nothing)
+                Dim aperture_ As Aperture.ApertureBase = GetAperture(Nothing)
                 aperture_.Anchor = AnchorType.TopLeft
                 aperture_.Width = Value - aperture_.Left
                 If Not mcp.ROICenterXDoubleTextBox.Value = aperture_.Center.X Then
@@ -140,7 +140,7 @@ Partial Class ControlPanel
         ''' </summary>
         Friend WriteOnly Property Top() As Double
             Set(ByVal Value As Double)
-                Dim aperture_ As Aperture.a = GetAperture(Nothing)
+                Dim aperture_ As Aperture.ApertureBase = GetAperture(Nothing)
                 aperture_.Anchor = AnchorType.TopLeft
                 aperture_.Height = Value - aperture_.Top + aperture_.Height
                 aperture_.Top = Value
@@ -213,7 +213,7 @@ Partial Class ControlPanel
                 Dim disp As Display = CType(SortedListObject, Display)
                 ' A performance report lists every display of a known kind. Displays of any other
                 ' type are skipped silently.
-                If mReportSettings.ReportType = Report.ReportTypeEnum.Performance Then
+                If mReportSettings.ReportType = Report.ReportTypeEnum.Full Then
                     If TypeOf disp Is TwoDPicture Then
                         DisplaySortedList.Add(disp.Text, i)
                     ElseIf TypeOf disp Is CWAX3DGraph Then
@@ -307,7 +307,7 @@ Partial Class ControlPanel
     ''' </summary>
     Private Function ReportBuildSectionGraphicPart(ByVal strSection As String, ByVal DisplayList As SortedList) As Boolean
         If DisplayList.Count > 0 Then
-            If mReportSettings.FileType = Report.ReportFileEnum.HTML Then
+            If mReportSettings.FileType = Report.ReportFileEnum.Mht Then
                 If mReportHtml.AddSection(strSection) = 0 Then Return False
             Else
                 If mReportText.AddSection(strSection) = 0 Then Return False
@@ -364,7 +364,7 @@ Partial Class ControlPanel
         Next i
 
         If DisplaySortedList.Count > 0 Then
-            If mReportSettings.FileType = Report.ReportFileEnum.HTML Then
+            If mReportSettings.FileType = Report.ReportFileEnum.Mht Then
                 If mReportHtml.AddSection(strSection) = 0 Then Return False
             Else
                 If mReportText.AddSection(strSection) = 0 Then Return False
@@ -445,7 +445,7 @@ Partial Class ControlPanel
                 Dim disp As Display = CType(SortedListObject, Display)
                 If disp.ReportGetInfoText(mReportSettings, oInfoText) Then
                     'The object has info to report
-                    If mReportSettings.FileType = Report.ReportFileEnum.HTML Then
+                    If mReportSettings.FileType = Report.ReportFileEnum.Mht Then
                         mReportHtml.AddName(oInfoText.strTitle)
                     Else
                         mReportText.AddName(oInfoText.strTitle)
@@ -460,7 +460,7 @@ Partial Class ControlPanel
                             strLine = arrayTextLines(nLine)
                             strLine = strLine.Trim
                             If strLine <> "" Then
-                                If mReportSettings.FileType = Report.ReportFileEnum.HTML Then
+                                If mReportSettings.FileType = Report.ReportFileEnum.Mht Then
                                     mReportHtml.AddFormatedTextLine(arrayTextLines(nLine))
                                 Else
                                     mReportText.AddTextLine(arrayTextLines(nLine))
@@ -468,8 +468,8 @@ Partial Class ControlPanel
                             End If
                         Next
                     ElseIf oInfoText.bWriteNoinfo Then
-                        If mReportSettings.ReportType = Report.ReportTypeEnum.Performance Then
-                            If mReportSettings.FileType = Report.ReportFileEnum.HTML Then
+                        If mReportSettings.ReportType = Report.ReportTypeEnum.Full Then
+                            If mReportSettings.FileType = Report.ReportFileEnum.Mht Then
                                 mReportHtml.AddTextLine("No readouts displayed")
                             Else
                                 mReportText.AddTextLine("No readouts displayed")
@@ -478,7 +478,7 @@ Partial Class ControlPanel
                     End If
                     ' Each display is followed by one blank line in HTML and two in text, and the
                     ' whole part ends with two more in either format.
-                    If mReportSettings.FileType = Report.ReportFileEnum.HTML Then
+                    If mReportSettings.FileType = Report.ReportFileEnum.Mht Then
                         mReportHtml.AddBlankLines(1)
                     Else
                         mReportText.AddBlankLines(2)
@@ -499,7 +499,7 @@ Partial Class ControlPanel
                 Return False
             End Try
         Next i
-        If mReportSettings.FileType = Report.ReportFileEnum.HTML Then
+        If mReportSettings.FileType = Report.ReportFileEnum.Mht Then
             mReportHtml.AddBlankLines(2)
         Else
             mReportText.AddBlankLines(2)
@@ -561,7 +561,7 @@ Partial Class ControlPanel
         Dim Space As String = "&nbsp;&nbsp;"
         Dim nMaxLength As Integer = 24
         Dim LineSeparator As Char = ControlChars.Cr
-        Dim aperture_ As Aperture.a = RegionOfInterest.GetAperture(Nothing)
+        Dim aperture_ As Aperture.ApertureBase = RegionOfInterest.GetAperture(Nothing)
         Dim left As Double = aperture_.Left
         Dim right As Double = aperture_.Left + aperture_.Width
         Dim top As Double = aperture_.Top
@@ -644,23 +644,23 @@ Partial Class ControlPanel
     Protected Sub ReportFillHeaderInfo(ByRef HeaderInfo As Report.strcHeaderInfo, _
         ByVal ReportSettings As Report.strcReportSettings)
 
-        If mVideoSource.Model = Global.CameraModel.MacBC101 Then
+        If mVideoSource.Model = Global.CameraModel.BC101 Then
             HeaderInfo.strCameraType = "BC101"
-        ElseIf mVideoSource.Model = Global.CameraModel.MacBC102 Then
+        ElseIf mVideoSource.Model = Global.CameraModel.BC102 Then
             HeaderInfo.strCameraType = "BC102"
-        ElseIf mVideoSource.Model = Global.CameraModel.MacBC103 Then
+        ElseIf mVideoSource.Model = Global.CameraModel.BC103 Then
             HeaderInfo.strCameraType = "BC103"
-        ElseIf mVideoSource.Model = Global.CameraModel.MacBC201 Then
+        ElseIf mVideoSource.Model = Global.CameraModel.BC201 Then
             HeaderInfo.strCameraType = "BC201"
-        ElseIf mVideoSource.Model = Global.CameraModel.BeamStarUSB Then
+        ElseIf mVideoSource.Model = Global.CameraModel.SP503U Then
             HeaderInfo.strCameraType = "SP503U"
-        ElseIf mVideoSource.Model = Global.CameraModel.BeamStar620 Then
+        ElseIf mVideoSource.Model = Global.CameraModel.SP620U Then
             HeaderInfo.strCameraType = "SP620U"
         End If
 
-        If ReportSettings.ReportType = Report.ReportTypeEnum.Performance Then
+        If ReportSettings.ReportType = Report.ReportTypeEnum.Full Then
             HeaderInfo.strTitle = "Performance Report"
-        ElseIf ReportSettings.ReportType = Report.ReportTypeEnum.Fail Then
+        ElseIf ReportSettings.ReportType = Report.ReportTypeEnum.Pass_Fail Then
             HeaderInfo.strTitle = "Pass/Fail Report"
         End If
 

@@ -17,7 +17,7 @@ Partial Class ControlPanel
             Set(ByVal Value As Double)
                 ' Anchoring the region at its top-left before resizing makes the top edge the
                 ' fixed reference for the new height.
-                Dim roi As Aperture.a = GetAperture(Nothing)
+                Dim roi As Aperture.ApertureBase = GetAperture(Nothing)
                 roi.Anchor = Aperture.AnchorType.TopLeft
 
                 ' Height is the top minus the new bottom, so the top lies above the bottom in

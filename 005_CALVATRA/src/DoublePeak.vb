@@ -147,7 +147,7 @@ Friend Class DoublePeak
     ''' window.
     ''' </summary>
     Friend Overrides Sub Update(ByVal frame As CALVATRA.Video.VideoFrame)
-        Dim CurrentBeams(1) As Aperture.ApertureType
+        Dim CurrentBeams(1) As Aperture.ApertureBase
 
         MyBase.Update(frame)
 
@@ -181,7 +181,7 @@ Friend Class DoublePeak
         Update2D(frame, CurrentBeams(I), CurrentBeams((1 - I)))
     End Sub
 
-    Private Sub Update2D(ByVal frame As CALVATRA.Video.VideoFrame, ByVal region1 As Aperture.ApertureType, ByVal region2 As Aperture.ApertureType)
+    Private Sub Update2D(ByVal frame As CALVATRA.Video.VideoFrame, ByVal region1 As Aperture.ApertureBase, ByVal region2 As Aperture.ApertureBase)
 
         Try
 
@@ -223,17 +223,17 @@ Friend Class DoublePeak
     ''' region is centred on the centroid, not the peak. The maximum of 1000.0 gives a 1.0 by 1.0
     ''' window.
     ''' </summary>
-    Private Function FindPeak(ByVal windowsize As Double, ByVal region As Aperture.ApertureType) As Aperture.ApertureType
-        Dim x As Double = region.GetPeakLocation(Aperture.X_Axis)
-        Dim y As Double = region.GetPeakLocation(Aperture.Y_Axis)
+    Private Function FindPeak(ByVal windowsize As Double, ByVal region As Aperture.ApertureBase) As Aperture.ApertureBase
+        Dim x As Double = region.GetPeakLocation(Axis.X)
+        Dim y As Double = region.GetPeakLocation(Axis.Y)
         Dim peak As Aperture.DPoint = New DPoint(x, y)
         region.Center = peak
 
         region.Height = windowsize / 1000.0
         region.Width = windowsize / 1000.0
 
-        Dim x1 As Double = region.GetCentroidLocation(Aperture.X_Axis, 0.007)
-        Dim y1 As Double = region.GetCentroidLocation(Aperture.Y_Axis, 0.007)
+        Dim x1 As Double = region.GetCentroidLocation(Axis.X, 0.007)
+        Dim y1 As Double = region.GetCentroidLocation(Axis.Y, 0.007)
         Dim centroid As Aperture.DPoint = New DPoint(x1, y1)
         region.Center = centroid
 
@@ -245,11 +245,11 @@ Friend Class DoublePeak
     ''' of, above, below and right of the first window. FindPeak then runs in the band with the
     ''' highest peak power density. Y grows upward here, so a window's bottom edge is Top - Height.
     ''' </summary>
-    Private Function FindNextPeak(ByVal windowsize As Double, ByVal frame As CALVATRA.Video.VideoFrame, ByVal interior As Aperture.ApertureType) As Aperture.ApertureType
+    Private Function FindNextPeak(ByVal windowsize As Double, ByVal frame As CALVATRA.Video.VideoFrame, ByVal interior As Aperture.ApertureBase) As Aperture.ApertureBase
         Dim ipeak As Integer = 0
         Dim maxpower As Double = 0.0
         Dim tmp As Double
-        Dim regions(3) As Aperture.ApertureType
+        Dim regions(3) As Aperture.ApertureBase
         For i As Integer = 0 To 3
             regions(i) = mSupervisor.RegionOfInterest.GetAperture(frame)
             regions(i).Anchor = AnchorType.TopLeft
@@ -283,7 +283,7 @@ Friend Class DoublePeak
     ''' centroid marker and border and Beam 2 the peak marker and border, both placed at FindPeak's
     ''' centroid-centred windows.
     ''' </summary>
-    Private Sub SetMarkersPosition(ByVal region1 As Aperture.ApertureType, ByVal region2 As Aperture.ApertureType)
+    Private Sub SetMarkersPosition(ByVal region1 As Aperture.ApertureBase, ByVal region2 As Aperture.ApertureBase)
         ' calculation centroid marker
         Dim x As Double = region1.Center.X
         Dim x1 As Double

@@ -9,6 +9,33 @@ Imports CALVATRA.Report
 Partial Friend Class FileControlPanel
 
     ''' <summary>
+    ''' Opens a raw video written by FileSaveVideo. Form1 has already checked the three header lines
+    ''' and set OORFileVerNum, which the restoring constructor of the source reads; the serialized
+    ''' source starts at byte 1024. The binder restores the recording camera's class as VideoFile,
+    ''' so no camera driver is needed. The display-update thread is started here, as a camera
+    ''' panel's Startup does, so frames selected or played back reach the displays.
+    ''' </summary>
+    Friend Sub New(ByVal str As IO.Stream, ByVal name As String)
+        Me.New()
+        NewInitialization()
+        str.Position = 1024
+        Dim bf As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+        bf.Binder = New VideoDeserializationBinder
+        mVideoSource = CType(bf.Deserialize(str), Video.VideoSource)
+        Me.Text &= " File " & name
+
+        mContinueThread = True
+        mStart = New Threading.ThreadStart(AddressOf Cycle)
+        mThread = New Threading.Thread(mStart)
+        mThread.Name = "calvatraDisplayUpdate"
+        mThread.IsBackground = True
+        mThread.Priority = Threading.ThreadPriority.BelowNormal
+        If LogErrors And LogThreadInfo Then LogEventToErrorLog("Next line starts thread ""calvatraDisplayUpdate""", Me, "FileControlPanel")
+        mThread.Start()
+        If LogErrors And LogThreadInfo Then LogEventToErrorLog("Previous line started thread ""calvatraDisplayUpdate""", Me, "FileControlPanel")
+    End Sub
+
+    ''' <summary>
     ''' The getter reports the button's real state, but the setter ignores every value, so nothing
     ''' that sets this property can enable the start button on this panel.
     ''' </summary>
@@ -196,7 +223,7 @@ Partial Friend Class FileControlPanel
         TDPic.Left = InitPos.TwoDisplay.Left
         TDPic.ShowDefaultCursors = True
 
-        If gl_bMasterControl And (gl_MasterAlignment = AxisAligned.MajorMinorAxis) Then
+        If gl_bMasterControl And (gl_MasterAlignment = AxisAligned.MajorMinor) Then
             TDPic.MajorMinor = True
         End If
 
@@ -210,7 +237,7 @@ Partial Friend Class FileControlPanel
         CWAXGraph1.Height = InitPos.Profile1.Height
         CWAXGraph1.ProfileType = CWAX2DGraph.ProfileTypes.Line
         CWAXGraph1.AxisX = True
-        If gl_bMasterControl And (gl_MasterAlignment = AxisAligned.MajorMinorAxis) Then
+        If gl_bMasterControl And (gl_MasterAlignment = AxisAligned.MajorMinor) Then
             CWAXGraph1.AxisMajor = True
         End If
 
@@ -222,7 +249,7 @@ Partial Friend Class FileControlPanel
         CWAXGraph2.ProfileType = CWAX2DGraph.ProfileTypes.Line
         CWAXGraph2.AxisX = False
         CWAXGraph2.AxisY = True
-        If gl_bMasterControl And (gl_MasterAlignment = AxisAligned.MajorMinorAxis) Then
+        If gl_bMasterControl And (gl_MasterAlignment = AxisAligned.MajorMinor) Then
             CWAXGraph2.AxisMinor = True
         End If
 
@@ -261,7 +288,7 @@ Partial Friend Class FileControlPanel
 
         ApplyMasterSettingsToAllDisplays(True)
 
-        If gl_bMasterControl And (gl_MasterAlignment = AxisAligned.XYAxis) Then
+        If gl_bMasterControl And (gl_MasterAlignment = AxisAligned.DefaultXY) Then
             ' A separate optical scaling factor per axis is offered only under master control with
             ' X/Y alignment; every other case disables it.
             EnableDisableDistinctOpticalScalingFactor(True)
@@ -642,7 +669,7 @@ Partial Friend Class FileControlPanel
         ' Because there is so much text to add, we will use a two column
         '  table to line the text up nicely!
         ' Styles are not supported for the table we have no FontToUse!
-        If mReportSettings.ReportFormat = ReportFormatEnum.OutputToTextFile Then
+        If mReportSettings.ReportFormat = ReportFormatEnum.Text Then
             ' Each label is passed to Util.CompleteWithBlank with ColWidth 21, so the values start
             ' in the same text column.
             ReportToStart = Util.CompleteWithBlank("Video Format:", ColWidth, True)

@@ -88,7 +88,7 @@ Friend Class Form1
         ' The constructor runs here, before the message loop starts, so everything in
         ' NewInitialization happens before the window is shown; Startup runs later from
         ' Form1_Paint.
-        Application.Run(New Form1)
+        System.Windows.Forms.Application.Run(New Form1)
     End Sub
 
     ''' <summary>
@@ -138,9 +138,9 @@ Friend Class Form1
         MainWindow = Me
 
         'Allow paths to be overridden via registry
-        LogPath = Application.StartupPath & "\Logs"
+        LogPath = System.Windows.Forms.Application.StartupPath & "\Logs"
         ' InitPath is the default folder for the settings files used by the load and save dialogs.
-        InitPath = Application.StartupPath & "\Init"
+        InitPath = System.Windows.Forms.Application.StartupPath & "\Init"
 
         ' StartErrorLogging uses LogPath at once, before GetApplicationDataFromReg runs below, so
         ' this run's log is written under the default folder; any registry value replaces the
@@ -1451,7 +1451,7 @@ Friend Class Form1
         If IsNothing(mOpenDemoDialog) Then
             mOpenDemoDialog = New OpenFileDialog
         End If
-        mOpenDemoDialog.InitialDirectory = Application.StartupPath & "\Samples"
+        mOpenDemoDialog.InitialDirectory = System.Windows.Forms.Application.StartupPath & "\Samples"
         mOpenDemoDialog.Filter = "BeamStar Raw Video (*.oor)|*.oor|All files (*.*)|*.*"
         mOpenDemoDialog.FilterIndex = 1
         If mOpenDemoDialog.ShowDialog = DialogResult.OK Then
@@ -1781,7 +1781,7 @@ Friend Class Form1
         Else
             ' An instance is already running
             MessageBox.Show(Me, "BeamStar Application is already running!!", "BeamStar", MessageBoxButtons.OK, MessageBoxIcon.Information)
-            Application.Exit()
+            System.Windows.Forms.Application.Exit()
         End If
     End Sub
 
@@ -1950,15 +1950,15 @@ Friend Class Form1
             ' other gl_MasterAlignment value falls off the end and the getter returns the enum's
             ' zero value.
             If gl_bMasterControl = True Then
-                If gl_MasterAlignment = AxisAligned.kAlignedXRelativeCamera Then
+                If gl_MasterAlignment = AxisAligned.MajorMinor Then
                     Return AlignmentType.BeamAxis
-                ElseIf gl_MasterAlignment = AxisAligned.kAlignedXLocalGlobalCamera Then
+                ElseIf gl_MasterAlignment = AxisAligned.DefaultXY Then
                     Return AlignmentType.DefaultXY
                 End If
             Else
-                If gl_MasterAlignment = AxisAligned.kAlignedXRelativeCamera Then
+                If gl_MasterAlignment = AxisAligned.MajorMinor Then
                     Return AlignmentType.LocalBeamAxis
-                ElseIf gl_MasterAlignment = AxisAligned.kAlignedXLocalGlobalCamera Then
+                ElseIf gl_MasterAlignment = AxisAligned.DefaultXY Then
                     Return AlignmentType.LocalXY
                 End If
             End If
@@ -1970,16 +1970,16 @@ Friend Class Form1
             If MasterAlignment <> Value Then
                 ' Only the first = assigns; the rest compare, so master control is True for
                 ' BeamAxis or DefaultXY. Example: LocalXY sets it False, the branch below sets
-                ' kAlignedXLocalGlobalCamera, and the getter then returns LocalXY.
+                ' AxisAligned.DefaultXY, and the getter then returns LocalXY.
                 gl_bMasterControl = Value = AlignmentType.BeamAxis Or Value = AlignmentType.DefaultXY
 
                 ' 082205: Feature 381: The scheme to incorporate feature 381 handles only two cases (beam axis
                 ' and XY alignment) merged with a third independent tagging variable (master or local control).
                 If Value = AlignmentType.BeamAxis Or Value = AlignmentType.LocalBeamAxis Then
-                    gl_MasterAlignment = AxisAligned.kAlignedXRelativeCamera
+                    gl_MasterAlignment = AxisAligned.MajorMinor
                 End If
                 If Value = AlignmentType.DefaultXY Or Value = AlignmentType.LocalXY Then
-                    gl_MasterAlignment = AxisAligned.kAlignedXLocalGlobalCamera
+                    gl_MasterAlignment = AxisAligned.DefaultXY
                 End If
 
                 ' Fast reset of All control panels to Master Alignment

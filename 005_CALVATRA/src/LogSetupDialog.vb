@@ -76,7 +76,7 @@ Public Class LogSetupDialog
             LogFileDialog = New SaveFileDialog
             ' The save dialog starts in the Logs folder beside the executable, with the pending
             ' path preset as its file name.
-            LogFileDialog.InitialDirectory = Application.StartupPath & "\Logs"
+            LogFileDialog.InitialDirectory = System.Windows.Forms.Application.StartupPath & "\Logs"
             ' FilterIndex 1 selects the first filter pair of the string set through StrFilter.
             LogFileDialog.Filter = mStrFilter
             LogFileDialog.FilterIndex = 1

@@ -208,7 +208,7 @@ Friend Class MSquare
         ' Matching the instructions box to the form color makes the borderless box read as part of
         ' the form.
         InstructionsRichTextBox.BackColor = Me.BackColor
-        strHelpPath = Application.StartupPath & "\Help\"
+        strHelpPath = System.Windows.Forms.Application.StartupPath & "\Help\"
         ' Loads the setup instructions for the Stopped stage, which also sets mHelpTopic before
         ' any help link can be clicked.
         Call UpdateInstructions(mMeasurementStage)
@@ -313,7 +313,7 @@ Friend Class MSquare
 
         ' The region of interest is resolved on every frame, before the mutex check, so the base
         ' update and the aperture lookup always run.
-        Dim roi As Aperture.a = mSupervisor.RegionOfInterest.GetAperture(frame)
+        Dim roi As Aperture.ApertureBase = mSupervisor.RegionOfInterest.GetAperture(frame)
 
         Dim bCloseMutexLocked As Boolean
         ' A timeout of 0 tries the mutex without blocking. If Closing already holds it, this frame
@@ -330,12 +330,12 @@ Friend Class MSquare
         End If
     End Sub
 
-    Private Sub GetCurrentMeasurement(ByVal region As Aperture.a)
+    Private Sub GetCurrentMeasurement(ByVal region As Aperture.ApertureBase)
         Dim dWidthX As Double
         Dim dWidthY As Double
         ' Under master control with the true straight-edge alignment the width comes from
         ' GetBeamWidth; in every other case it comes from the four-sigma width.
-        If gl_bMasterControl And gl_MasterAlignment = AxisAligned.enumTrueStraightEdge Then
+        If gl_bMasterControl And gl_MasterAlignment = AxisAligned.MajorMinor Then
             dWidthX = region.GetBeamWidth(Axis.x, 0.007)
             dWidthY = region.GetBeamWidth(Axis.y, 0.007)
         Else
@@ -376,7 +376,7 @@ Friend Class MSquare
         RayleighXLabel.Text = ""
         RayleighYLabel.Text = ""
 
-        If gl_MasterAlignment = AxisAligned.enumTrueStraightEdge Then
+        If gl_MasterAlignment = AxisAligned.MajorMinor Then
             AngleofRotationXLabel.Visible = True
             AngleofRotationLabel.Visible = True
             AngleofRotationXLabel.Text = ""
@@ -400,7 +400,7 @@ Friend Class MSquare
             M2YLabel.Text = mM2Data.M2(Axis.y).ToString("f4")
             RayleighXLabel.Text = GetFormattedResult(mM2Data.RayleighRange(Axis.x))
             RayleighYLabel.Text = GetFormattedResult(mM2Data.RayleighRange(Axis.y))
-            If gl_MasterAlignment = AxisAligned.enumTrueStraightEdge Then
+            If gl_MasterAlignment = AxisAligned.MajorMinor Then
                 AngleofRotationXLabel.Visible = True
                 AngleofRotationLabel.Visible = True
                 AngleofRotationXLabel.Text = mAzimuthAngle
@@ -1222,15 +1222,15 @@ Friend Class MSquare
     End Sub
 
     Private Sub TheoryLinkLabel_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles TheoryLinkLabel.LinkClicked
-        System.Windows.Forms.Help.ShowHelp(Me, Application.StartupPath & "\Help\M2Theory.chm")
+        System.Windows.Forms.Help.ShowHelp(Me, System.Windows.Forms.Application.StartupPath & "\Help\M2Theory.chm")
 
     End Sub
 
     Private Sub GlossaryLinkLabel_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles GlossaryLinkLabel.LinkClicked
-        System.Windows.Forms.Help.ShowHelp(Me, Application.StartupPath & "\Help\M2Definitions.chm")
+        System.Windows.Forms.Help.ShowHelp(Me, System.Windows.Forms.Application.StartupPath & "\Help\M2Definitions.chm")
     End Sub
     Private Sub CurrentMeasHelpButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CurrentMeasHelpButton.Click
-        System.Windows.Forms.Help.ShowHelp(Me, Application.StartupPath & "\Help\M2CurrentMeas.chm")
+        System.Windows.Forms.Help.ShowHelp(Me, System.Windows.Forms.Application.StartupPath & "\Help\M2CurrentMeas.chm")
     End Sub
 
     ''' <summary>
@@ -1586,9 +1586,9 @@ Friend Class MSquare
         matrix(3, 2) = WaistLocationYLabel.Text
 
 
-        ' For comma CSV reports the M² row name is written as the HTML entity text instead of the
+        ' For HTML (Mht) reports the M² row name is written as the HTML entity text instead of the
         ' label's superscript character.
-        If ReportSettings.FileType = Report.ReportFileEnum.csvComma Then
+        If ReportSettings.FileType = Report.ReportFileEnum.Mht Then
             matrix(4, 0) = "M&sup2"
         Else
             matrix(4, 0) = M2Label.Text

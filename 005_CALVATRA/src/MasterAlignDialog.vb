@@ -18,7 +18,7 @@ Public Class MasterAlignDialog
 
     Private Sub NewInitialization()
         Me.AxisAlignmentCheckBox.Checked = gl_bMasterControl
-        Me.BeamAxisRadioButton.Checked = (gl_MasterAlignment = AxisAligned.BeamAxis)
+        Me.BeamAxisRadioButton.Checked = (gl_MasterAlignment = AxisAligned.MajorMinor)
         ' If gl_MasterAlignment matches neither value, both radio buttons start unchecked.
         Me.DefaultXYRadioButton.Checked = (gl_MasterAlignment = AxisAligned.DefaultXY)
     End Sub

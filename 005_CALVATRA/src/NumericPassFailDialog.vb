@@ -62,9 +62,9 @@ Public Class NumericPassFailDialog
             CBRotation.Checked = .mNumericPFData.bRotationActive
             MinRotation.Text = .mNumericPFData.dMinRotation
             MaxRotation.Text = .mNumericPFData.dMaxRotation
-            ' Only the OptiSpherical alignment allows an azimuth check. In that mode the
+            ' Only the MajorMinor alignment allows an azimuth check. In that mode the
             ' beam-width groups are relabelled Major and Minor instead of X and Y.
-            If .mNumericPFData.Aligned = AxisAligned.OptiSpherical Then
+            If .mNumericPFData.Aligned = AxisAligned.MajorMinor Then
                 GPBeamWidthX.Text = "Major"
                 GPBeamWidthY.Text = "Minor"
                 MinRotation.Enabled = CBRotation.Checked
@@ -341,8 +341,8 @@ Public Class NumericPassFailDialog
     End Sub
 
     ''' <summary>
-    ''' Only ever raised by user clicks when the alignment is OptiSpherical, because the checkbox is
-    ''' disabled otherwise. A change made during OnLoad is overridden in the non-OptiSpherical
+    ''' Only ever raised by user clicks when the alignment is MajorMinor, because the checkbox is
+    ''' disabled otherwise. A change made during OnLoad is overridden in the non-MajorMinor
     ''' branch.
     ''' </summary>
     Private Sub CBRotation_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CBRotation.CheckedChanged

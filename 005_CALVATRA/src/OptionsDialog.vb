@@ -60,7 +60,7 @@ Public Class OptionsDialog
         Me.StartupCheckBox.Checked = gl_bStartUpWithLast
 
         Me.AxisAlignmentCheckBox.Checked = gl_bMasterControl
-        Me.BeamAxisRadioButton.Checked = gl_MasterAlignment = Global.AxisAligned.BeamAxis
+        Me.BeamAxisRadioButton.Checked = gl_MasterAlignment = Global.AxisAligned.MajorMinor
         Me.DefaultXYRadioButton.Checked = gl_MasterAlignment = Global.AxisAligned.DefaultXY
 
         ' Every preference other than KeepPresentShutter selects Set Shutter, so one of the two

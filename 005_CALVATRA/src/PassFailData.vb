@@ -13,7 +13,7 @@ Module PassFailData
         ''' <summary>
         ''' Starts as XY, alongside the checks that have separate X and Y bounds.
         ''' </summary>
-        Public Aligned As AxisAligned = AxisAligned.XY
+        Public Aligned As AxisAligned = AxisAligned.DefaultXY
         Public bEnabled As Boolean = False
         Public bTotalPowerActive As Boolean = False
         Public bPeakPowerDensityActive As Boolean = False

@@ -65,7 +65,7 @@ Partial Friend Class ProfileGraphTabPage
 
     Private Sub HelpLinkLabel_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles HelpLinkLabel.LinkClicked
         ' The help file is looked up in a Help folder beside the executable.
-        System.Windows.Forms.Help.ShowHelp(Me, Application.StartupPath & "\Help\ProfileMouse.chm")
+        System.Windows.Forms.Help.ShowHelp(Me, System.Windows.Forms.Application.StartupPath & "\Help\ProfileMouse.chm")
     End Sub
 
 End Class

@@ -33,18 +33,18 @@ Public Class ReportDialog
         End Get
         Set(ByVal Value As Report.strcReportSettings)
             mReportSettings = Value
-            ' Any report type other than eFull selects Pass/Fail, so an unrecognised value is
+            ' Any report type other than Full selects Pass/Fail, so an unrecognised value is
             ' shown as Pass/Fail.
-            If mReportSettings.ReportType = Report.ReportTypeEnum.eFull Then
+            If mReportSettings.ReportType = Report.ReportTypeEnum.Full Then
                 FullRadioButton.Checked = True
             Else
                 PassFailRadioButton.Checked = True
             End If
             ' Any format other than text or graphic falls through to Mixed, matching the fallback
             ' in the OK handler.
-            If mReportSettings.ReportFormat = Report.ReportFormatEnum.eText Then
+            If mReportSettings.ReportFormat = Report.ReportFormatEnum.Text Then
                 TextOnlyRadioButton.Checked = True
-            ElseIf mReportSettings.ReportFormat = Report.ReportFormatEnum.eGraphic Then
+            ElseIf mReportSettings.ReportFormat = Report.ReportFormatEnum.Graphic Then
                 GraphicOnlyRadioButton.Checked = True
             Else
                 MixedRadioButton.Checked = True
@@ -94,19 +94,19 @@ Public Class ReportDialog
         mstrNotes = NotesTextBox.Text
 
         If FullRadioButton.Checked = True Then
-            mReportSettings.ReportType = Report.ReportTypeEnum.eFull
+            mReportSettings.ReportType = Report.ReportTypeEnum.Full
         Else
-            mReportSettings.ReportType = Report.ReportTypeEnum.ePassFail
+            mReportSettings.ReportType = Report.ReportTypeEnum.Pass_Fail
         End If
 
         ' The order matches the setter, so settings that are loaded and then confirmed unchanged
         ' come back with the same format.
         If TextOnlyRadioButton.Checked = True Then
-            mReportSettings.ReportFormat = Report.ReportFormatEnum.eText
+            mReportSettings.ReportFormat = Report.ReportFormatEnum.Text
         ElseIf GraphicOnlyRadioButton.Checked = True Then
-            mReportSettings.ReportFormat = Report.ReportFormatEnum.eGraphic
+            mReportSettings.ReportFormat = Report.ReportFormatEnum.Graphic
         Else
-            mReportSettings.ReportFormat = Report.ReportFormatEnum.eMixed
+            mReportSettings.ReportFormat = Report.ReportFormatEnum.Mixed
         End If
 
         If InclCameraSettingsCheckBox.Checked = True Then

@@ -39,7 +39,7 @@ Partial Friend Class ResultsTable
         ' This runs outside any Try and whether or not the key was found, so the menu is always
         ' brought in line with mAxisAligned, and an exception here ends the whole method. Only the
         ' Default member selects DefaultXYMenuItem; every other member selects BeamAxisMenuItem.
-        If mAxisAligned = AxisAligned.Default Then
+        If mAxisAligned = AxisAligned.DefaultXY Then
             ' PerformClick raises the item's Click event, so whatever the handlers do for a user's
             ' menu choice also happens while loading.
             mPp.DefaultXYMenuItem.PerformClick()

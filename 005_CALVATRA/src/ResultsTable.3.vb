@@ -141,7 +141,7 @@ Partial Friend Class ResultsTable
                         Dim AxisStr1 As String = "X"
                         Dim AxisStr2 As String = "Y"
 
-                        If mAxisAligned = AxisAligned.Elliptical Then
+                        If mAxisAligned = AxisAligned.MajorMinor Then
                             AxisStr1 = "Major"
                             AxisStr2 = "Minor"
                         End If
@@ -151,12 +151,12 @@ Partial Friend Class ResultsTable
                         '  ii)  elliptical and Major is checked     (no distinction X and Major)
                         '  iii) anything else (bShowAxis1 = False)  (distinction Y and Minor)
                         ' thus the or function is the conjunction of two and terms
-                        Dim bShowAxis1 As Boolean = (mAxisAligned = AxisAligned.Elliptical And mPp.EllipseMajorCheckBox.Checked) Or (mAxisAligned = AxisAligned.NotElliptical And mPp.XCheckBox.Checked)
+                        Dim bShowAxis1 As Boolean = (mAxisAligned = AxisAligned.MajorMinor And mPp.EllipseMajorCheckBox.Checked) Or (mAxisAligned = AxisAligned.DefaultXY And mPp.XCheckBox.Checked)
                         ' there are 2 possible states for logical variable bShowAxis2:
                         '  i)   not elliptical, but Y is checked    (no distinction Y and Minor)
                         '  ii)  elliptical and Minor is checked     (no distinction Y and Minor)
                         ' thus the or function is the conjunction of two and terms
-                        Dim bShowAxis2 As Boolean = (mAxisAligned = AxisAligned.Elliptical And mPp.EllipseMinorCheckBox.Checked) Or (mAxisAligned = AxisAligned.NotElliptical And mPp.YCheckBox.Checked)
+                        Dim bShowAxis2 As Boolean = (mAxisAligned = AxisAligned.MajorMinor And mPp.EllipseMinorCheckBox.Checked) Or (mAxisAligned = AxisAligned.DefaultXY And mPp.YCheckBox.Checked)
 
                         ' The separator must be taken from the culture before any header text is
                         ' built, because every field below is joined with it.
@@ -198,7 +198,7 @@ Partial Friend Class ResultsTable
 
                         ' Azimuth is written only in elliptical mode, even when its checkbox is
                         ' ticked.
-                        If (mPp.RotationCheckBox.Checked And (mAxisAligned = AxisAligned.Elliptical)) Then
+                        If (mPp.RotationCheckBox.Checked And (mAxisAligned = AxisAligned.MajorMinor)) Then
                             FileTitleStr &= mCsvSep & "Azimuth"
                             FileTitleStr2 &= mCsvSep
                             FileTitleStr3 &= mCsvSep & "deg."

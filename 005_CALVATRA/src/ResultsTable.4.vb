@@ -55,7 +55,7 @@ Partial Friend Class ResultsTable
                 ' The region of interest is resolved against this frame. Every measurement below
                 ' comes from this one roi object, so all rows and CSV fields describe the same
                 ' region.
-                Dim roi As Aperture.Region = mSupervisor.RegionOfInterest.GetAperture( frame )
+                Dim roi As Aperture.ApertureBase = mSupervisor.RegionOfInterest.GetAperture( frame )
                 ' The zero-background label appears only for the thermal imager model, and only
                 ' while its frame is not background-subtracted. Every other source hides it.
                 If mVideoSource.Model = CameraModel.Pryometrics_Thermal_Imager Then
@@ -145,10 +145,10 @@ Partial Friend Class ResultsTable
                     ' The fit runs along the ellipse axes when axis alignment is on, and along the
                     ' X diameter otherwise. Later rows read PeakHeight, PeakToAverage, CenterX/Y,
                     ' Width/Height, Correlation and WorstModulation from this one result.
-                    If Me.mAxisAligned = AxisAligned.Yes Then
-                        GaussianResults = roi.GetTwoDGaussian( Axis.EllipseAxes, 0.007 )
+                    If Me.mAxisAligned = AxisAligned.MajorMinor Then
+                        GaussianResults = roi.GetTwoDGaussian( Axis.BothMajorMinor, 0.007 )
                     Else
-                        GaussianResults = roi.GetTwoDGaussian( Axis.XDiameter, 0.007 )
+                        GaussianResults = roi.GetTwoDGaussian( Axis.X, 0.007 )
                     End If
                     ' i is still 0 here, so this heading lands on row 0 above the Gaussian column.
                     mGrid( i, 5 ).Text = "2D Gaussian"
@@ -365,7 +365,7 @@ Partial Friend Class ResultsTable
                 End If
 
                 'Added rotation information
-                If PropPage.RotationCheckBox.Checked And (Me.mAxisAligned = AxisAligned.Yes) Then   'Add the rotation information to the table.
+                If PropPage.RotationCheckBox.Checked And (Me.mAxisAligned = AxisAligned.MajorMinor) Then   'Add the rotation information to the table.
 
                     ' The Azimuth row exists only when the rotation box is checked and the axes
                     ' are aligned. In the other mode no row is written and no CSV field is emitted
@@ -497,7 +497,7 @@ Partial Friend Class ResultsTable
                         column += 1
 
                         ' Horizontal centroid in mm, taken from the same roi as every other row.
-                        PowerAverage = roi.GetCentroidLocation( Axis.Horizontal, 0.007 )
+                        PowerAverage = roi.GetCentroidLocation( Axis.X, 0.007 )
                         mAutomCentroidLocationX = PowerAverage
 
                         mGrid( i, column ).Text = PowerAverage.ToString( "f3" )
@@ -528,7 +528,7 @@ Partial Friend Class ResultsTable
 
                     If PropPage.LocationYCheckBox.Checked Then
                         column += 1
-                        PowerAverage = roi.GetCentroidLocation( Axis.Vertical, 0.007 )
+                        PowerAverage = roi.GetCentroidLocation( Axis.Y, 0.007 )
                         mAutomCentroidLocationY = PowerAverage
 
                         mGrid( i, column ).Text = PowerAverage.ToString( "f3" )
@@ -596,7 +596,7 @@ Partial Friend Class ResultsTable
 
                         ' Unlike the centroid, the peak location call takes only an axis. Peak
                         ' values are always logged with "f5", without the large-magnitude switch.
-                        PowerAverage = roi.GetPeakLocation( Axis.Horizontal )
+                        PowerAverage = roi.GetPeakLocation( Axis.X )
                         mAutomPeakLocationX = PowerAverage
 
                         mGrid( i, column ).Text = PowerAverage.ToString( "f3" )
@@ -618,7 +618,7 @@ Partial Friend Class ResultsTable
 
                     If PropPage.LocationYCheckBox.Checked Then
                         column += 1
-                        PowerAverage = roi.GetPeakLocation( Axis.Vertical )
+                        PowerAverage = roi.GetPeakLocation( Axis.Y )
                         mAutomPeakLocationY = PowerAverage
                         mGrid( i, column ).Text = PowerAverage.ToString( "f3" )
                         mGrid( i, column ).ForeColor = PassFailColor( mNumericPFData.bPeakLocationActive,
@@ -689,7 +689,7 @@ Partial Friend Class ResultsTable
                     ' Headings follow the axis mode: X/Y when not aligned, Major/Minor when
                     ' aligned. Each width row below chooses its axes the same way, so headings and
                     ' values line up column for column.
-                    If mAxisAligned = AxisAligned.No Then
+                    If mAxisAligned = AxisAligned.DefaultXY Then
                         If PropPage.XCheckBox.Checked Then
                             column += 1
                             mGrid( i, column ).Text = "X"
@@ -719,7 +719,7 @@ Partial Friend Class ResultsTable
                     ' The Gaussian headings appear only with the 4-sigma row, because only that
                     ' row shows the fitted Width and Height.
                     If PropPage.GaussianCheckBox.Checked And PropPage.FourSigmaCheckBox.Checked Then
-                        If mAxisAligned = AxisAligned.No Then
+                        If mAxisAligned = AxisAligned.DefaultXY Then
                             mGrid( i, 5 ).Text = "X"
                             mGrid( i, 6 ).Text = "Y"
                         Else
@@ -761,10 +761,10 @@ Partial Friend Class ResultsTable
                     ' Aligned mode uses GetBeamWidth along the ellipse major and minor diameters.
                     ' Both paths feed mAutom4SigmaX/Y and the X/Y limits, so Major is judged
                     ' against the X limits and Minor against the Y limits.
-                    If mAxisAligned = AxisAligned.No Then
+                    If mAxisAligned = AxisAligned.DefaultXY Then
                         If PropPage.XCheckBox.Checked Then
                             column += 1
-                            PowerAverage = roi.GetFourSigma( Axis.Horizontal, 0.007 )
+                            PowerAverage = roi.GetFourSigma( Axis.X, 0.007 )
                             mAutom4SigmaX = PowerAverage
 
                             mGrid( i, column ).Text = PowerAverage.ToString( "f3" )
@@ -784,7 +784,7 @@ Partial Friend Class ResultsTable
                         End If
                         If PropPage.YCheckBox.Checked Then
                             column += 1
-                            PowerAverage = roi.GetFourSigma( Axis.Vertical, 0.007 )
+                            PowerAverage = roi.GetFourSigma( Axis.Y, 0.007 )
                             mAutom4SigmaY = PowerAverage
 
                             mGrid( i, column ).Text = PowerAverage.ToString( "f3" )
@@ -805,7 +805,7 @@ Partial Friend Class ResultsTable
                     Else
                         If PropPage.EllipseMajorCheckBox.Checked Then
                             column += 1
-                            PowerAverage = roi.GetBeamWidth( Axis.EllipseMajorDiameter, 0.007 )
+                            PowerAverage = roi.GetBeamWidth( Axis.EllipseMajor, 0.007 )
                             ' The major-axis width is stored in the X automation field.
                             mAutom4SigmaX = PowerAverage
 
@@ -827,7 +827,7 @@ Partial Friend Class ResultsTable
 
                         If PropPage.EllipseMinorCheckBox.Checked Then
                             column += 1
-                            PowerAverage = roi.GetBeamWidth( Axis.EllipseMinorDiameter, 0.007 )
+                            PowerAverage = roi.GetBeamWidth( Axis.EllipseMinor, 0.007 )
                             ' The minor-axis width is stored in the Y automation field.
                             mAutom4SigmaY = PowerAverage
 
@@ -888,10 +888,10 @@ Partial Friend Class ResultsTable
                     Dim column As Integer = 1       'table column index
                     ' In non-aligned mode X and Y are computed and shown in order, as in the other
                     ' width rows.
-                    If Me.mAxisAligned = AxisAligned.No Then
+                    If Me.mAxisAligned = AxisAligned.DefaultXY Then
                         If PropPage.XCheckBox.Checked Then
                             column += 1
-                            PowerAverage = roi.GetKnifeEdge( Axis.Horizontal, 0.007 )
+                            PowerAverage = roi.GetKnifeEdge( Axis.X, 0.007 )
                             mAutomKnifeEdgeX = PowerAverage
 
                             mGrid( i, column ).Text = PowerAverage.ToString( "f3" )
@@ -911,7 +911,7 @@ Partial Friend Class ResultsTable
 
                         If PropPage.YCheckBox.Checked Then
                             column += 1
-                            PowerAverage = roi.GetKnifeEdge( Axis.Vertical, 0.007 )
+                            PowerAverage = roi.GetKnifeEdge( Axis.Y, 0.007 )
                             mAutomKnifeEdgeY = PowerAverage
 
                             mGrid( i, column ).Text = PowerAverage.ToString( "f3" )
@@ -935,12 +935,12 @@ Partial Friend Class ResultsTable
                         ' Major then Minor. lrd3 is read only under the same check box that
                         ' assigns it.
                         If PropPage.EllipseMinorCheckBox.Checked Then
-                            lrd3 = roi.GetKnifeEdge( Axis.EllipseMinorDiameter, 0.007 )
+                            lrd3 = roi.GetKnifeEdge( Axis.EllipseMinor, 0.007 )
                         End If
                         If PropPage.EllipseMajorCheckBox.Checked Then
                             column += 1
 
-                            PowerAverage = roi.GetKnifeEdge( Axis.EllipseMajorDiameter, 0.007 )
+                            PowerAverage = roi.GetKnifeEdge( Axis.EllipseMajor, 0.007 )
                             mAutomKnifeEdgeX = PowerAverage
 
                             mGrid( i, column ).Text = PowerAverage.ToString( "f3" )
@@ -1021,12 +1021,12 @@ Partial Friend Class ResultsTable
                     Threading.Thread.Sleep( 0 )
 
                     Dim column As Integer = 1       'table column index
-                    If Me.mAxisAligned = AxisAligned.No Then
+                    If Me.mAxisAligned = AxisAligned.DefaultXY Then
                         If PropPage.XCheckBox.Checked Then
                             column += 1
                             ' The first argument is the percentage level and the second the axis;
                             ' X limits are the 13_5Per X set.
-                            PowerAverage = roi.GetPercentOfPeak( 13.5335, Axis.Horizontal )
+                            PowerAverage = roi.GetPercentOfPeak( 13.5335, Axis.X )
                             mAutomPercentOfPeakX = PowerAverage
 
                             mGrid( i, column ).Text = PowerAverage.ToString( "f3" )
@@ -1046,7 +1046,7 @@ Partial Friend Class ResultsTable
 
                         If PropPage.YCheckBox.Checked Then
                             column += 1
-                            PowerAverage = roi.GetPercentOfPeak( 13.5335, Axis.Vertical )
+                            PowerAverage = roi.GetPercentOfPeak( 13.5335, Axis.Y )
                             mAutomPercentOfPeakY = PowerAverage
 
                             mGrid( i, column ).Text = PowerAverage.ToString( "f3" )
@@ -1069,7 +1069,7 @@ Partial Friend Class ResultsTable
                             column += 1
                             ' In aligned mode the same fixed level is measured along the ellipse
                             ' major diameter and checked against the X limits.
-                            PowerAverage = roi.GetPercentOfPeak( 13.5335, Axis.EllipseMajorDiameter )
+                            PowerAverage = roi.GetPercentOfPeak( 13.5335, Axis.EllipseMajor )
                             mAutomPercentOfPeakX = PowerAverage
 
                             mGrid( i, column ).Text = PowerAverage.ToString( "f3" )
@@ -1091,7 +1091,7 @@ Partial Friend Class ResultsTable
                         If PropPage.EllipseMinorCheckBox.Checked Then
                             column += 1
                             ' The minor diameter is checked against the Y limits of the same set.
-                            PowerAverage = roi.GetPercentOfPeak( 13.5335, Axis.EllipseMinorDiameter )
+                            PowerAverage = roi.GetPercentOfPeak( 13.5335, Axis.EllipseMinor )
                             mAutomPercentOfPeakY = PowerAverage
 
                             mGrid( i, column ).Text = PowerAverage.ToString( "f3" )
@@ -1148,12 +1148,12 @@ Partial Friend Class ResultsTable
                     Threading.Thread.Sleep( 0 )
 
                     Dim column As Integer = 1       'table column index
-                    If Me.mAxisAligned = AxisAligned.No Then
+                    If Me.mAxisAligned = AxisAligned.DefaultXY Then
                         If PropPage.XCheckBox.Checked Then
                             column += 1
                             ' The user-set level shares the axis rules of the fixed 13.5% row but
                             ' has its own limit set (UserPer) and automation fields.
-                            PowerAverage = roi.GetPercentOfPeak( mSettablePercentOfPeak, Axis.Horizontal )
+                            PowerAverage = roi.GetPercentOfPeak( mSettablePercentOfPeak, Axis.X )
                             mAutomSettablePercentOfPeakX = PowerAverage
 
                             mGrid( i, column ).Text = PowerAverage.ToString( "f3" )
@@ -1173,7 +1173,7 @@ Partial Friend Class ResultsTable
 
                         If PropPage.YCheckBox.Checked Then
                             column += 1
-                            PowerAverage = roi.GetPercentOfPeak( mSettablePercentOfPeak, Axis.Vertical )
+                            PowerAverage = roi.GetPercentOfPeak( mSettablePercentOfPeak, Axis.Y )
                             mAutomSettablePercentOfPeakY = PowerAverage
 
                             mGrid( i, column ).Text = PowerAverage.ToString( "f3" )
@@ -1196,7 +1196,7 @@ Partial Friend Class ResultsTable
                             column += 1
                             ' The aligned-mode major axis is stored in the X field and checked
                             ' against the X limits.
-                            PowerAverage = roi.GetPercentOfPeak( mSettablePercentOfPeak, Axis.EllipseMajorDiameter )
+                            PowerAverage = roi.GetPercentOfPeak( mSettablePercentOfPeak, Axis.EllipseMajor )
                             mAutomSettablePercentOfPeakX = PowerAverage
 
                             mGrid( i, column ).Text = PowerAverage.ToString( "f3" )
@@ -1218,7 +1218,7 @@ Partial Friend Class ResultsTable
                             column += 1
                             ' The aligned-mode minor axis is stored in the Y field and checked
                             ' against the Y limits.
-                            PowerAverage = roi.GetPercentOfPeak( mSettablePercentOfPeak, Axis.EllipseMinorDiameter )
+                            PowerAverage = roi.GetPercentOfPeak( mSettablePercentOfPeak, Axis.EllipseMinor )
                             mAutomSettablePercentOfPeakY = PowerAverage
 
                             mGrid( i, column ).Text = PowerAverage.ToString( "f3" )

@@ -196,7 +196,7 @@ Partial Friend Class ResultsTable
                 bVar = mPp.PeakToAverageCheckBox.Checked
             Case "FourSigmaXCheckBox"
                 If mPp.FourSigmaCheckBox.Checked = True Then
-                    If mAxisAligned = AxisAligned.XY Then
+                    If mAxisAligned = AxisAligned.DefaultXY Then
                         bVar = mPp.XCheckBox.Checked
                     Else
                         bVar = mPp.EllipseMajorCheckBox.Checked
@@ -204,7 +204,7 @@ Partial Friend Class ResultsTable
                 End If
             Case "FourSigmaYCheckBox"
                 If mPp.FourSigmaCheckBox.Checked = True Then
-                    If mAxisAligned = AxisAligned.XY Then
+                    If mAxisAligned = AxisAligned.DefaultXY Then
                         bVar = mPp.YCheckBox.Checked
                     Else
                         bVar = mPp.EllipseMinorCheckBox.Checked
@@ -212,7 +212,7 @@ Partial Friend Class ResultsTable
                 End If
             Case "KnifeEdgeXCheckBox"
                 If mPp.KnifeEdgeCheckBox.Checked = True Then
-                    If mAxisAligned = AxisAligned.XY Then
+                    If mAxisAligned = AxisAligned.DefaultXY Then
                         bVar = mPp.XCheckBox.Checked
                     Else
                         bVar = mPp.EllipseMajorCheckBox.Checked
@@ -220,7 +220,7 @@ Partial Friend Class ResultsTable
                 End If
             Case "KnifeEdgeYCheckBox"
                 If mPp.KnifeEdgeCheckBox.Checked = True Then
-                    If mAxisAligned = AxisAligned.XY Then
+                    If mAxisAligned = AxisAligned.DefaultXY Then
                         bVar = mPp.YCheckBox.Checked
                     Else
                         bVar = mPp.EllipseMinorCheckBox.Checked
@@ -228,7 +228,7 @@ Partial Friend Class ResultsTable
                 End If
             Case "PercentOfPeakXCheckBox"
                 If mPp.PercentOfPeakCheckBox.Checked = True Then
-                    If mAxisAligned = AxisAligned.XY Then
+                    If mAxisAligned = AxisAligned.DefaultXY Then
                         bVar = mPp.XCheckBox.Checked
                     Else
                         bVar = mPp.EllipseMajorCheckBox.Checked
@@ -236,7 +236,7 @@ Partial Friend Class ResultsTable
                 End If
             Case "PercentOfPeakYCheckBox"
                 If mPp.PercentOfPeakCheckBox.Checked = True Then
-                    If mAxisAligned = AxisAligned.XY Then
+                    If mAxisAligned = AxisAligned.DefaultXY Then
                         bVar = mPp.YCheckBox.Checked
                     Else
                         bVar = mPp.EllipseMinorCheckBox.Checked
@@ -244,7 +244,7 @@ Partial Friend Class ResultsTable
                 End If
             Case "SettablePercentOfPeakXCheckBox"
                 If mPp.SettablePercentOfPeakCheckBox.Checked = True Then
-                    If mAxisAligned = AxisAligned.XY Then
+                    If mAxisAligned = AxisAligned.DefaultXY Then
                         bVar = mPp.XCheckBox.Checked
                     Else
                         bVar = mPp.EllipseMajorCheckBox.Checked
@@ -252,7 +252,7 @@ Partial Friend Class ResultsTable
                 End If
             Case "SettablePercentOfPeakYCheckBox"
                 If mPp.SettablePercentOfPeakCheckBox.Checked = True Then
-                    If mAxisAligned = AxisAligned.XY Then
+                    If mAxisAligned = AxisAligned.DefaultXY Then
                         bVar = mPp.YCheckBox.Checked
                     Else
                         bVar = mPp.EllipseMinorCheckBox.Checked
@@ -262,7 +262,7 @@ Partial Friend Class ResultsTable
                 bVar = mPp.SettablePercentOfPeakCheckBox.Checked
             Case "RotationCheckBox"
                 ' Rotation reports False in XY mode even when its checkbox is checked.
-                bVar = mPp.RotationCheckBox.Checked And (mAxisAligned = AxisAligned.Ellipse)
+                bVar = mPp.RotationCheckBox.Checked And (mAxisAligned = AxisAligned.MajorMinor)
         End Select
 
         Return bVar
@@ -377,7 +377,7 @@ Partial Friend Class ResultsTable
     ''' </summary>
     Friend Overrides Function ReportGetInfoText(ByVal ReportSettings As Report.strcReportSettings, _
                 ByRef DisplayInfo As Report.strcReportGetInfoText) As Boolean
-        If ReportSettings.ReportType = Report.ReportTypeEnum.Report Then
+        If ReportSettings.ReportType = Report.ReportTypeEnum.Full Then
             ReportGetInfoText = ReportGetInfoTextFull(ReportSettings, DisplayInfo)
         Else
             ReportGetInfoText = ReportGetInfoTextPassFail(ReportSettings, DisplayInfo)

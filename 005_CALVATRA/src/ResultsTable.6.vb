@@ -69,7 +69,7 @@ Partial Friend Class ResultsTable
 
 		DisplayInfo.strTitle = Me.Text
 
-		If ReportSettings.ReportFormat = CALVATRA.Report.ReportFormatEnum.TXT Then
+		If ReportSettings.ReportFormat = CALVATRA.Report.ReportFormatEnum.Text Then
 
 			' Widths are worked out once from the whole grid before any row is built, so every row
 			' and the header use the same column widths.
@@ -303,7 +303,7 @@ Partial Friend Class ResultsTable
 	''' </summary>
 	Public Overrides Function ApplyMasterSettings(Optional ByVal bStartup As Boolean = False) As Object
 		If gl_bMasterControl Then
-            If (gl_MasterAlignment = AxisAligned.Default_X_Y) Then
+            If (gl_MasterAlignment = AxisAligned.DefaultXY) Then
                 mPp.DefaultXYMenuItem_Click(0, System.EventArgs.Empty)
             Else
                 mPp.BeamAxisMenuItem_Click(0, System.EventArgs.Empty)

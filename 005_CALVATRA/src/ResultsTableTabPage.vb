@@ -375,7 +375,7 @@ Partial Friend Class ResultsTableTabPage
     ''' </summary>
     Public Sub BeamAxisMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BeamAxisMenuItem.Click
         AxisAlignedLabel.Text = "Beam Axis"
-        mBoss.mAxisAligned = AxisAligned.BeamAxis
+        mBoss.mAxisAligned = AxisAligned.MajorMinor
         XCheckBox.Visible = False
         YCheckBox.Visible = False
         EllipseMajorCheckBox.Visible = True

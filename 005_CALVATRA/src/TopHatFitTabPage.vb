@@ -152,7 +152,7 @@ Partial Class TopHatFitTabPage
     Private Sub HelpLinkLabel_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles HelpLinkLabel.LinkClicked
         ' The help file path is built from the application's startup folder, so it depends on the
         ' Help subfolder being installed next to the executable.
-        Help.ShowHelp(Me, Application.StartupPath & "\Help\1DTopHatFitMouse.chm")
+        Help.ShowHelp(Me, System.Windows.Forms.Application.StartupPath & "\Help\1DTopHatFitMouse.chm")
     End Sub
 
 

@@ -88,7 +88,7 @@ Friend Class TwoDPicture
     ''' SetMarkersPosition refreshes this on each live frame. It reuses it while frozen, or while a
     ''' scaling change waits for a matching frame, so the markers stay where they were.
     ''' </summary>
-    Private mROIStoreRegion As Aperture.a 'NOTE:  Use this object ONLY as a temporary, do not assume anything about contents
+    Private mROIStoreRegion As Aperture.ApertureBase 'NOTE:  Use this object ONLY as a temporary, do not assume anything about contents
     'that is contained in this object. It was exhibiting bizarre behavior when accessing it from "outside" of the thread
     'in which it exists.
 
@@ -158,6 +158,46 @@ Friend Class TwoDPicture
     Sub New(ByVal supervisor As ControlPanel, ByVal tbl As Hashtable)
         Me.New(supervisor)
         mInitTable = tbl
+    End Sub
+
+    ''' <summary>
+    ''' Adds the property page to the supervisor's tab control and selects it, then joins the
+    ''' page's controls to the handlers below and this display's cursor moves to the supervisor,
+    ''' which passes them on to the other displays.
+    ''' </summary>
+    Friend Sub New(ByVal supervisor As ControlPanel)
+        Me.New()
+
+        mSupervisor = supervisor
+        mPropertyPage = New BeamMapTabPage
+        With mSupervisor.TabControl1
+            .SuspendLayout()
+            .Controls.Add(mPropertyPage)
+            .ResumeLayout()
+            .SelectedTab = mPropertyPage
+        End With
+
+        mVideoSource = mSupervisor.VideoSource
+        mPp = CType(mPropertyPage, BeamMapTabPage)
+        mPp.CursorAlignmentComboBox.SelectedIndex = mCursorAlignedTo
+        ' The stored scaling factor is the reference that distance endpoints are rescaled against.
+        mSupervisor.getScalingFactor(mScalingFactor.X, mScalingFactor.Y)
+
+        AddHandler mPp.FreezeButton.Click, AddressOf FreezeButton_Click
+        AddHandler mPp.SaveButton.Click, AddressOf FileSave
+        AddHandler mPp.PrintButton.Click, AddressOf Print
+        AddHandler mPp.ZoomComboBox.SelectionChangeCommitted, AddressOf ZoomComboBox_SelectionChangeCommitted
+        AddHandler mPp.ResizeWindowButton.Click, AddressOf ResizeWindowButton_Click
+        AddHandler mPp.AutoResizeWindowCheckBox.CheckedChanged, AddressOf AutoResizeWindowCheckBox_CheckedChanged
+        AddHandler mPp.InterpolationRadioButton.Click, AddressOf InterpolationRadioButton_Click
+        AddHandler mPp.DecimationRadioButton.Click, AddressOf DecimationRadioButton_Click
+        AddHandler mPp.CursorAlignmentComboBox.SelectedIndexChanged, AddressOf CursorAlignmentComboBox_SelectedIndexChanged
+        AddHandler mPp.CursorsCheckBox.CheckedChanged, AddressOf CursorsCheckBox_CheckedChanged
+        AddHandler mPp.PeakCheckBox.CheckedChanged, AddressOf PeakCheckBox_CheckedChanged
+        AddHandler mPp.CentroidCheckBox.CheckedChanged, AddressOf CentroidCheckBox_CheckedChanged
+        AddHandler mPp.EllipseCheckBox.CheckedChanged, AddressOf EllipseCheckBox_CheckedChanged
+        AddHandler mPp.MajorMinorCheckBox.CheckedChanged, AddressOf MajorMinorCheckBox_CheckedChanged
+        AddHandler DefaultCursorMoved, AddressOf mSupervisor.OnDefaultCursorMoved
     End Sub
 
     ''' <summary>
@@ -289,7 +329,7 @@ Friend Class TwoDPicture
         End Try
         ' Runs outside the Try, so the radio button reflects the method even when no value was
         ' stored.
-        mPp.InterpolationRadioButton.Checked = mScalingMethod = ScalingMethod.intp_Interpolate
+        mPp.InterpolationRadioButton.Checked = mScalingMethod = ScalingMethod.Averaging
         Try
             If tbl.Contains("DistancesLineColor") Then
                 Dim argb As Integer = CInt(ExtractSettingFromHashtable(tbl, "DistancesLineColor"))
@@ -689,7 +729,7 @@ Friend Class TwoDPicture
                             (PictureBoxVideo.Width, PictureBoxVideo.Height, _
                             PictureBoxVideo.Width / frame.Width, PictureBoxVideo.Height / frame.Height, _
                             0.0#, 0.0#, mScalingMethod, _
-                            ColorTableStyle.anygray)
+                            ColorTableStyle.Normal)
                     PictureBoxVideo.Image = newBMP
                 Else
                     ' Stretch mode: render the whole frame at 1:1 and cut out mStretchOriginRect.
@@ -697,7 +737,7 @@ Friend Class TwoDPicture
                     ' by 240.
                     newBMP = frame.GetBitmap _
                             (mFrame.Width, mFrame.Height, 1, 1, 0.0#, 0.0#, mScalingMethod, _
-                            ColorTableStyle.anygray)
+                            ColorTableStyle.Normal)
 
                     'New bitmap will crop "rowstretch" off end, but it will rescale the remaining area to fill ImageBox
                     Dim CroppedBitmap As Drawing.Bitmap
@@ -1313,7 +1353,7 @@ Friend Class TwoDPicture
         End If
 
         Dim XPosMM As Double, YPosMM As Double
-        Dim theRegion As Aperture.a
+        Dim theRegion As Aperture.ApertureBase
 
         ' While frozen, or while a scaling change is pending, the cached region is reused;
         ' otherwise a fresh region replaces it.
@@ -1391,7 +1431,7 @@ Friend Class TwoDPicture
             ' markers are on, or when master alignment is One under master control. Otherwise the
             ' ellipse is axis-aligned, from the x and y four-sigma widths, with angle 0.
             If mMarkerToDisplay.bMajorMinorMarker _
-            Or (gl_MasterAlignment = AxisAligned.One And gl_bMasterControl = True) Then
+            Or (gl_MasterAlignment = AxisAligned.MajorMinor And gl_bMasterControl = True) Then
                 'Compute Ellipse marker to display with respect to gl_MasterAlignment setting (single axis alignement or free beam or PhotonicDifference)
                 'First treat PhotonicDifference
                 If Double.IsNaN(theRegion.GetAzimuthAngle(0.007)) Then
@@ -1400,20 +1440,20 @@ Friend Class TwoDPicture
                     PictureBoxVideo.MajorMinorMarkerAngle = theRegion.GetAzimuthAngle(0.007)
                 End If
 
-                If Not (Double.IsNaN(theRegion.GetBeamWidth(Axis.minor, 0.007)) _
-                Or Double.IsNaN(theRegion.GetBeamWidth(Axis.major, 0.007))) Then
+                If Not (Double.IsNaN(theRegion.GetBeamWidth(Axis.EllipseMinor, 0.007)) _
+                Or Double.IsNaN(theRegion.GetBeamWidth(Axis.EllipseMajor, 0.007))) Then
                     'Next line: pixelisation correct only if zoom<=100%
                     If mStretchZoomModeOn = False Then
                         ' Width in frame pixels scaled to the box: 0.5 mm at 0.01 mm per pixel is
                         ' 50, and times 640/320 gives 100. Stretch mode stops at frame pixels.
-                        PictureBoxVideo.EllipseWidth = CInt(theRegion.GetBeamWidth(Axis.minor, 0.007) _
+                        PictureBoxVideo.EllipseWidth = CInt(theRegion.GetBeamWidth(Axis.EllipseMinor, 0.007) _
                         / mFrame.PixelWidth * PictureBoxVideo.Width / mVideoSource.Width)
-                        PictureBoxVideo.EllipseHeight = CInt(theRegion.GetBeamWidth(Axis.major, 0.007) _
+                        PictureBoxVideo.EllipseHeight = CInt(theRegion.GetBeamWidth(Axis.EllipseMajor, 0.007) _
                         / mFrame.PixelHeight * PictureBoxVideo.Height / mVideoSource.Height)
                     Else
-                        PictureBoxVideo.EllipseWidth = CInt(theRegion.GetBeamWidth(Axis.minor, 0.007) _
+                        PictureBoxVideo.EllipseWidth = CInt(theRegion.GetBeamWidth(Axis.EllipseMinor, 0.007) _
                         / mFrame.PixelWidth)
-                        PictureBoxVideo.EllipseHeight = CInt(theRegion.GetBeamWidth(Axis.major, 0.007) _
+                        PictureBoxVideo.EllipseHeight = CInt(theRegion.GetBeamWidth(Axis.EllipseMajor, 0.007) _
                         / mFrame.PixelHeight)
                     End If
                 Else
@@ -1467,7 +1507,7 @@ Friend Class TwoDPicture
         Dim x As Double, y As Double
         Dim cCursPos As New Aperture.DPoint
 
-        Dim theRegion As Aperture.a = mSupervisor.RegionOfInterest.GetAperture(frame)
+        Dim theRegion As Aperture.ApertureBase = mSupervisor.RegionOfInterest.GetAperture(frame)
 
         If mCursorAlignedTo = CursorAlignedEnum.Centroid Then
             x = theRegion.GetCentroidLocation(Axis.x, 0.007)
@@ -1706,7 +1746,7 @@ Friend Class TwoDPicture
                         boxInc = 1
                         areaUp = 1
                         If ROI Then
-                            Dim CroppingRegion As Aperture.a
+                            Dim CroppingRegion As Aperture.ApertureBase
                             Dim fLo As Double, fHi As Double, fTop As Double, fBottom As Double
                             CroppingRegion = mSupervisor.RegionOfInterest.GetAperture(frame)
 
@@ -1884,7 +1924,7 @@ Friend Class TwoDPicture
 
                     ' Raw pixel values when decimating, when exporting the whole frame or the ROI,
                     ' or when the box is at least as wide as the frame. Block averages otherwise.
-                    If mScalingMethod = ScalingMethod.intp_Decimate _
+                    If mScalingMethod = ScalingMethod.Decimation _
                     Or FullFrame _
                     Or PictureBoxVideo.Width >= frame.Width Then
 
@@ -1899,7 +1939,7 @@ Friend Class TwoDPicture
                             Next
                             file.WriteLine()
                         Next
-                    ElseIf mScalingMethod = ScalingMethod.intp_Interpolate Then
+                    ElseIf mScalingMethod = ScalingMethod.Averaging Then
                         'rows
                         For row = rowStart To rowEnd Step areaUp
 
@@ -2044,7 +2084,7 @@ Friend Class TwoDPicture
                         boxInc = 1
                         areaUp = 1
                         If ROI Then
-                            Dim CroppingRegion As Aperture.a
+                            Dim CroppingRegion As Aperture.ApertureBase
                             Dim fLo As Double, fHi As Double, fTop As Double, fBottom As Double
                             CroppingRegion = mSupervisor.RegionOfInterest.GetAperture(frame)
 
@@ -2326,7 +2366,7 @@ Friend Class TwoDPicture
         PictureBoxVideo.RegionOfInterestBorderOn = ROIOn
         If mCursorAlignedTo = CursorAlignedEnum.Manual Then
             'modulo the zoom factor
-            Dim BoundaryInMM As Aperture.a
+            Dim BoundaryInMM As Aperture.ApertureBase
             BoundaryInMM = mSupervisor.RegionOfInterest.GetAperture(Nothing)
             Dim cursx As Double = mSupervisor.DefaultCursor.X
             Dim cursy As Double = mSupervisor.DefaultCursor.Y
@@ -2379,12 +2419,12 @@ Friend Class TwoDPicture
     End Sub
 
     Private Sub InterpolationRadioButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Me.ScaleMethod = ScalingMethod.intp_Interpolate
+        Me.ScaleMethod = ScalingMethod.Averaging
     End Sub
 
     Private Sub DecimationRadioButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
-        Me.ScaleMethod = ScalingMethod.intp_Decimate
+        Me.ScaleMethod = ScalingMethod.Decimation
 
     End Sub
 
@@ -3475,7 +3515,7 @@ Friend Class TwoDPicture
     ''' </summary>
     Friend Overrides Function ReportGetInfoText(ByVal ReportSettings As strcReportSettings, _
                         ByRef DisplayInfo As strcReportGetInfoText) As Boolean
-        If ReportSettings.ReportType = ReportTypeEnum.eReferenceComparisonFull Then
+        If ReportSettings.ReportType = ReportTypeEnum.Full Then
             Return (ReportGetInfoTextFull(ReportSettings, DisplayInfo))
         Else
             DisplayInfo.strDisplayText = ""
@@ -3550,7 +3590,7 @@ Friend Class TwoDPicture
         DisplayInfo.strTitle = Me.Text
         DisplayInfo.bWriteNoinfo = False
 
-        If ReportSettings.ReportFormat = ReportFormatEnum.eCsv Then
+        If ReportSettings.ReportFormat = ReportFormatEnum.Text Then
             'code to treat the beam data of the displayed picture 
             ' (generic part of this code has been reused)
 
@@ -3738,7 +3778,7 @@ Friend Class TwoDPicture
         'Determine the alignment following variable gl_MasterAlignment
 
         If gl_bMasterControl = True Then 'master control
-            If gl_MasterAlignment = AxisAligned.Default Then
+            If gl_MasterAlignment = AxisAligned.DefaultXY Then
                 If Not bStartup Then
                     If mPp.MajorMinorCheckBox.Checked = True Then
                         mPp.CursorsCheckBox.Checked = True
@@ -3746,16 +3786,16 @@ Friend Class TwoDPicture
                     Me.ShowDefaultCursors = mPp.CursorsCheckBox.Checked
                 End If
                 mPp.MajorMinorCheckBox.Checked = False
-            ElseIf gl_MasterAlignment = AxisAligned.One Then
+            ElseIf gl_MasterAlignment = AxisAligned.MajorMinor Then
                 If Not bStartup Then
                     mPp.MajorMinorCheckBox.Checked = Me.ShowDefaultCursors
                 End If
                 Me.ShowDefaultCursors = False
                 mPp.CursorsCheckBox.Checked = False
             End If
-            mPp.CursorsCheckBox.Enabled = (gl_MasterAlignment = AxisAligned.Default)
-            mPp.CursorAlignmentComboBox.Enabled = (gl_MasterAlignment = AxisAligned.Default)
-            mPp.MajorMinorCheckBox.Enabled = (gl_MasterAlignment = AxisAligned.One)
+            mPp.CursorsCheckBox.Enabled = (gl_MasterAlignment = AxisAligned.DefaultXY)
+            mPp.CursorAlignmentComboBox.Enabled = (gl_MasterAlignment = AxisAligned.DefaultXY)
+            mPp.MajorMinorCheckBox.Enabled = (gl_MasterAlignment = AxisAligned.MajorMinor)
 
         Else 'slave
             mPp.CursorsCheckBox.Enabled = True

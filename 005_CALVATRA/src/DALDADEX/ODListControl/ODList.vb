@@ -263,9 +263,9 @@ Namespace DALDADEX.ODListControl
         Private ReadOnly _Border As Integer = 2
         Public Sub New()
             MyBase.New()
-            ' The collection is built here and handed to the base list through
-            ' CreateItemCollection.
-            _Items = New ODItems(Me)
+            ' The collection is built here, or already by CreateItemCollection when the base list
+            ' asks for it during its own construction, as Mono's does.
+            If _Items Is Nothing Then _Items = New ODItems(Me)
             ' Variable owner-draw makes the base list raise MeasureItem for every row, which is
             ' what lets each item have its own height.
             MyBase.DrawMode = System.Windows.Forms.DrawMode.OwnerDrawVariable
@@ -289,6 +289,7 @@ Namespace DALDADEX.ODListControl
         End Property
         <System.ComponentModel.DesignerSerializationVisibility(DesignerSerializationVisibility.Content)> _
         Protected Overrides Function CreateItemCollection() As System.Windows.Forms.ListBox.ObjectCollection
+            If _Items Is Nothing Then _Items = New ODItems(Me)
             Return _Items
         End Function
         Protected Overrides Sub OnDrawItem(ByVal e As System.Windows.Forms.DrawItemEventArgs)
