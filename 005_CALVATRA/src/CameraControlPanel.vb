@@ -1934,7 +1934,7 @@ Friend Class CameraControlPanel
         ' The grey-level count is passed so the control's range matches the current bit depth.
         If Not IsNothing(mCamera) Then
             Dim s As SettingStruct = mCamera.Setting(camProperty)
-            InitializeControl(camProperty, s, mVideoSource.NumberOfGreyLevels)
+            InitializeControl(camProperty, s, mCamera.NumberOfGreyLevels)
         End If
     End Sub
     Protected Overrides Sub RefreshControl(ByVal camProperty As CameraProperty)

@@ -1,0 +1,102 @@
+Imports System.Diagnostics
+Imports System.IO
+
+''' <summary>
+''' Starts the program (bin/valsalio.exe) under Mono the way run.sh does, on the stand-in BeamStar USB
+''' camera (serial 62001) showing a known test image, and connects the automation client to it. The
+''' program runs from a copy of the program folder without the BC101 capture library, so that one
+''' camera is attached and Startup opens it without asking which.
+''' </summary>
+Public Class RunningProgram
+    Implements IDisposable
+
+    ' The test image: a Gaussian spot on the 1280 x 1024 sensor of 6.7 um pixels.
+    Public Const SpotColumn As Integer = 700, SpotRow As Integer = 480, SpotSigma As Double = 40
+    Public Const PixelMM As Double = 0.0067
+
+    Public ReadOnly Folder As String
+    Public ReadOnly Client As CALVATRAComClass
+    Private ReadOnly mProcess As Process
+
+    Public Sub New()
+        Dim bin As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", ".."))
+        Folder = Path.Combine(Path.GetTempPath(), "valsalio-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Folder)
+        For Each f As String In Directory.GetFiles(bin)
+            If Path.GetFileName(f) <> "libpgrflycapture.so" Then File.Copy(f, Path.Combine(Folder, Path.GetFileName(f)))
+        Next
+        CopyTree(Path.Combine(bin, "..", "stubs", "registry", "LocalMachine"), Path.Combine(Folder, "registry", "LocalMachine"))
+        Directory.CreateDirectory(Path.Combine(Folder, "home"))
+        WriteSpot(Path.Combine(Folder, "spot.pgm"))
+
+        Dim info As New ProcessStartInfo("mono", """" & Path.Combine(Folder, "valsalio.exe") & """")
+        info.UseShellExecute = False
+        info.WorkingDirectory = Folder
+        info.EnvironmentVariables("MONO_IOMAP") = "all"
+        info.EnvironmentVariables("MONO_REGISTRY_PATH") = Path.Combine(Folder, "registry")
+        info.EnvironmentVariables("HOME") = Path.Combine(Folder, "home")
+        info.EnvironmentVariables("CAMERA_STANDIN_IMAGE") = Path.Combine(Folder, "spot.pgm")
+        mProcess = Process.Start(info)
+
+        ' The automation server is the last thing Startup creates.
+        Dim deadline As DateTime = DateTime.Now.AddSeconds(120)
+        Do
+            Threading.Thread.Sleep(1000)
+            Try
+                Using tcp As New Net.Sockets.TcpClient("localhost", CALVATRA.Application.Port)
+                End Using
+                Exit Do
+            Catch ex As Net.Sockets.SocketException
+                If mProcess.HasExited OrElse DateTime.Now > deadline Then Throw New InvalidOperationException("The program did not start its automation server.", ex)
+            End Try
+        Loop
+        Client = New CALVATRAComClass("localhost")
+    End Sub
+
+    Private Shared Sub CopyTree(ByVal src As String, ByVal dst As String)
+        Directory.CreateDirectory(dst)
+        For Each f As String In Directory.GetFiles(src)
+            File.Copy(f, Path.Combine(dst, Path.GetFileName(f)))
+        Next
+        For Each d As String In Directory.GetDirectories(src)
+            CopyTree(d, Path.Combine(dst, Path.GetFileName(d)))
+        Next
+    End Sub
+
+    Private Shared Sub WriteSpot(ByVal name As String)
+        Using str As New FileStream(name, FileMode.Create)
+            Dim header() As Byte = Text.Encoding.ASCII.GetBytes("P5" & vbLf & "1280 1024" & vbLf & "255" & vbLf)
+            str.Write(header, 0, header.Length)
+            Dim row(1279) As Byte
+            For y As Integer = 0 To 1023
+                For x As Integer = 0 To 1279
+                    row(x) = CByte(Math.Round(200 * Math.Exp(-((x - SpotColumn) ^ 2 + (y - SpotRow) ^ 2) / (2 * SpotSigma ^ 2))))
+                Next
+                str.Write(row, 0, row.Length)
+            Next
+        End Using
+    End Sub
+
+    ''' <summary>The main window, found as the automation client finds it.</summary>
+    Public Function MainForm() As Object
+        Return Client.GetProperty(Client.GetFormField("_ToolBar1"), "Parent")
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            Client.Disconnect()
+        Catch
+        End Try
+        If Not mProcess.HasExited Then mProcess.Kill()
+        mProcess.WaitForExit(10000)
+        Try
+            Directory.Delete(Folder, True)
+        Catch
+        End Try
+    End Sub
+End Class
+
+<CollectionDefinition("Program")>
+Public Class ProgramCollection
+    Implements ICollectionFixture(Of RunningProgram)
+End Class
