@@ -19,7 +19,13 @@ Module Program
         Console.WriteLine("Knife edge:     {0} x {1}", client.KnifeEdgeX, client.KnifeEdgeY)
         Console.WriteLine("13.5% of peak:  {0} x {1}", client.PercentOfPeakX, client.PercentOfPeakY)
         Console.WriteLine("Total power:    {0}", client.PropertyTotalPower)
-        Console.WriteLine("Azimuth:        {0}", client.Azimuth)
+        ' The table has an Azimuth row only when it is ticked and the axes are the beam axes.
+        Dim azimuth As Double
+        If client.GetAzimuth(azimuth) = 0 Then
+            Console.WriteLine("Azimuth:        {0}", azimuth)
+        Else
+            Console.WriteLine("Azimuth:        not shown in the numeric display")
+        End If
         client.RegionOfInterestEnable = True
         client.RegionOfInterestCenterX = 0
         client.RegionOfInterestCenterY = 0

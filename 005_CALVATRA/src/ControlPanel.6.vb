@@ -562,10 +562,11 @@ Partial Friend Class ControlPanel
         mAddDlg.RegionOfInterestButton.Enabled = True
     End Sub
     Private Sub TabPage_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
-        ' TabPageClientHeight minus the page's current client height is how far the form must
-        ' grow. For example, 400 and 350 give 50, and 0 means there is nothing to do. ClientSize
-        ' is read from sender through late binding.
-        Dim vDelta As Integer = CType((TabPageClientHeight - sender.ClientSize.Height), Integer)
+        ' TabPageClientHeight minus the pages' current client height (the tab control's display
+        ' rectangle, which every page fills) is how far the form must grow. For example, 400 and
+        ' 350 give 50, and 0 means there is nothing to do. The sender's own size can be stale when
+        ' its Resize arrives after the tab control has laid the pages out again.
+        Dim vDelta As Integer = CType((TabPageClientHeight - TabControl1.DisplayRectangle.Height), Integer)
         If vDelta = 0 Then Exit Sub
         Try
             Dim vMinimalWindowTop As Integer = MainWindow.ClientSize.Height - 40 '885

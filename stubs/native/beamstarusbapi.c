@@ -14,7 +14,7 @@
 #define SERIAL 62001u
 #define MODEL 5
 #define SENSOR_W 1280
-#define SENSOR_H 1024
+#define SENSOR_H 960 /* 4:3, as the 3D display's grid sizes (80 x 60 ...) must divide the frame */
 #define PIXEL_UM 6.7
 
 enum { OK = 0, ERR_ARGUMENT, ERR_NO_CAMERA, ERR_NOT_STARTED, ERR_TIMEOUT, ERR_IMAGE };

@@ -1,0 +1,113 @@
+''' <summary>
+''' The client library (part 004) against the started program's automation server (J-47 to J-57), on loopback.
+''' Positions are in mm from the frame centre, x to the right and y up.
+''' </summary>
+<Collection("Program")>
+Public Class AutomationTests
+    Private ReadOnly mProgram As RunningProgram
+    Public Sub New(ByVal program As RunningProgram)
+        mProgram = program
+    End Sub
+
+    ' Waits for the numeric display to show a centroid: the results of the first frames.
+    Private Shared Function ConnectedClient() As CALVATRAClientHLL
+        Dim client As New CALVATRAClientHLL()
+        Dim value As Double
+        For i As Integer = 1 To 40
+            If client.GetCentroidLocationX(value) = 0 AndAlso value <> 0 Then Exit For
+            Threading.Thread.Sleep(500)
+        Next
+        client.RefreshNumericalValues()
+        Return client
+    End Function
+
+    ' J-49/J-50/J-54: the centroid and 4-sigma width read through the client match the spot of the test image.
+    <Fact>
+    Public Sub ReadsCentroidAndFourSigmaOfTheSpot()
+        Dim client As CALVATRAClientHLL = ConnectedClient()
+        Dim frame(,) As Short = client.FrameData
+        Dim x As Double = (RunningProgram.SpotColumn - (frame.GetLength(1) - 1) / 2) * RunningProgram.PixelMM
+        Dim y As Double = ((frame.GetLength(0) - 1) / 2 - RunningProgram.SpotRow) * RunningProgram.PixelMM
+        Assert.InRange(client.CentroidLocationX, x - 0.002, x + 0.002)
+        Assert.InRange(client.CentroidLocationY, y - 0.002, y + 0.002)
+        Dim width As Double = 4 * RunningProgram.SpotSigma * RunningProgram.PixelMM, value As Double
+        Assert.Equal(0, client.GetFourSigmaX(value))
+        Assert.InRange(value, width * 0.97, width * 1.03)
+        Assert.InRange(client.FourSigmaY, width * 0.97, width * 1.03)
+    End Sub
+
+    ' J-51: the automation Gaussian fit finds the 1/e^2 radius w = 2 sigma of the spot.
+    <Fact>
+    Public Sub GaussianFitFindsTheSpotRadius()
+        Dim client As CALVATRAClientHLL = ConnectedClient()
+        Dim w As Double = 2 * RunningProgram.SpotSigma * RunningProgram.PixelMM
+        Assert.InRange(client.GaussGetReadout(0), w * 0.98, w * 1.02)
+    End Sub
+
+    ' J-55: the region of interest set through the client reads back from the camera panel; the old one is put back.
+    <Fact>
+    Public Sub SetsAndReadsBackTheRegionOfInterest()
+        Dim client As New CALVATRAClientHLL()
+        Dim wasOn As Boolean = client.RegionOfInterestEnable
+        Dim old() As Double = {client.RegionOfInterestCenterX, client.RegionOfInterestCenterY, client.RegionOfInterestSizeX, client.RegionOfInterestSizeY}
+        Try
+            client.RegionOfInterestEnable = True
+            client.RegionOfInterestCenterX = 0.4
+            client.RegionOfInterestCenterY = -0.2
+            client.RegionOfInterestSizeX = 1.5
+            client.RegionOfInterestSizeY = 1.2
+            Assert.True(client.RegionOfInterestEnable)
+            Assert.Equal({0.4, -0.2, 1.5, 1.2}, {client.RegionOfInterestCenterX, client.RegionOfInterestCenterY, client.RegionOfInterestSizeX, client.RegionOfInterestSizeY})
+        Finally
+            client.RegionOfInterestCenterX = old(0)
+            client.RegionOfInterestCenterY = old(1)
+            client.RegionOfInterestSizeX = old(2)
+            client.RegionOfInterestSizeY = old(3)
+            client.RegionOfInterestEnable = wasOn
+        End Try
+    End Sub
+
+    ' J-50: a locked frame keeps its number while the camera streams; unlocked, the number moves on.
+    <Fact>
+    Public Sub LockedFrameKeepsItsNumberUntilUnlocked()
+        Dim client As CALVATRAClientHLL = ConnectedClient()
+        Dim locked As Integer
+        Assert.Equal(1, client.LockFrame())
+        Try
+            locked = client.GetFrameNumber()
+            Threading.Thread.Sleep(1500)
+            Assert.Equal(locked, client.GetFrameNumber())
+        Finally
+            Assert.Equal(1, client.UnlockFrame())
+        End Try
+        Threading.Thread.Sleep(1500)
+        Assert.NotEqual(locked, client.GetFrameNumber())
+    End Sub
+
+    ' J-54: with the numeric display closed the client answers NumericDisplayNotOpen (302); the display is then
+    ' added again as the Add dialog does, where it was.
+    <Fact>
+    Public Sub ReportsNumericDisplayNotOpen()
+        Dim client As New CALVATRAClientHLL()
+        Dim lo As CALVATRAComClass = client.LowLevelClient
+        Dim main As Object = mProgram.MainForm()
+        Dim panel As Object = lo.GetProperty(main, "ActiveControlPanel")
+        Dim table As Object = NumericDisplay(lo, main)
+        Dim bounds As Object = lo.GetProperty(table, "Bounds")
+        lo.InvokeMethod(table, "Close", Nothing)
+        Try
+            Dim value As Double
+            Assert.Equal(302, client.GetCentroidLocationX(value))
+        Finally
+            lo.InvokeMethod(panel, "AddDlg_AddResultsTable", Nothing)
+            lo.SetProperty(NumericDisplay(lo, main), "Bounds", bounds)
+        End Try
+    End Sub
+
+    Private Shared Function NumericDisplay(ByVal lo As CALVATRAComClass, ByVal main As Object) As Object
+        For Each child As Windows.Forms.Form In lo.GetProperty(main, "MdiChildren")
+            If child.Text = "Numerical Values 1" Then Return child
+        Next
+        Return Nothing
+    End Function
+End Class
