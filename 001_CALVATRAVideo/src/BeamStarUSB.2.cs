@@ -691,6 +691,7 @@ namespace CALVATRA.Video
 			frame.XMagnification = mXMagnification;
 			frame.YMagnification = mYMagnification;
 			frame.EnergyDensityMultiplier = mEnergyDensityMultiplier;
+			frame.Background_Frame = mBackgroundFrame;
 			frame.SerialNumber = ++mFrameNumber;
 			frame.TimeStamp = DateTime.Now;
 			frame.Setting = new ArrayList();

@@ -735,7 +735,11 @@ Partial Class ControlPanel
             PanelImageDescription.strImageName = strFileName & ".png"
             PanelImageDescription.nWidth = tmp.Width
             PanelImageDescription.nHeight = tmp.Height
-            tmp.Save(strPath & "\" & strFileName & ".png", imageFormat)
+            ' Through a stream: a file name given to Save reaches Mono's native GDI+ without its
+            ' path mapping, so the backslashes in the name would not separate folders.
+            Using str As New IO.FileStream(strPath & "\" & strFileName & ".png", IO.FileMode.Create)
+                tmp.Save(str, imageFormat)
+            End Using
         Catch ExcepIO As System.IO.IOException
             If LogErrors And LogExceptions Then
                 LogExceptionToErrorLog(ExcepIO, Me, "ReportGetTabInfoGraphical 1")

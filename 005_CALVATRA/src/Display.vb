@@ -420,6 +420,8 @@ Partial Friend Class Display
         Catch ex As Exception
             If LogErrors And LogExceptions Then LogExceptionToErrorLog(ex, Me, "Display_Load")
         End Try
+        ' Asks for the first paint: under Mono a window that its graph covers gets none otherwise.
+        Me.Invalidate()
     End Sub
 
     Private Sub Display_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
@@ -436,6 +438,8 @@ Partial Friend Class Display
                 Catch ex As Exception
                     If LogErrors And LogExceptions Then LogExceptionToErrorLog(ex, Me, "Display_Paint 0")
                 End Try
+                ' Asks for the next paint, which under Mono disabling the window does not bring.
+                Me.Invalidate()
             ElseIf mStartupStep = 1 Then
                 mStartupStep = 2
                 Try
@@ -524,7 +528,9 @@ Partial Friend Class Display
             DisplayImageSettings.strImageName = DisplayName & ".png"
             DisplayImageSettings.nWidth = DisplayBitmap.Width
             DisplayImageSettings.nHeight = DisplayBitmap.Height
-            DisplayBitmap.Save(strTempDirPath & "\" & DisplayName & ".png", control_ImageFilter)
+            Using str As New IO.FileStream(strTempDirPath & "\" & DisplayName & ".png", IO.FileMode.Create)
+                DisplayBitmap.Save(str, control_ImageFilter)
+            End Using
 
             ImagesList.Add(Report.ImageNumEnum.DisplayImage, DisplayImageSettings) 'Add image of whole Display screen to list of images to print
             If Not IsNothing(mPropertyPage) Then 'Test before using 'mPropertyPage.Text
@@ -542,7 +548,9 @@ Partial Friend Class Display
                 control_imageSettings.strImageName = ControlName & ".png"
                 control_imageSettings.nWidth = DisplayBitmap.Width
                 control_imageSettings.nHeight = DisplayBitmap.Height
-                DisplayBitmap.Save(strTempDirPath & "\" & ControlName & ".png", control_ImageFilter)
+                Using str As New IO.FileStream(strTempDirPath & "\" & ControlName & ".png", IO.FileMode.Create)
+                    DisplayBitmap.Save(str, control_ImageFilter)
+                End Using
 
                 ImagesList.Add(Report.ImageNumEnum.ControlImage, control_imageSettings) 'Add image of control panel page to list of images to print
             End If

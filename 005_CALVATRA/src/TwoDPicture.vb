@@ -3486,7 +3486,9 @@ Friend Class TwoDPicture
                 Ci.strImageName = strWindowText + ".png"
                 Ci.nWidth = myimage.Width
                 Ci.nHeight = myimage.Height
-                myimage.Save(strTempDirPath + "\" + strWindowText + ".png", imageFormat)
+                Using str As New IO.FileStream(strTempDirPath + "\" + strWindowText + ".png", IO.FileMode.Create)
+                    myimage.Save(str, imageFormat)
+                End Using
                 ImagesList.Add(KeyIndex1, Ci)
             End If
 

@@ -118,6 +118,9 @@ Friend Module Util
         ' Refresh forces a synchronous repaint, so the form is drawn at its new place before its
         ' pixels are copied.
         frm.Focus()
+        ' Lets a dialog that has just closed over the form leave the screen first (under Mono
+        ' the X server only hears of it from the message loop).
+        System.Windows.Forms.Application.DoEvents()
         frm.Refresh()
 
         Dim bmp As Bitmap = _
@@ -324,8 +327,9 @@ Friend Module Util
             For nIndex = strFiles.GetUpperBound(0) To strFiles.GetLowerBound(0) Step -1
                 strTemp = strFiles(nIndex)
                 'Remove the path for file
-                nIndex2 = strTemp.LastIndexOf("\"c)
-                ' Drops the folder part, so only the bare file name is cut down.
+                nIndex2 = strTemp.LastIndexOfAny(New Char() {"\"c, "/"c})
+                ' Drops the folder part, so only the bare file name is cut down. Under Mono a
+                ' "/" comes before the file name, after any backslashes of the folder given.
                 If nIndex2 >= 0 Then
                     strTemp = strTemp.Remove(0, nIndex2 + 1)
                 End If

@@ -667,6 +667,9 @@ namespace CALVATRA.Video {
             } finally {
                 bitmap.UnlockBits(data);
             }
+            // The resolution carries the size of a picture pixel (25.4 mm an inch), which the
+            // picture box reads back to turn its pixels into millimetres.
+            bitmap.SetResolution((float)(25.4 * scaleWidth / mPixelWidth), (float)(25.4 * scaleHeight / mPixelHeight));
             return bitmap;
         }
 

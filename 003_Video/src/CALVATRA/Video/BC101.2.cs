@@ -311,7 +311,9 @@ namespace CALVATRA.Video
       Check(Module.flycaptureSetTrigger(*mContext, mExternalTrigger, mRisingEdge ? 1 : 0, 0, 0, 0), "NewTrigger");
       if (BuildTriggerSetupWord())
         SendSetupWordToTriggerHardware();
-      raise_ExternalTriggerSwitchedTo(this, new BooleanEventArgs(mExternalTrigger));
+      // the panel clears its trigger box on this event, so it tells only of the trigger going off
+      if (!mExternalTrigger)
+        raise_ExternalTriggerSwitchedTo(this, new BooleanEventArgs(mExternalTrigger));
     }
 
     /// <summary>
@@ -654,6 +656,7 @@ namespace CALVATRA.Video
       frame.XMagnification = mXMagnification;
       frame.YMagnification = mYMagnification;
       frame.EnergyDensityMultiplier = mEnergyDensityMultiplier;
+      frame.Background_Frame = mBackgroundFrame;
       frame.SerialNumber = ++mFrameNumber;
       frame.TimeStamp = DateTime.Now;
       frame.Setting = new ArrayList();

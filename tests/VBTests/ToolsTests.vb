@@ -1,0 +1,201 @@
+Public Class MSquareFitTests
+    ' J-33: widths on a caustic of known waist (0.5 mm), full divergence (2 mrad) and waist position
+    ' (600 mm) come back from MSquareStats.MSquare.Calculate, and M² = pi W theta / (4 lambda).
+    <Fact>
+    Public Sub CalculateRecoversTheCausticItWasGiven()
+        Dim m As Object = Activator.CreateInstance(Type.GetType("CALVATRA.MSquareStats+MSquare, valsalio", True))
+        For z As Double = 400 To 800 Step 25
+            Dim w As Double = Math.Sqrt(0.5 ^ 2 + 0.002 ^ 2 * (z - 600) ^ 2)
+            m.AddSample(w, 1.5 * w, z)
+        Next
+        m.Calculate()
+        Assert.Equal(0.5, CDbl(m.ArtificialWaist(Axis.X)), 4)
+        Assert.Equal(0.75, CDbl(m.ArtificialWaist(Axis.Y)), 4)
+        Assert.Equal(600, CDbl(m.ArtificialWaistLoc(Axis.X)), 2)
+        Assert.Equal(250, CDbl(m.ArtificialRayleigh(Axis.X)), 1)
+        Assert.Equal(Math.PI * 0.5 * 0.002 / 4 / 632.8 * 1000000.0, CDbl(m.M2(Axis.X)), 3)
+        Assert.Equal(2.25 * CDbl(m.M2(Axis.X)), CDbl(m.M2(Axis.Y)), 3)
+    End Sub
+End Class
+
+<Collection("Program")>
+Public Class ToolsProgramTests
+    Private ReadOnly mProgram As RunningProgram
+    Private ReadOnly c As CALVATRAComClass
+    ' The stand-in frame is centred on column 639.5, so the spot's centroid lies 60.5 pixels to the right.
+    Private Const CentroidXMicrons As Double = (RunningProgram.SpotColumn - 639.5) * RunningProgram.PixelMM * 1000
+
+    Public Sub New(ByVal program As RunningProgram)
+        mProgram = program
+        c = program.Client
+    End Sub
+
+    ' Calls a parameterless method of the panel (an empty argument list would be taken as an event handler's).
+    Private Function Launch(ByVal method As String, ByVal title As String) As Object
+        c.InvokeMethod(c.GetProperty(mProgram.MainForm(), "ActiveControlPanel"), method, Nothing)
+        For Each child As Object In c.GetProperty(mProgram.MainForm(), "MdiChildren")
+            If c.GetProperty(child, "Text") = title Then Return child
+        Next
+        Throw New Xunit.Sdk.XunitException(title & " did not open")
+    End Function
+
+    Private Function WaitForText(ByVal label As Object) As String
+        Dim text As String = ""
+        For i As Integer = 1 To 60
+            text = c.GetProperty(label, "Text")
+            If text <> "" AndAlso text <> "0.0" Then Exit For
+            Threading.Thread.Sleep(500)
+        Next
+        Return text
+    End Function
+
+    ' J-31: the beam wander window tracks the spot's centroid.
+    <Fact>
+    Public Sub BeamWanderShowsTheSpotCentroid()
+        Dim bw As Object = Launch("LaunchBeamWander", "Beam Wander 1")
+        Try
+            Assert.Equal(CentroidXMicrons, CDbl(WaitForText(c.GetField(bw, "_CentroidXLabel"))), 0)
+        Finally
+            c.InvokeMethod(bw, "Close", Nothing)
+        End Try
+    End Sub
+
+    ' J-32: the Log check box writes WL<serial>_0001.csv with the samples and ends it with "Log Ended".
+    <Fact>
+    Public Sub BeamWanderLogWritesSamplesAndEnds()
+        Dim bw As Object = Launch("LaunchBeamWander", "Beam Wander 1")
+        Try
+            WaitForText(c.GetField(bw, "_CentroidXLabel"))
+            Dim check As Object = c.GetField(c.GetField(bw, "mPp"), "_LogDataCheckBox")
+            c.SetProperty(check, "Checked", True)
+            Threading.Thread.Sleep(3500)
+            c.SetProperty(check, "Checked", False)
+        Finally
+            c.InvokeMethod(bw, "Close", Nothing)
+        End Try
+        Dim lines() As String = IO.File.ReadAllLines(IO.Path.Combine(mProgram.Folder, "Logs", "WL62001_0001.csv"))
+        Assert.StartsWith("Time,,Centroid", lines(0))
+        Assert.Equal(CentroidXMicrons, CDbl(lines(3).Split(","c)(2)), 0)
+        Assert.EndsWith(",Log Ended", lines(lines.Length - 1))
+    End Sub
+
+    ' J-34: the double peak window measures both beams of the frame (here the one spot twice).
+    <Fact>
+    Public Sub DoublePeakMeasuresTheBeams()
+        Dim dp As Object = Launch("LaunchDoublepeak", "Double Peak")
+        Try
+            Assert.Equal(CentroidXMicrons / 1000, CDbl(WaitForText(c.GetField(c.GetField(dp, "_Beam1ResultsPanel"), "_CentroidXLabel"))), 1)
+        Finally
+            c.InvokeMethod(dp, "Close", Nothing)
+        End Try
+    End Sub
+
+    ' J-43: master alignment to the beam axis reaches the open results table, and back.
+    <Fact>
+    Public Sub MasterAlignmentReachesTheResultsTable()
+        Dim label As Object = Nothing
+        For Each child As Object In c.GetProperty(mProgram.MainForm(), "MdiChildren")
+            If c.GetProperty(child, "Text") = "Numerical Values 1" Then label = c.GetField(c.GetField(child, "_mPp"), "_AxisAlignedLabel")
+        Next
+        c.SetProperty(mProgram.MainForm(), "MasterAlignment", CALVATRA.AlignmentType.BeamAxis)
+        Try
+            Assert.Equal("Beam Axis", c.GetProperty(label, "Text"))
+        Finally
+            c.SetProperty(mProgram.MainForm(), "MasterAlignment", CALVATRA.AlignmentType.DefaultXY)
+        End Try
+        Assert.Equal("Default XY", c.GetProperty(label, "Text"))
+    End Sub
+
+    ' J-42: starting the error log writes the next Logs\ErrNNNN.log with its diagnostic header.
+    <Fact>
+    Public Sub ErrorLogStartsANumberedLog()
+        Dim logs As String = IO.Path.Combine(mProgram.Folder, "Logs")
+        Dim before As Integer = If(IO.Directory.Exists(logs), IO.Directory.GetFiles(logs, "Err*.log").Length, 0)
+        c.InvokeMethod(mProgram.MainForm(), "StartErrorLogging", Nothing)
+        c.InvokeMethod(mProgram.MainForm(), "StopErrorLogging", Nothing)
+        Dim log As String = IO.Path.Combine(logs, "Err" & (before + 1).ToString("d4") & ".log")
+        Assert.StartsWith("MachineName: ", IO.File.ReadAllLines(log)(0))
+    End Sub
+End Class
+
+Public Class ToolsDialogTests
+    Private Const Flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
+
+    Private Shared Function Member(ByVal o As Object, ByVal name As String) As Object
+        Dim p As Reflection.PropertyInfo = o.GetType().GetProperty(name, Flags)
+        If p IsNot Nothing Then Return p.GetValue(o)
+        Return o.GetType().GetField(name, Flags).GetValue(o)
+    End Function
+
+    Private Shared Sub Click(ByVal dialog As Object, ByVal handler As String)
+        dialog.GetType().GetMethod(handler, Flags).Invoke(dialog, New Object() {Nothing, EventArgs.Empty})
+    End Sub
+
+    ' Loads a pass/fail dialog with fresh limits, ticks one check with the range 1.5..2.5 and presses OK,
+    ' as the "..." button beside a display's Pass/Fail box does; returns the limits it wrote.
+    Private Shared Function SetLimits(ByVal dialogType As String, ByVal dataType As String, ByVal check As String, ByVal min As String, ByVal max As String) As Object
+        Dim data As Object = Activator.CreateInstance(Type.GetType("CALVATRA.PassFailData+" & dataType & ", valsalio", True))
+        Using dialog As Windows.Forms.Form = CType(Activator.CreateInstance(Type.GetType("CALVATRA." & dialogType & ", valsalio", True)), Windows.Forms.Form)
+            dialog.GetType().GetProperty(dataType.Replace("PassFailData", "PFData"), Flags).SetValue(dialog, data)
+            dialog.GetType().GetMethod("OnLoad", Flags).Invoke(dialog, New Object() {EventArgs.Empty})
+            Member(dialog, check).Checked = True
+            Member(dialog, min).Value = 1.5D
+            Member(dialog, max).Value = 2.5D
+            Click(dialog, "ok_Click")
+            Assert.Equal(Windows.Forms.DialogResult.OK, dialog.DialogResult)
+        End Using
+        Return data
+    End Function
+
+    ' J-36: numeric limits for the results table.
+    <Fact>
+    Public Sub NumericPassFailDialogStoresTheLimits()
+        Dim data As Object = SetLimits("NumericPassFailDialog", "NumericPassFailData", "CBTotalPower", "MinTotalPower", "MaxTotalPower")
+        Assert.True(data.bTotalPowerActive)
+        Assert.Equal(1.5, data.dMinTotalPower)
+        Assert.Equal(2.5, data.dMaxTotalPower)
+    End Sub
+
+    ' J-37: Gaussian fit limits.
+    <Fact>
+    Public Sub GaussianPassFailDialogStoresTheLimits()
+        Dim data As Object = SetLimits("GaussianPassFailDialog", "GaussianPassFailData", "CBW", "MinW", "MaxW")
+        Assert.True(data.bWActive)
+        Assert.Equal(1.5, data.dMinW)
+        Assert.Equal(2.5, data.dMaxW)
+    End Sub
+
+    ' J-38: top-hat fit limits.
+    <Fact>
+    Public Sub TopHatPassFailDialogStoresTheLimits()
+        Dim data As Object = SetLimits("TopHatPassFailDialog", "TopHatPassFailData", "CBTopHatFit", "MinTopHatFit", "MaxTopHatFit")
+        Assert.True(data.bTopHatFitPerActive)
+        Assert.Equal(1.5, data.dMinTopHatFitPer)
+        Assert.Equal(2.5, data.dMaxTopHatFitPer)
+    End Sub
+
+    ' J-41: OK in the options dialog stores the .csv culture choice in the program's settings.
+    <Fact>
+    Public Sub OptionsDialogStoresTheCsvCulture()
+        Dim setting As Reflection.FieldInfo = Type.GetType("CALVATRA.Common, valsalio", True).GetField("gl_bCsvLocalCulture", Flags)
+        Dim before As Boolean = setting.GetValue(Nothing)
+        Try
+            Using dialog As New CALVATRA.OptionsDialog
+                Member(dialog, If(before, "EnglishRadioButton", "LocalRadioButton")).Checked = True
+                Click(dialog, "OKButton_Click")
+            End Using
+            Assert.Equal(Not before, setting.GetValue(Nothing))
+        Finally
+            setting.SetValue(Nothing, before)
+        End Try
+    End Sub
+
+    ' J-45: the about box names the program's version.
+    <Fact>
+    Public Sub AboutBoxShowsTheVersion()
+        Using about As New CALVATRA.AboutBox
+            Dim version As Version = GetType(CALVATRA.AboutBox).Assembly.GetName().Version
+            Assert.Equal("BeamStar  Version " & version.Major & "." & version.Minor.ToString("d2") & "    Build " & version.Build, Member(about, "VersionLabel").Text)
+        End Using
+    End Sub
+End Class
