@@ -489,7 +489,8 @@ namespace CALVATRA.Video
 				return;
 			}
 			int peak = PixelMaxValue();
-			double full = mNumberOfGreyLevels - 1;
+			// two-byte pixels carry the value left-aligned in 16 bits
+			double full = (mBytesPerPixel == 2) ? 65535.0 : 255.0;
 			AutoExposureDirection direction;
 			if (peak < 0)
 			{

@@ -24,9 +24,8 @@ Friend Class CameraControlPanel
     ''' </summary>
     Private mCameraInUse As Mutex
     ''' <summary>
-    ''' Manual-reset event that ZeroBackgroundThread waits on. The
-    ''' CompatibleBackgroundReferenceFrameAvailable handler pulses it: Set, yield, Reset. So only a
-    ''' thread already waiting is released.
+    ''' Manual-reset event that ZeroBackgroundThread resets before requesting the reference and then
+    ''' waits on. The CompatibleBackgroundReferenceFrameAvailable handler sets it.
     ''' </summary>
     Private mGettingBackgroundReference As New ManualResetEvent(False)
     ''' <summary>
@@ -835,6 +834,7 @@ Friend Class CameraControlPanel
         Thread.Sleep(200)
         ' The number of reference frames comes from the same Frames box that UpdateWillTake uses
         ' for its time estimate.
+        mGettingBackgroundReference.Reset()
         mCamera.AcquireBackgroundReference(FramesIntegerTextBox.Value)
         mGettingBackgroundReference.WaitOne()
         MessageBox.Show(Me, "Now unblock the beam")
@@ -2162,7 +2162,7 @@ Friend Class CameraControlPanel
     ''' <summary>
     ''' The checkbox's enabled state follows the event, and its check follows the camera's
     ''' subtraction state. During the zero procedure a compatible frame also turns subtraction on.
-    ''' The wait in ZeroBackgroundThread is then released by pulsing the event.
+    ''' The wait in ZeroBackgroundThread is then released by setting the event.
     ''' </summary>
     Private Sub mCamera_CompatibleBackgroundReferenceFrameAvailable(ByVal sender As Object, ByVal e As BooleanEventArgs) Handles mCamera.CompatibleBackgroundReferenceFrameAvailable
         '   Three senrios with bValue = 1:
@@ -2180,10 +2180,6 @@ Friend Class CameraControlPanel
             SubtractReferenceCheckBox.Checked = True
         End If
         mGettingBackgroundReference.Set()
-        ' Sleep(0) yields the rest of the time slice so a waiting thread can run before the event
-        ' is reset.
-        Thread.Sleep(0)
-        mGettingBackgroundReference.Reset()
     End Sub
 
     Private Sub mCamera_AcquireBackgroundReferenceFrameCount(ByVal sender As Object, ByVal e As IntegerEventArgs) Handles mCamera.AcquireBackgroundReferenceFrameCount

@@ -728,6 +728,8 @@ Partial Class ControlPanel
             ' Focus and a synchronous Refresh make the newly selected page paint before its window
             ' is captured.
             Me.Focus()
+            Me.Activate() ' to the front, as Focus does under Windows (see Util.CaptureWindowInside)
+            System.Windows.Forms.Application.DoEvents()
             Me.TabControl1.Refresh()
             tmp = Util.CaptureWindow(Me.TabControl1.SelectedTab.Handle)
             Dim strFileName As String = "Control_Panel " & Me.TabControl1.SelectedTab.Text

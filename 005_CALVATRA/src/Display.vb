@@ -538,6 +538,8 @@ Partial Friend Class Display
                 mSupervisor.TabControl1.SelectedTab = mPropertyPage
                 mPropertyPage.Refresh()
                 mSupervisor.Focus()  ' separates keyboard focus from 'FindControl' with image of window open in ReportDocument
+                mSupervisor.Activate() ' to the front, as Focus does under Windows (see Util.CaptureWindowInside)
+                System.Windows.Forms.Application.DoEvents()
                 mSupervisor.Refresh()
 
                 'Now snap control panel page that is selected in "mSupervisor"

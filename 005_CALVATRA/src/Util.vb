@@ -118,6 +118,8 @@ Friend Module Util
         ' Refresh forces a synchronous repaint, so the form is drawn at its new place before its
         ' pixels are copied.
         frm.Focus()
+        ' Focus brings an MDI child to the front under Windows; Mono's needs Activate for that.
+        frm.Activate()
         ' Lets a dialog that has just closed over the form leave the screen first (under Mono
         ' the X server only hears of it from the message loop).
         System.Windows.Forms.Application.DoEvents()

@@ -143,7 +143,8 @@ int bsusbcaptureGetCurrentVideoMode(void *ctx, int *width, int *height)
     return OK;
 }
 
-/* mode: 0 = 8-bit pixels, 1 = 12-bit values in 16-bit words, 2 = 12 bits left-aligned in 16. */
+/* mode: 0 = 8-bit pixels, 1 = 12-bit, 2 = 12 bits padded to 16; both 12-bit modes deliver 16-bit words
+   with the value left-aligned, the scale on which the program reads them (dark level = setting * 16). */
 int bsusbcaptureStartCustomImage(void *ctx, unsigned int posX, unsigned int posY, unsigned int width,
                                  unsigned int height, unsigned int mode, float frameRate)
 {
@@ -242,7 +243,7 @@ int bsusbcaptureGrabImage(void *ctx, BSUSBCaptureImage *image)
     if (standin_fill(data, c->width, c->height, image->rowBytes, bpp, maxValue, c->posX, c->posY,
                      (c->shutter / 10.0) * pow(10.0, c->gain / 200.0)) != 0)
         return ERR_IMAGE;
-    if (c->mode == 2)
+    if (c->mode != 0)
         for (y = 0; y < c->height; y++)
             for (x = 0; x < c->width; x++)
                 ((unsigned short *)(data + (size_t)y * image->rowBytes))[x] <<= 4;

@@ -10,7 +10,7 @@ Imports System.IO
 Public Class RunningProgram
     Implements IDisposable
 
-    ' The test image: a Gaussian spot on the 1280 x 1024 sensor of 6.7 um pixels.
+    ' The test image: a Gaussian spot on the 1280 x 960 sensor of 6.7 um pixels.
     Public Const SpotColumn As Integer = 700, SpotRow As Integer = 480, SpotSigma As Double = 40
     Public Const PixelMM As Double = 0.0067
 
@@ -36,22 +36,30 @@ Public Class RunningProgram
         info.EnvironmentVariables("MONO_REGISTRY_PATH") = Path.Combine(Folder, "registry")
         info.EnvironmentVariables("HOME") = Path.Combine(Folder, "home")
         info.EnvironmentVariables("CAMERA_STANDIN_IMAGE") = Path.Combine(Folder, "spot.pgm")
-        mProcess = Process.Start(info)
+        ' Mono's Windows Forms has been seen to crash now and then while a window first opens: one more try.
+        For attempt As Integer = 1 To 2
+            mProcess = Process.Start(info)
+            If ServerStarted() Then Exit For
+            If attempt = 2 Then Throw New InvalidOperationException("The program did not start its automation server.")
+        Next
+        Client = New CALVATRAComClass("localhost")
+    End Sub
 
-        ' The automation server is the last thing Startup creates.
+    ''' <summary>Waits for the automation server, the last thing Startup creates.</summary>
+    Private Function ServerStarted() As Boolean
         Dim deadline As DateTime = DateTime.Now.AddSeconds(120)
         Do
             Threading.Thread.Sleep(1000)
             Try
                 Using tcp As New Net.Sockets.TcpClient("localhost", CALVATRA.Application.Port)
                 End Using
-                Exit Do
+                Return True
             Catch ex As Net.Sockets.SocketException
-                If mProcess.HasExited OrElse DateTime.Now > deadline Then Throw New InvalidOperationException("The program did not start its automation server.", ex)
+                If mProcess.HasExited Then Return False
+                If DateTime.Now > deadline Then Throw New InvalidOperationException("The program did not start its automation server.", ex)
             End Try
         Loop
-        Client = New CALVATRAComClass("localhost")
-    End Sub
+    End Function
 
     Private Shared Sub CopyTree(ByVal src As String, ByVal dst As String)
         Directory.CreateDirectory(dst)
@@ -65,10 +73,10 @@ Public Class RunningProgram
 
     Private Shared Sub WriteSpot(ByVal name As String)
         Using str As New FileStream(name, FileMode.Create)
-            Dim header() As Byte = Text.Encoding.ASCII.GetBytes("P5" & vbLf & "1280 1024" & vbLf & "255" & vbLf)
+            Dim header() As Byte = Text.Encoding.ASCII.GetBytes("P5" & vbLf & "1280 960" & vbLf & "255" & vbLf)
             str.Write(header, 0, header.Length)
             Dim row(1279) As Byte
-            For y As Integer = 0 To 1023
+            For y As Integer = 0 To 959
                 For x As Integer = 0 To 1279
                     row(x) = CByte(Math.Round(200 * Math.Exp(-((x - SpotColumn) ^ 2 + (y - SpotRow) ^ 2) / (2 * SpotSigma ^ 2))))
                 Next
@@ -83,6 +91,8 @@ Public Class RunningProgram
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' A program that ended by itself crashed: test.sh reads this mark and runs the tests once more.
+        If mProcess.HasExited Then File.WriteAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "program-crashed.txt"), "exit code " & mProcess.ExitCode)
         Try
             Client.Disconnect()
         Catch

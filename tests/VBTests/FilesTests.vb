@@ -1,0 +1,142 @@
+''' <summary>
+''' Files (issues 7 and 9): playing back the recorded buffer, settings files, the report's pictures and
+''' saving a display, through the code behind the program's file dialogs, given a path.
+''' </summary>
+<Collection("Program")>
+Public Class FilesTests
+    Private ReadOnly mProgram As RunningProgram
+    Private ReadOnly c As CALVATRAComClass
+
+    Public Sub New(ByVal program As RunningProgram)
+        mProgram = program
+        c = program.Client
+    End Sub
+
+    Private Function Panel() As Object
+        Return c.GetProperty(mProgram.MainForm(), "ActiveControlPanel")
+    End Function
+
+    Private Function Child(ByVal title As String) As Object
+        For Each f As Object In c.GetProperty(mProgram.MainForm(), "MdiChildren")
+            If c.GetProperty(f, "Text") = title Then Return f
+        Next
+        Return Nothing
+    End Function
+
+    Private Function TableFrameNumber() As Integer
+        Dim grid As Array = c.GetField(Child("Numerical Values 1"), "mGrid")
+        Return CInt(c.GetProperty(grid.GetValue(0, 2), "Text"))
+    End Function
+
+    ' J-08: after Stop the buffered frames play back: Next steps one frame, Play runs to the newest.
+    <Fact>
+    Public Sub StoppedBufferPlaysBack()
+        Dim p As Object = Panel()
+        c.InvokeMethod(p, "StopButton_Click")
+        Try
+            Threading.Thread.Sleep(1500)
+            c.InvokeMethod(p, "ShowVideoControl", Nothing)
+            Dim first As Integer = CInt(c.GetProperty(c.GetProperty(p, "FirstFrameLabel"), "Text"))
+            Dim last As Integer = CInt(c.GetProperty(c.GetProperty(p, "LastFrameLabel"), "Text"))
+            Assert.True(last > first)
+            c.SetProperty(c.GetProperty(p, "SeekTrackBar"), "Value", first - last)
+            c.InvokeMethod(c.GetProperty(p, "NextButton"), "OnClick", EventArgs.Empty)
+            Threading.Thread.Sleep(1000)
+            Assert.Equal(first + 1, TableFrameNumber())
+            c.InvokeMethod(c.GetProperty(p, "PlayButton"), "OnClick", EventArgs.Empty)
+            For i As Integer = 1 To 40
+                If Not c.GetField(p, "mPlaybackActive") Then Exit For
+                Threading.Thread.Sleep(500)
+            Next
+            Assert.Equal(last, TableFrameNumber())
+        Finally
+            c.InvokeMethod(c.GetProperty(p, "VideoTabHideButton"), "OnClick", EventArgs.Empty)
+            c.InvokeMethod(p, "StartButton_Click")
+        End Try
+    End Sub
+
+    ' J-11: the settings file holds the header, the camera's serial number and one block per display.
+    <Fact>
+    Public Sub SavesSettingsWithSerialAndDisplays()
+        Dim name As String = IO.Path.Combine(mProgram.Folder, "saved.ooi")
+        c.InvokeMethod(Panel(), "SaveConfigurationSettings", name)
+        Dim lines() As String = IO.File.ReadAllLines(name)
+        Assert.Equal(New String() {"CALVATRA", "CameraControlPanel Init", "Version 0000", "SerialNo 62001"}, New ArraySegment(Of String)(lines, 0, 4))
+        Assert.Contains("   Type=CALVATRA.TwoDPicture", lines)
+        Assert.Contains("   Type=CALVATRA.ResultsTable", lines)
+    End Sub
+
+    ' J-10: opening the camera with a settings file applies its values and re-creates its displays.
+    <Fact>
+    Public Sub OpensCameraWithSettingsFile()
+        Dim main As Object = mProgram.MainForm()
+        Dim saved As String = IO.Path.Combine(mProgram.Folder, "before.ooi")
+        Dim changed As String = IO.Path.Combine(mProgram.Folder, "changed.ooi")
+        c.InvokeMethod(Panel(), "SaveConfigurationSettings", saved)
+        Dim text As String = IO.File.ReadAllText(saved)
+        Assert.Contains("PlaybackSpeed=100", text)
+        IO.File.WriteAllText(changed, text.Replace("PlaybackSpeed=100", "PlaybackSpeed=55"))
+        Try
+            Reopen(main, changed)
+            Assert.Equal("55", c.GetProperty(c.GetProperty(Panel(), "PlaybackSpeedLabel"), "Text"))
+        Finally
+            Reopen(main, saved)
+        End Try
+        Assert.Equal("100", c.GetProperty(c.GetProperty(Panel(), "PlaybackSpeedLabel"), "Text"))
+    End Sub
+
+    Private Sub Reopen(ByVal main As Object, ByVal settings As String)
+        c.InvokeMethod(main, "CloseCamera", Nothing)
+        Threading.Thread.Sleep(2000)
+        c.InvokeMethod(main, "OpenCamera", settings, "")
+        For i As Integer = 1 To 60
+            If Child("Numerical Values 1") IsNot Nothing Then Exit For
+            Threading.Thread.Sleep(500)
+        Next
+        Assert.NotNull(Child("Numerical Values 1"))
+        Threading.Thread.Sleep(2000)
+    End Sub
+
+    ' J-39: the report's pictures, the Camera Format tab and a display with its tab, are written as
+    ' PNG files into the report's folder, named as the program builds it (with backslashes).
+    <Fact>
+    Public Sub ReportPicturesAreWritten()
+        Dim dir As String = mProgram.Folder & "\tmp027\"
+        IO.Directory.CreateDirectory(IO.Path.Combine(mProgram.Folder, "tmp027"))
+        Dim tab As Object = [Enum].ToObject(Type.GetType("CALVATRA.ControlPanel+TabPageType, valsalio", True), 0)
+        Assert.True(c.InvokeMethod(Panel(), "ReportGetTabInfoGraphical", tab, False, dir, New Report.strcImageDescription))
+        Assert.True(c.InvokeMethod(Child("Numerical Values 1"), "ReportGetInfoGraphical", dir, New Collections.SortedList))
+        For Each name As String In {"Control_Panel_Camera_Format", "Numerical_Values_1", "Control_Panel_Numerical_Values_1"}
+            Using bmp As New Drawing.Bitmap(IO.Path.Combine(mProgram.Folder, "tmp027", name & ".png"))
+                Assert.True(bmp.Width > 100 And bmp.Height > 100)
+            End Using
+        Next
+    End Sub
+
+    ' J-40: the 2D display saves its picture, and its full frame as pixel values peaking on the spot.
+    <Fact>
+    Public Sub SavesTwoDPictureAndPixelData()
+        Dim display As Object = Child("2D Display 1")
+        Dim png As String = IO.Path.Combine(mProgram.Folder, "display.png")
+        Dim csv As String = IO.Path.Combine(mProgram.Folder, "display.csv")
+        c.InvokeMethod(display, "AutomSaveFrameToPictureFile", png, 1)
+        Using bmp As New Drawing.Bitmap(png)
+            Assert.Equal(CInt(c.GetProperty(display, "Width")), bmp.Width)
+        End Using
+        c.InvokeMethod(display, "SavePixelDataToTextFile", csv, 1)
+        Dim lines() As String = IO.File.ReadAllLines(csv)
+        Assert.Equal("Pixel Width,,0.0067,mm", lines(0))
+        ' The spot's brightest pixels (a few share the top value) centre on its column and row.
+        Dim best As Integer = -1, n As Integer, sumRow As Integer, sumColumn As Integer
+        For y As Integer = 6 To lines.Length - 1
+            Dim cells() As String = lines(y).Split(","c)
+            For x As Integer = 1 To cells.Length - 1
+                If cells(x) = "" Then Continue For
+                If CInt(cells(x)) > best Then best = CInt(cells(x)) : n = 0 : sumRow = 0 : sumColumn = 0
+                If CInt(cells(x)) = best Then n += 1 : sumRow += CInt(cells(0)) : sumColumn += x - 1
+            Next
+        Next
+        Assert.Equal(RunningProgram.SpotColumn, sumColumn / n, 0)
+        Assert.Equal(RunningProgram.SpotRow, sumRow / n, 0)
+    End Sub
+End Class
