@@ -45,18 +45,15 @@ Namespace AxCW3DGraphLib
     Public Delegate Sub _DCWGraph3DEvents_MouseDownEventHandler(ByVal sender As Object, ByVal e As _DCWGraph3DEvents_MouseDownEvent)
 
     Public Class AxCWGraph3D
-        Inherits Control
-        Implements ISupportInitialize
+        Inherits CWGraphs.GraphControl
 
         Public Event Rotate As _DCWGraph3DEvents_RotateEventHandler
         Public Event Zoom As _DCWGraph3DEvents_ZoomEventHandler
         Public Event Pan As _DCWGraph3DEvents_PanEventHandler
         Public Event MouseDownEvent As _DCWGraph3DEvents_MouseDownEventHandler
 
-        Private ReadOnly mSyncRoot As New Object
         Private ReadOnly mAxes As CW3DGraphLib.CWAxes3D
         Private ReadOnly mPlots As New CW3DGraphLib.CWPlots3D
-        Private mOcxState As AxHost.State
         Private mX() As Double
         Private mY() As Double
         Private mZ(,) As Double
@@ -75,28 +72,10 @@ Namespace AxCW3DGraphLib
         Private mFastDraw As Boolean
         Private mProjectionStyle As CW3DGraphLib.CWGraph3DProjectionStyles = CW3DGraphLib.CWGraph3DProjectionStyles.cwOrthographic
         Private mLastMouse As Point
-        Private mRedrawPending As Boolean
 
         Public Sub New()
-            SetStyle(ControlStyles.AllPaintingInWmPaint Or ControlStyles.OptimizedDoubleBuffer Or ControlStyles.UserPaint Or ControlStyles.ResizeRedraw, True)
             mAxes = New CW3DGraphLib.CWAxes3D(Me)
         End Sub
-
-        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
-        End Sub
-
-        Public Sub EndInit() Implements ISupportInitialize.EndInit
-        End Sub
-
-        ' The designer hands over the saved ActiveX state; the defaults above take its place.
-        Public Property OcxState() As AxHost.State
-            Get
-                Return mOcxState
-            End Get
-            Set(ByVal Value As AxHost.State)
-                mOcxState = Value
-            End Set
-        End Property
 
         Public ReadOnly Property Axes() As CW3DGraphLib.CWAxes3D
             Get
@@ -115,7 +94,7 @@ Namespace AxCW3DGraphLib
         ''' the data's range.
         ''' </summary>
         Public Sub Plot3DSurface(ByVal xVector() As Double, ByVal yVector() As Double, ByVal zMatrix(,) As Double)
-            SyncLock mSyncRoot
+            SyncLock SyncRoot
                 mX = xVector
                 mY = yVector
                 mZ = zMatrix
@@ -262,27 +241,6 @@ Namespace AxCW3DGraphLib
             End Set
         End Property
 
-        ' Has the graph redrawn, from whichever thread the change came.
-        Friend Sub Changed()
-            If Not IsHandleCreated Or IsDisposed Then Return
-            If InvokeRequired Then
-                If mRedrawPending Then Return
-                mRedrawPending = True
-                Try
-                    BeginInvoke(New MethodInvoker(AddressOf RedrawNow))
-                Catch ex As InvalidOperationException
-                    mRedrawPending = False
-                End Try
-            Else
-                Invalidate()
-            End If
-        End Sub
-
-        Private Sub RedrawNow()
-            mRedrawPending = False
-            Invalidate()
-        End Sub
-
         ''' <summary>
         ''' Projects a data point: each axis range maps to -1..1 around the view centre, turned by
         ''' the longitude about Z and tilted by the latitude, then scaled to the control.
@@ -301,9 +259,7 @@ Namespace AxCW3DGraphLib
         End Function
 
         Private Shared Function Unit(ByVal value As Double, ByVal center As Double, ByVal axis As CW3DGraphLib.CWAxis3D) As Double
-            Dim s As Double = axis.Maximum - axis.Minimum
-            If s = 0 Or Double.IsNaN(s) Then s = 1
-            Dim u As Double = 2 * (value - center) / s
+            Dim u As Double = 2 * (value - center) / Span(axis.Minimum, axis.Maximum)
             Return Math.Max(-100, Math.Min(100, u))
         End Function
 
@@ -319,7 +275,7 @@ Namespace AxCW3DGraphLib
                     Dim z0 As Double = mAxes(3).Minimum
                     g.DrawPolygon(framePen, New PointF() {Project(x0, y0, z0), Project(x1, y0, z0), Project(x1, y1, z0), Project(x0, y1, z0)})
                 End If
-                SyncLock mSyncRoot
+                SyncLock SyncRoot
                     If mZ Is Nothing OrElse mX.Length = 0 OrElse mY.Length = 0 Then Return
                     ' At most about 40 mesh lines each way.
                     Dim stepI As Integer = Math.Max(1, mX.Length \ 40)
@@ -347,11 +303,7 @@ Namespace AxCW3DGraphLib
         Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
             MyBase.OnMouseDown(e)
             mLastMouse = e.Location
-            Dim button As Short = 0
-            If (e.Button And MouseButtons.Left) <> 0 Then button = button Or 1S
-            If (e.Button And MouseButtons.Right) <> 0 Then button = button Or 2S
-            If (e.Button And MouseButtons.Middle) <> 0 Then button = button Or 4S
-            RaiseEvent MouseDownEvent(Me, New _DCWGraph3DEvents_MouseDownEvent(button))
+            RaiseEvent MouseDownEvent(Me, New _DCWGraph3DEvents_MouseDownEvent(ButtonCode(e.Button)))
         End Sub
 
         Protected Overrides Sub OnMouseMove(ByVal e As MouseEventArgs)

@@ -85,8 +85,7 @@ Namespace AxCWUIControlsLib
     Public Delegate Sub _DCWGraphEvents_PlotMouseMoveEventHandler(ByVal sender As Object, ByVal e As _DCWGraphEvents_PlotMouseMoveEvent)
 
     Public Class AxCWGraph
-        Inherits Control
-        Implements ISupportInitialize
+        Inherits CWGraphs.GraphControl
 
         Public Event MouseDownEvent As _DCWGraphEvents_MouseDownEventHandler
         Public Event MouseUpEvent As _DCWGraphEvents_MouseUpEventHandler
@@ -97,10 +96,6 @@ Namespace AxCWUIControlsLib
         Public Event PlotMouseDown As _DCWGraphEvents_PlotMouseDownEventHandler
         Public Event PlotMouseMove As _DCWGraphEvents_PlotMouseMoveEventHandler
 
-        ' Guards the plotted points, which the program may change from another thread than the one
-        ' that paints.
-        Friend ReadOnly SyncRoot As New Object
-
         Private ReadOnly mAxes As CWUIControlsLib.CWAxes
         Private ReadOnly mPlots As CWUIControlsLib.CWPlots
         Private ReadOnly mCursors As CWUIControlsLib.CWCursors
@@ -108,36 +103,17 @@ Namespace AxCWUIControlsLib
         Private mCaption As String = ""
         Private mChartLength As Integer = 1000
         Private mTrackMode As CWUIControlsLib.CWGraphTrackModes
-        Private mOcxState As AxHost.State
         Private mDragCursor As Integer = -1
-        Private mRedrawPending As Boolean
 
         Private Shared ReadOnly PlotColors() As Color = {Color.Blue, Color.Red, Color.Green, Color.Magenta, Color.DarkOrange, Color.Teal, Color.Brown, Color.Purple}
 
         Public Sub New()
-            SetStyle(ControlStyles.AllPaintingInWmPaint Or ControlStyles.OptimizedDoubleBuffer Or ControlStyles.UserPaint Or ControlStyles.ResizeRedraw, True)
             BackColor = Color.White
             mAxes = New CWUIControlsLib.CWAxes(Me)
             mPlots = New CWUIControlsLib.CWPlots(Me, 12)
             mCursors = New CWUIControlsLib.CWCursors(Me)
             mAnnotations = New CWUIControlsLib.CWAnnotations(Me)
         End Sub
-
-        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
-        End Sub
-
-        Public Sub EndInit() Implements ISupportInitialize.EndInit
-        End Sub
-
-        ' The designers hand over their saved ActiveX state; the defaults above take its place.
-        Public Property OcxState() As AxHost.State
-            Get
-                Return mOcxState
-            End Get
-            Set(ByVal Value As AxHost.State)
-                mOcxState = Value
-            End Set
-        End Property
 
         Public ReadOnly Property Axes() As CWUIControlsLib.CWAxes
             Get
@@ -284,27 +260,6 @@ Namespace AxCWUIControlsLib
             Changed()
         End Sub
 
-        ' Has the graph redrawn, from whichever thread the change came.
-        Friend Sub Changed()
-            If Not IsHandleCreated Or IsDisposed Then Return
-            If InvokeRequired Then
-                If mRedrawPending Then Return
-                mRedrawPending = True
-                Try
-                    BeginInvoke(New MethodInvoker(AddressOf RedrawNow))
-                Catch ex As InvalidOperationException
-                    mRedrawPending = False
-                End Try
-            Else
-                Invalidate()
-            End If
-        End Sub
-
-        Private Sub RedrawNow()
-            mRedrawPending = False
-            Invalidate()
-        End Sub
-
 #Region "Drawing"
         Private Function PlotArea() As Rectangle
             Return New Rectangle(60, 28, Math.Max(10, ClientSize.Width - 75), Math.Max(10, ClientSize.Height - 68))
@@ -312,23 +267,17 @@ Namespace AxCWUIControlsLib
 
         Private Function ToPixelX(ByVal x As Double, ByVal area As Rectangle) As Single
             Dim a As CWUIControlsLib.CWAxis = mAxes(1)
-            Return Clip(area.Left + (x - a.Minimum) / Span(a) * area.Width)
+            Return Clip(area.Left + (x - a.Minimum) / Span(a.Minimum, a.Maximum) * area.Width)
         End Function
 
         Private Function ToPixelY(ByVal y As Double, ByVal area As Rectangle) As Single
             Dim a As CWUIControlsLib.CWAxis = mAxes(2)
-            Return Clip(area.Bottom - (y - a.Minimum) / Span(a) * area.Height)
+            Return Clip(area.Bottom - (y - a.Minimum) / Span(a.Minimum, a.Maximum) * area.Height)
         End Function
 
         Private Function ToDataX(ByVal px As Integer, ByVal area As Rectangle) As Double
             Dim a As CWUIControlsLib.CWAxis = mAxes(1)
-            Return a.Minimum + (px - area.Left) / CDbl(area.Width) * Span(a)
-        End Function
-
-        Private Shared Function Span(ByVal a As CWUIControlsLib.CWAxis) As Double
-            Dim s As Double = a.Maximum - a.Minimum
-            If s = 0 Or Double.IsNaN(s) Then Return 1
-            Return s
+            Return a.Minimum + (px - area.Left) / CDbl(area.Width) * Span(a.Minimum, a.Maximum)
         End Function
 
         ' Keeps far-off points within what GDI+ can draw.
@@ -413,14 +362,6 @@ Namespace AxCWUIControlsLib
 #End Region
 
 #Region "Mouse"
-        Private Shared Function ButtonCode(ByVal b As MouseButtons) As Short
-            Dim code As Short = 0
-            If (b And MouseButtons.Left) <> 0 Then code = code Or 1S
-            If (b And MouseButtons.Right) <> 0 Then code = code Or 2S
-            If (b And MouseButtons.Middle) <> 0 Then code = code Or 4S
-            Return code
-        End Function
-
         ' The 0-based index of the visible, enabled cursor nearest to pixel column px, within 4
         ' pixels; -1 if none.
         Private Function CursorAt(ByVal px As Integer, ByVal area As Rectangle) As Integer

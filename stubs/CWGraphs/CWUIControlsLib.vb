@@ -29,11 +29,9 @@ Namespace CWUIControlsLib
     ''' The graph's axes, from 1: 1 is "XAxis", 2 is "YAxis-1". An index may also be the axis name.
     ''' </summary>
     Public Class CWAxes
-        Private ReadOnly mGraph As AxCWUIControlsLib.AxCWGraph
         Private ReadOnly mList As New List(Of CWAxis)
 
         Friend Sub New(ByVal graph As AxCWUIControlsLib.AxCWGraph)
-            mGraph = graph
             mList.Add(New CWAxis(graph, "XAxis", True))
             mList.Add(New CWAxis(graph, "YAxis-1", False))
         End Sub

@@ -8,7 +8,6 @@
 #include <string.h>
 #include <math.h>
 #include <time.h>
-#include <errno.h>
 #include "standin_image.h"
 
 #define SERIAL 62001u
@@ -56,13 +55,10 @@ void delete(void *p) { free(p); }
 
 int _DllMainCRTStartup(void *h, unsigned int reason, void *reserved) { (void)h; (void)reason; (void)reserved; return 1; }
 
-char *bsusbcaptureErrorToString(int error)
-{
-    /* the marshaller frees the returned text */
-    return strdup(error >= 0 && error <= ERR_IMAGE ? messages[error] : "Unknown error");
-}
-
 const char *bt(int error) { return error >= 0 && error <= ERR_IMAGE ? messages[error] : "Unknown error"; }
+
+/* the marshaller frees the returned text */
+char *bsusbcaptureErrorToString(int error) { return strdup(bt(error)); }
 
 int bsusbcaptureGetLibraryVersion(void) { return 100; }
 
@@ -184,24 +180,6 @@ int bsusbcaptureStop(void *ctx)
     return OK;
 }
 
-static double ms_until(const struct timespec *t)
-{
-    struct timespec now;
-    clock_gettime(CLOCK_MONOTONIC, &now);
-    return (t->tv_sec - now.tv_sec) * 1000.0 + (t->tv_nsec - now.tv_nsec) / 1e6;
-}
-
-static void sleep_ms(double ms)
-{
-    struct timespec d;
-    if (ms <= 0)
-        return;
-    d.tv_sec = (time_t)(ms / 1000.0);
-    d.tv_nsec = (long)((ms - d.tv_sec * 1000.0) * 1e6);
-    while (nanosleep(&d, &d) == -1 && errno == EINTR)
-        ;
-}
-
 double bsusbcaptureGain2DB(void *ctx, int gain) { (void)ctx; return gain / 10.0; }
 int bsusbcaptureDB2Gain(void *ctx, double dB) { (void)ctx; return (int)lround(dB * 10.0); }
 double bsusbcaptureShutterSpeed2Ms(void *ctx, int shutterSpeed) { (void)ctx; return shutterSpeed / 10.0; }
@@ -211,24 +189,12 @@ int bsusbcaptureMs2ShutterSpeed(void *ctx, double ms) { (void)ctx; return (int)l
 int bsusbcaptureGrabImage(void *ctx, BSUSBCaptureImage *image)
 {
     Context *c = ctx;
-    double wait, period;
     unsigned int bpp, maxValue, x, y;
     unsigned char *data;
     if (!c->streaming)
         return ERR_NOT_STARTED;
-    wait = ms_until(&c->next);
-    if (wait > c->timeoutMs)
-    {
-        sleep_ms(c->timeoutMs);
+    if (standin_wait_frame(&c->next, 1000.0 / c->frameRate, c->timeoutMs) != 0)
         return ERR_TIMEOUT;
-    }
-    sleep_ms(wait);
-    period = 1000.0 / c->frameRate;
-    c->next.tv_nsec += (long)(period * 1e6);
-    c->next.tv_sec += c->next.tv_nsec / 1000000000L;
-    c->next.tv_nsec %= 1000000000L;
-    if (ms_until(&c->next) < -period)
-        clock_gettime(CLOCK_MONOTONIC, &c->next); /* fell behind: restart the clock */
 
     bpp = c->mode == 0 ? 1 : 2;
     maxValue = c->mode == 0 ? 255 : 4095;

@@ -9,7 +9,6 @@
 #include <stdlib.h>
 #include <string.h>
 #include <time.h>
-#include <errno.h>
 #include "standin_image.h"
 
 #define SERIAL 1010001u
@@ -60,6 +59,7 @@ typedef struct {
     unsigned char *buffer;
 } Context;
 
+/* The properties the camera has; only these index the tables. */
 static int present(int p) { return p == PROP_BRIGHTNESS || p == PROP_AUTO_EXPOSURE || p == PROP_SHUTTER || p == PROP_GAIN; }
 
 char *flycaptureErrorToString(int error)
@@ -195,47 +195,22 @@ int flycaptureSetGrabTimeoutEx(void *ctx, unsigned int timeout)
     return OK;
 }
 
-static double ms_until(const struct timespec *t)
-{
-    struct timespec now;
-    clock_gettime(CLOCK_MONOTONIC, &now);
-    return (t->tv_sec - now.tv_sec) * 1000.0 + (t->tv_nsec - now.tv_nsec) / 1e6;
-}
-
-static void sleep_ms(double ms)
-{
-    struct timespec d;
-    if (ms <= 0)
-        return;
-    d.tv_sec = (time_t)(ms / 1000.0);
-    d.tv_nsec = (long)((ms - d.tv_sec * 1000.0) * 1e6);
-    while (nanosleep(&d, &d) == -1 && errno == EINTR)
-        ;
-}
-
 /* Waits for the next frame period (forever when triggered, as no trigger source is attached). */
 int flycaptureGrabImage2(void *ctx, FlyCaptureImage *image)
 {
     Context *c = ctx;
-    double wait, period;
     int bpp;
     struct timespec now;
     unsigned char *buffer;
     if (!c->streaming)
         return ERR_NOT_STARTED;
-    wait = c->triggerOn ? c->timeoutMs + 1.0 : ms_until(&c->next);
-    if (wait > c->timeoutMs)
+    if (c->triggerOn)
     {
-        sleep_ms(c->timeoutMs);
+        standin_sleep_ms(c->timeoutMs);
         return ERR_TIMEOUT;
     }
-    sleep_ms(wait);
-    period = 1000.0 / c->rate;
-    c->next.tv_nsec += (long)(period * 1e6);
-    c->next.tv_sec += c->next.tv_nsec / 1000000000L;
-    c->next.tv_nsec %= 1000000000L;
-    if (ms_until(&c->next) < -period)
-        clock_gettime(CLOCK_MONOTONIC, &c->next);
+    if (standin_wait_frame(&c->next, 1000.0 / c->rate, c->timeoutMs) != 0)
+        return ERR_TIMEOUT;
 
     bpp = c->pixelFormat == MONO8 ? 1 : 2;
     buffer = realloc(c->buffer, (size_t)c->width * c->height * bpp);
@@ -264,7 +239,7 @@ int flycaptureGrabImage2(void *ctx, FlyCaptureImage *image)
 int flycaptureSetCameraProperty(void *ctx, int property, int value, int value2, _Bool isAuto)
 {
     Context *c = ctx;
-    if (property < 0 || property >= NPROPS || !present(property))
+    if (!present(property))
         return ERR_NO_PROPERTY;
     if (value < propMin[property] || value > propMax[property])
         return ERR_ARGUMENT;
@@ -277,7 +252,7 @@ int flycaptureSetCameraProperty(void *ctx, int property, int value, int value2, 
 int flycaptureGetCameraProperty(void *ctx, int property, int *value, int *value2, _Bool *isAuto)
 {
     Context *c = ctx;
-    if (property < 0 || property >= NPROPS || !present(property))
+    if (!present(property))
         return ERR_NO_PROPERTY;
     *value = c->value[property];
     *value2 = c->value2[property];
@@ -289,7 +264,7 @@ int flycaptureGetCameraPropertyRange(void *ctx, int property, _Bool *isPresent, 
                                      int *defaultValue, _Bool *autoSupported, _Bool *manualSupported)
 {
     (void)ctx;
-    *isPresent = property >= 0 && property < NPROPS && present(property);
+    *isPresent = present(property);
     if (!*isPresent)
         return OK;
     *minimum = propMin[property];

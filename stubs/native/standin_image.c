@@ -2,12 +2,13 @@
  * Stands in for the image sensor behind the capture libraries (libBeamStarUSBAPI.so,
  * libpgrflycapture.so): a grabbed frame is the binary PGM (P5, 8- or 16-bit) named by the
  * environment variable CAMERA_STANDIN_IMAGE, read at each grab, or, without it, a Gaussian spot
- * computed for the frame size.
+ * computed for the frame size. Frames come at the sensor's frame rate.
  */
 #include <stdio.h>
 #include <stdlib.h>
 #include <ctype.h>
 #include <math.h>
+#include <errno.h>
 #include "standin_image.h"
 
 /* Reads the next header number of a PGM, skipping white space and # comments. */
@@ -104,5 +105,40 @@ int standin_fill(unsigned char *dst, int width, int height, int rowBytes, int by
             double v = peak * exp(-r2 / (2.0 * sigma * sigma));
             put_pixel(dst, rowBytes, bytesPerPixel, x, y, (unsigned int)(v > maxValue ? maxValue : v + 0.5));
         }
+    return 0;
+}
+
+static double ms_until(const struct timespec *t)
+{
+    struct timespec now;
+    clock_gettime(CLOCK_MONOTONIC, &now);
+    return (t->tv_sec - now.tv_sec) * 1000.0 + (t->tv_nsec - now.tv_nsec) / 1e6;
+}
+
+void standin_sleep_ms(double ms)
+{
+    struct timespec d;
+    if (ms <= 0)
+        return;
+    d.tv_sec = (time_t)(ms / 1000.0);
+    d.tv_nsec = (long)((ms - d.tv_sec * 1000.0) * 1e6);
+    while (nanosleep(&d, &d) == -1 && errno == EINTR)
+        ;
+}
+
+int standin_wait_frame(struct timespec *next, double periodMs, unsigned int timeoutMs)
+{
+    double wait = ms_until(next);
+    if (wait > timeoutMs)
+    {
+        standin_sleep_ms(timeoutMs);
+        return -1;
+    }
+    standin_sleep_ms(wait);
+    next->tv_nsec += (long)(periodMs * 1e6);
+    next->tv_sec += next->tv_nsec / 1000000000L;
+    next->tv_nsec %= 1000000000L;
+    if (ms_until(next) < -periodMs)
+        clock_gettime(CLOCK_MONOTONIC, next); /* fell behind: restart the clock */
     return 0;
 }
