@@ -10,7 +10,6 @@
 using System;
 using System.Collections;
 using System.Runtime.InteropServices;
-using System.Threading;
 using System.Windows.Forms;
 using CALVATRA;
 using CALVATRA.Video;
@@ -96,8 +95,6 @@ namespace CALVATRA.Video
 
 		private uint mSensorHeight;
 
-		private int mFrameNumber;
-
 		/// <summary>
 		/// Lists the cameras on the bus, keyed by serial number (UInteger) with a CameraInfo value.
 		/// </summary>
@@ -137,16 +134,9 @@ namespace CALVATRA.Video
 		/// </summary>
 		public unsafe BeamStarUSB(uint serialNumber, Control controlCreationThread)
 		{
-			Init();
+			InitGrabbing();
 			mControlCreationThread = controlCreationThread;
-			mVideoFormatMutex = new Mutex();
-			mRawFrame = new SortedList();
-			mRawFrameDiscardPool = new SortedList();
-			mRingBufferSize = 50;
 			mGrabTriesAllowed = 5;
-			mXMagnification = 1.0;
-			mYMagnification = 1.0;
-			mEnergyDensityMultiplier = 1.0;
 			mDescription = "BeamStarUSB";
 			mExternalTriggerAvailable = false;
 
@@ -419,14 +409,6 @@ namespace CALVATRA.Video
 
 		private void ReadSettings()
 		{
-			if (mSetting == null)
-			{
-				mSetting = new ArrayList();
-				for (int i = 0; i < Enum.GetValues(typeof(CameraProperty)).Length; i++)
-				{
-					mSetting.Add(new SettingStruct());
-				}
-			}
 			ReadSetting(CameraProperty.DarkLevel);
 			ReadSetting(CameraProperty.Gain);
 			ReadSetting(CameraProperty.Shutter);
@@ -476,81 +458,10 @@ namespace CALVATRA.Video
 			OnCreationThread(delegate { raise_SettingChanged(this, new CameraPropertyEventArgs(index)); });
 		}
 
-		/// <summary>
-		/// Keeps the brightest pixel between half and 95% of full scale: shutter first, then gain,
-		/// each by the step the controller has reached, larger while the direction holds.
-		/// </summary>
 		protected unsafe override void CycleAutoExposure()
 		{
-			SettingStruct shutter = (SettingStruct)mSetting[(int)CameraProperty.Shutter];
-			SettingStruct gain = (SettingStruct)mSetting[(int)CameraProperty.Gain];
-			if (mInterruptAutomaticExposure || (!shutter.Auto && !gain.Auto))
-			{
-				return;
-			}
-			int peak = PixelMaxValue();
 			// two-byte pixels carry the value left-aligned in 16 bits
-			double full = (mBytesPerPixel == 2) ? 65535.0 : 255.0;
-			AutoExposureDirection direction;
-			if (peak < 0)
-			{
-				return;
-			}
-			if (peak >= full * 0.95)
-			{
-				direction = AutoExposureDirection.Down;
-			}
-			else if (peak < full * 0.5)
-			{
-				direction = AutoExposureDirection.Up;
-			}
-			else
-			{
-				return;
-			}
-			mAutoExposureCount++;
-			if (shutter.Auto)
-			{
-				if (direction == mnPrevShutterDirection)
-				{
-					IncreaseAutoExposStep(ref mAutoExposShutterStep);
-				}
-				else
-				{
-					DecreaseAutoExposStep(ref mAutoExposShutterStep);
-				}
-				mnPrevShutterDirection = direction;
-				double incr;
-				SetShutterIncr(&incr, mAutoExposShutterStep);
-				int next = (direction == AutoExposureDirection.Up) ? (int)Math.Ceiling(shutter.Value * incr) : (int)Math.Floor(shutter.Value / incr);
-				next = Math.Max(shutter.Min, Math.Min(shutter.Max, next));
-				if (next != shutter.Value)
-				{
-					WriteSetting(CameraProperty.Shutter, next, true);
-					return;
-				}
-			}
-			if (gain.Auto)
-			{
-				if (direction == mnPrevGainDirection)
-				{
-					IncreaseAutoExposStep(ref mAutoExposGainStep);
-				}
-				else
-				{
-					DecreaseAutoExposStep(ref mAutoExposGainStep);
-				}
-				mnPrevGainDirection = direction;
-				double incr;
-				SetGainIncr(&incr, mAutoExposGainStep);
-				int next = gain.Value;
-				IncrementGainIndB(&next, (direction == AutoExposureDirection.Up) ? incr : -incr);
-				next = Math.Max(gain.Min, Math.Min(gain.Max, next));
-				if (next != gain.Value)
-				{
-					WriteSetting(CameraProperty.Gain, next, true);
-				}
-			}
+			CycleAutoExposure((mBytesPerPixel == 2) ? 65535.0 : 255.0, SetGainIncr);
 		}
 
 		public unsafe override void Start()
@@ -559,27 +470,14 @@ namespace CALVATRA.Video
 			{
 				return;
 			}
-			base.raise_StartStopLock(this, new BooleanEventArgs(true));
-			try
+			StartGrabThread(delegate
 			{
 				if (CALVATRA.Globals.LogErrors && CALVATRA.Globals.LogCameraFunctionCalls)
 				{
 					Globals.LogFunctionCallToErrorLog("bsusbcaptureStart", this, "Start");
 				}
 				Check(Module.bsusbcaptureStart(*mContext), "Start");
-				mStreaming = true;
-				mAllowGrab = true;
-				mGrabStart = new ThreadStart(GrabVideo);
-				mGrabThread = new Thread(mGrabStart);
-				mGrabThread.Name = "calvatraGrab";
-				mGrabThread.IsBackground = true;
-				mGrabThread.Start();
-			}
-			finally
-			{
-				base.raise_StartStopLock(this, new BooleanEventArgs(false));
-			}
-			base.raise_Started(this, EventArgs.Empty);
+			});
 		}
 
 		/// <summary>
@@ -591,57 +489,12 @@ namespace CALVATRA.Video
 			{
 				return;
 			}
-			base.raise_StartStopLock(this, new BooleanEventArgs(true));
-			try
-			{
-				mStreaming = false;
-				if (mGrabThread != null && mGrabThread != Thread.CurrentThread)
-				{
-					mGrabThread.Join();
-				}
-				mGrabThread = null;
-				Check(Module.bsusbcaptureStop(*mContext), "Stop");
-			}
-			finally
-			{
-				base.raise_StartStopLock(this, new BooleanEventArgs(false));
-			}
-			base.raise_Stopped(this, EventArgs.Empty);
+			StopGrabThread(delegate { Check(Module.bsusbcaptureStop(*mContext), "Stop"); });
 		}
 
-		/// <summary>
-		/// Grab thread: mGrabTriesAllowed failed grabs in a row raise AbnormalStop. In single shot
-		/// the first frame ends the stream.
-		/// </summary>
 		protected unsafe override void GrabVideo()
 		{
-			int failures = 0;
-			while (mStreaming)
-			{
-				try
-				{
-					GrabImage();
-					failures = 0;
-					if (mSingleShot && mStreaming)
-					{
-						mStreaming = false;
-						Module.bsusbcaptureStop(*mContext);
-						OnCreationThread(delegate { raise_Stopped(this, EventArgs.Empty); });
-					}
-				}
-				catch (Exception e)
-				{
-					if (CALVATRA.Globals.LogErrors && CALVATRA.Globals.LogExceptions)
-					{
-						CALVATRA.Globals.LogExceptionToErrorLog(e, this, "GrabVideo");
-					}
-					if (mStreaming && ++failures >= mGrabTriesAllowed)
-					{
-						failures = 0;
-						base.raise_AbnormalStop(this, EventArgs.Empty);
-					}
-				}
-			}
+			GrabLoop(mGrabTriesAllowed, delegate { Module.bsusbcaptureStop(*mContext); });
 		}
 
 		/// <summary>
@@ -667,99 +520,11 @@ namespace CALVATRA.Video
 			FrameArrived(frame);
 		}
 
-		/// <summary>
-		/// Copies the pixels into a new frame carrying the source's scale and settings.
-		/// </summary>
-		private unsafe SingleVideoFrame NewFrame(byte* data, int width, int height, int rowBytes, bool sixteenBit)
+		protected override Control CreationThreadControl
 		{
-			SingleVideoFrame frame = new SingleVideoFrame();
-			int bytes = rowBytes * height;
-			IntPtr pixels = Marshal.AllocHGlobal(bytes);
-			Buffer.MemoryCopy(data, (void*)pixels, bytes, bytes);
-			if (sixteenBit)
+			get
 			{
-				frame.RawPixel16 = (ushort*)pixels;
-			}
-			else
-			{
-				frame.RawPixel8 = (byte*)pixels;
-			}
-			frame.Width = width;
-			frame.Height = height;
-			frame.RawBytesPerRow = rowBytes;
-			frame.PixelWidth = mPixelWidth;
-			frame.PixelHeight = mPixelHeight;
-			frame.XMagnification = mXMagnification;
-			frame.YMagnification = mYMagnification;
-			frame.EnergyDensityMultiplier = mEnergyDensityMultiplier;
-			frame.Background_Frame = mBackgroundFrame;
-			frame.SerialNumber = ++mFrameNumber;
-			frame.TimeStamp = DateTime.Now;
-			frame.Setting = new ArrayList();
-			foreach (SettingStruct s in mSetting)
-			{
-				frame.Setting.Add(s.Clone());
-			}
-			frame.ShutterTime = ((SettingStruct)mSetting[(int)CameraProperty.Shutter]).Physical;
-			frame.Gain_dB = ((SettingStruct)mSetting[(int)CameraProperty.Gain]).Physical;
-			return frame;
-		}
-
-		/// <summary>
-		/// Frames beyond the ring buffer size go to the discard pool, whose oldest are freed once
-		/// no reader holds them.
-		/// </summary>
-		private void FrameArrived(SingleVideoFrame frame)
-		{
-			lock (mRawFrame.SyncRoot)
-			{
-				mRawFrame.Add(frame.SerialNumber, frame);
-				while (mRawFrame.Count > Math.Max(mRingBufferSize, 2))
-				{
-					SingleVideoFrame old = (SingleVideoFrame)mRawFrame.GetByIndex(0);
-					mRawFrame.RemoveAt(0);
-					mRawFrameDiscardPool.Add(old.SerialNumber, old);
-				}
-				while (mRawFrameDiscardPool.Count > 4)
-				{
-					SingleVideoFrame old = (SingleVideoFrame)mRawFrameDiscardPool.GetByIndex(0);
-					mRawFrameDiscardPool.RemoveAt(0);
-					old.Lock.AcquireWriterLock(1000);
-					old.DeleteUnmanagedHeap();
-					old.Lock.ReleaseWriterLock();
-				}
-			}
-			mCurrentRawVideoFrame = frame;
-			if (mBGRFlag)
-			{
-				AcquireBackgroundReferenceCycle();
-			}
-			CycleAutoExposure();
-			if (mAveragingMethod == AveragingMethods.Averaging && mAveragingReset != null)
-			{
-				// the averaging thread raises ImageReady when its block is complete
-				TriggerTheAveragingCycle();
-			}
-			else
-			{
-				TriggerSNRCycle();
-				OnCreationThread(delegate { raise_ImageReady(this, EventArgs.Empty); });
-			}
-		}
-
-		/// <summary>
-		/// Runs the call on the panel's thread when it has one, else here.
-		/// </summary>
-		private void OnCreationThread(MethodInvoker call)
-		{
-			Control control = mControlCreationThread;
-			if (control != null && control.IsHandleCreated && control.InvokeRequired)
-			{
-				control.BeginInvoke(call);
-			}
-			else
-			{
-				call();
+				return mControlCreationThread;
 			}
 		}
 
@@ -780,17 +545,6 @@ namespace CALVATRA.Video
 			if (status != 0 && CALVATRA.Globals.LogErrors)
 			{
 				Globals.LogFunctionReturnToErrorLog("bsusbcaptureStart", Module.bsusbcaptureErrorToString(status), this, "TryStopStart");
-			}
-		}
-
-		/// <summary>
-		/// A bus that became invalid means the camera is gone: the stream is stopped.
-		/// </summary>
-		private void OnBusEvent(object sender, BooleanEventArgs e)
-		{
-			if (!e.Value && mStreaming)
-			{
-				ThreadPool.QueueUserWorkItem(delegate { Stop(); });
 			}
 		}
 

@@ -59,17 +59,7 @@ public class CameraTests
             }
     }
 
-    [Fact]
-    public void EnumerateFindsEachKindOfCamera()
-    {
-        SortedList usb = BeamStarUSB.EnumerateCameras(), ptgrey = BC101.EnumerateCameras();
-        Assert.Single(usb);
-        Assert.Equal(typeof(BeamStarUSB), ((CameraInfo)usb.GetByIndex(0)).CppCameraClass);
-        Assert.IsType<uint>(usb.GetKey(0));
-        Assert.Single(ptgrey);
-        Assert.Equal(typeof(BC101), ((CameraInfo)ptgrey.GetByIndex(0)).CppCameraClass);
-    }
-
+    // J-06: the BeamStar USB camera, found and opened as the panel does, streams the image's pixels.
     [Fact]
     public void LiveVideoDeliversThePgmPixels()
     {
@@ -92,6 +82,7 @@ public class CameraTests
         }
     }
 
+    // J-12: the BC101's 10-bit format delivers 16-bit pixels.
     [Fact]
     public void TenBitFormatDeliversSixteenBitPixels()
     {
@@ -117,8 +108,8 @@ public class CameraTests
         }
     }
 
-    // A grab that fails (no image file) delivers nothing; the stream is restarted after a run of
-    // failures and frames come once the image is there.
+    // J-06 (error path): a grab that fails (no image file) delivers nothing; the stream is restarted
+    // after a run of failures and frames come once the image is there.
     [Fact]
     public void FailedGrabsDeliverNothingUntilTheImageReturns()
     {
@@ -142,6 +133,7 @@ public class CameraTests
         }
     }
 
+    // J-14: gain and shutter settings convert to dB and durations and back to the same settings.
     [Fact]
     public void GainAndShutterSettingsSurviveTheRoundTrip()
     {

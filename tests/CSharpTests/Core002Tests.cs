@@ -25,6 +25,7 @@ public unsafe class Core002Tests
         return frame;
     }
 
+    // J-20: the colour table's HLS colours.
     [Fact]
     public void HlsToRgbGivesColorrefOnThe240Scale()
     {
@@ -37,6 +38,7 @@ public unsafe class Core002Tests
         Assert.Equal(0xFF2020DFu, new ColorTable.ColorTable().Table[24]);
     }
 
+    // J-14: the raw maximum behind automatic exposure leaves out row padding.
     [Fact]
     public void RawPixelMaxValueSkipsRowPadding()
     {
@@ -45,6 +47,7 @@ public unsafe class Core002Tests
             Assert.Equal(9, Frame8(p, 3, 2, 4, 1).GetRawPixelMaxValue());
     }
 
+    // J-17: block averaging.
     [Fact]
     public void BlockAverageIsTheMeanOfTheGatheredFrames()
     {
@@ -75,6 +78,7 @@ public unsafe class Core002Tests
         source.AveragingMethod = AveragingMethods.NoAveraging;
     }
 
+    // J-17: SNR measurement.
     [Fact]
     public void SnrAndFixedPatternNoiseOfKnownFrames()
     {
@@ -108,6 +112,7 @@ public unsafe class Core002Tests
     static strcHeaderInfo Header() =>
         new strcHeaderInfo { strTitle = "Performance Report", strCameraType = "BC101", strVersion = "BeamStar 3.05" };
 
+    // J-39: the text report.
     [Fact]
     public void TextReportHoldsHeaderAndSections()
     {
@@ -126,6 +131,7 @@ public unsafe class Core002Tests
         File.Delete(file);
     }
 
+    // J-39: the HTML report packed as MHT.
     [Fact]
     public void MhtReportPacksThePageAndItsImage()
     {

@@ -13,10 +13,7 @@ Public Class AutomationTests
     Private Shared Function ConnectedClient() As CALVATRAClientHLL
         Dim client As New CALVATRAClientHLL()
         Dim value As Double
-        For i As Integer = 1 To 40
-            If client.GetCentroidLocationX(value) = 0 AndAlso value <> 0 Then Exit For
-            Threading.Thread.Sleep(500)
-        Next
+        RunningProgram.WaitUntil(Function() client.GetCentroidLocationX(value) = 0 AndAlso value <> 0, 20)
         client.RefreshNumericalValues()
         Return client
     End Function
@@ -80,7 +77,7 @@ Public Class AutomationTests
         Finally
             Assert.Equal(1, client.UnlockFrame())
         End Try
-        Threading.Thread.Sleep(1500)
+        RunningProgram.WaitUntil(Function() client.GetFrameNumber() <> locked, 10)
         Assert.NotEqual(locked, client.GetFrameNumber())
     End Sub
 
@@ -90,9 +87,8 @@ Public Class AutomationTests
     Public Sub ReportsNumericDisplayNotOpen()
         Dim client As New CALVATRAClientHLL()
         Dim lo As CALVATRAComClass = client.LowLevelClient
-        Dim main As Object = mProgram.MainForm()
-        Dim panel As Object = lo.GetProperty(main, "ActiveControlPanel")
-        Dim table As Object = NumericDisplay(lo, main)
+        Dim panel As Object = mProgram.Panel()
+        Dim table As Object = mProgram.Child("Numerical Values 1")
         Dim bounds As Object = lo.GetProperty(table, "Bounds")
         lo.InvokeMethod(table, "Close", Nothing)
         Try
@@ -100,14 +96,7 @@ Public Class AutomationTests
             Assert.Equal(302, client.GetCentroidLocationX(value))
         Finally
             lo.InvokeMethod(panel, "AddDlg_AddResultsTable", Nothing)
-            lo.SetProperty(NumericDisplay(lo, main), "Bounds", bounds)
+            lo.SetProperty(mProgram.Child("Numerical Values 1"), "Bounds", bounds)
         End Try
     End Sub
-
-    Private Shared Function NumericDisplay(ByVal lo As CALVATRAComClass, ByVal main As Object) As Object
-        For Each child As Windows.Forms.Form In lo.GetProperty(main, "MdiChildren")
-            If child.Text = "Numerical Values 1" Then Return child
-        Next
-        Return Nothing
-    End Function
 End Class

@@ -12,26 +12,10 @@ Public Class FilesTests
         c = program.Client
     End Sub
 
-    Private Function Panel() As Object
-        Return c.GetProperty(mProgram.MainForm(), "ActiveControlPanel")
-    End Function
-
-    Private Function Child(ByVal title As String) As Object
-        For Each f As Object In c.GetProperty(mProgram.MainForm(), "MdiChildren")
-            If c.GetProperty(f, "Text") = title Then Return f
-        Next
-        Return Nothing
-    End Function
-
-    Private Function TableFrameNumber() As Integer
-        Dim grid As Array = c.GetField(Child("Numerical Values 1"), "mGrid")
-        Return CInt(c.GetProperty(grid.GetValue(0, 2), "Text"))
-    End Function
-
     ' J-08: after Stop the buffered frames play back: Next steps one frame, Play runs to the newest.
     <Fact>
     Public Sub StoppedBufferPlaysBack()
-        Dim p As Object = Panel()
+        Dim p As Object = mProgram.Panel()
         c.InvokeMethod(p, "StopButton_Click")
         Try
             Threading.Thread.Sleep(1500)
@@ -41,14 +25,12 @@ Public Class FilesTests
             Assert.True(last > first)
             c.SetProperty(c.GetProperty(p, "SeekTrackBar"), "Value", first - last)
             c.InvokeMethod(c.GetProperty(p, "NextButton"), "OnClick", EventArgs.Empty)
-            Threading.Thread.Sleep(1000)
-            Assert.Equal(first + 1, TableFrameNumber())
+            RunningProgram.WaitUntil(Function() mProgram.FrameNumber() = first + 1, 10)
+            Assert.Equal(first + 1, mProgram.FrameNumber())
             c.InvokeMethod(c.GetProperty(p, "PlayButton"), "OnClick", EventArgs.Empty)
-            For i As Integer = 1 To 40
-                If Not c.GetField(p, "mPlaybackActive") Then Exit For
-                Threading.Thread.Sleep(500)
-            Next
-            Assert.Equal(last, TableFrameNumber())
+            ' The playback thread sets mPlaybackActive only once it runs, and the table shows its last frame a little later.
+            RunningProgram.WaitUntil(Function() mProgram.FrameNumber() = last AndAlso Not c.GetField(p, "mPlaybackActive"), 20)
+            Assert.Equal(last, mProgram.FrameNumber())
         Finally
             c.InvokeMethod(c.GetProperty(p, "VideoTabHideButton"), "OnClick", EventArgs.Empty)
             c.InvokeMethod(p, "StartButton_Click")
@@ -59,7 +41,7 @@ Public Class FilesTests
     <Fact>
     Public Sub SavesSettingsWithSerialAndDisplays()
         Dim name As String = IO.Path.Combine(mProgram.Folder, "saved.ooi")
-        c.InvokeMethod(Panel(), "SaveConfigurationSettings", name)
+        c.InvokeMethod(mProgram.Panel(), "SaveConfigurationSettings", name)
         Dim lines() As String = IO.File.ReadAllLines(name)
         Assert.Equal(New String() {"CALVATRA", "CameraControlPanel Init", "Version 0000", "SerialNo 62001"}, New ArraySegment(Of String)(lines, 0, 4))
         Assert.Contains("   Type=CALVATRA.TwoDPicture", lines)
@@ -72,29 +54,29 @@ Public Class FilesTests
         Dim main As Object = mProgram.MainForm()
         Dim saved As String = IO.Path.Combine(mProgram.Folder, "before.ooi")
         Dim changed As String = IO.Path.Combine(mProgram.Folder, "changed.ooi")
-        c.InvokeMethod(Panel(), "SaveConfigurationSettings", saved)
+        c.InvokeMethod(mProgram.Panel(), "SaveConfigurationSettings", saved)
         Dim text As String = IO.File.ReadAllText(saved)
         Assert.Contains("PlaybackSpeed=100", text)
         IO.File.WriteAllText(changed, text.Replace("PlaybackSpeed=100", "PlaybackSpeed=55"))
         Try
             Reopen(main, changed)
-            Assert.Equal("55", c.GetProperty(c.GetProperty(Panel(), "PlaybackSpeedLabel"), "Text"))
+            Assert.Equal("55", c.GetProperty(c.GetProperty(mProgram.Panel(), "PlaybackSpeedLabel"), "Text"))
         Finally
             Reopen(main, saved)
         End Try
-        Assert.Equal("100", c.GetProperty(c.GetProperty(Panel(), "PlaybackSpeedLabel"), "Text"))
+        Assert.Equal("100", c.GetProperty(c.GetProperty(mProgram.Panel(), "PlaybackSpeedLabel"), "Text"))
     End Sub
 
+    ' Closes the camera, opens it with the settings file and waits for its results table to show frames.
     Private Sub Reopen(ByVal main As Object, ByVal settings As String)
+        Dim old As Object = mProgram.Panel()
         c.InvokeMethod(main, "CloseCamera", Nothing)
-        Threading.Thread.Sleep(2000)
+        ' The panel has released the camera, so the new one does not find it in use.
+        RunningProgram.WaitUntil(Function() c.GetField(old, "mClosedAlready"), 10)
         c.InvokeMethod(main, "OpenCamera", settings, "")
-        For i As Integer = 1 To 60
-            If Child("Numerical Values 1") IsNot Nothing Then Exit For
-            Threading.Thread.Sleep(500)
-        Next
-        Assert.NotNull(Child("Numerical Values 1"))
-        Threading.Thread.Sleep(2000)
+        RunningProgram.WaitUntil(Function() mProgram.Child("Numerical Values 1") IsNot Nothing)
+        Assert.NotNull(mProgram.Child("Numerical Values 1"))
+        mProgram.WaitFrames(2)
     End Sub
 
     ' J-39: the report's pictures, the Camera Format tab and a display with its tab, are written as
@@ -104,8 +86,8 @@ Public Class FilesTests
         Dim dir As String = mProgram.Folder & "\tmp027\"
         IO.Directory.CreateDirectory(IO.Path.Combine(mProgram.Folder, "tmp027"))
         Dim tab As Object = [Enum].ToObject(Type.GetType("CALVATRA.ControlPanel+TabPageType, valsalio", True), 0)
-        Assert.True(c.InvokeMethod(Panel(), "ReportGetTabInfoGraphical", tab, False, dir, New Report.strcImageDescription))
-        Assert.True(c.InvokeMethod(Child("Numerical Values 1"), "ReportGetInfoGraphical", dir, New Collections.SortedList))
+        Assert.True(c.InvokeMethod(mProgram.Panel(), "ReportGetTabInfoGraphical", tab, False, dir, New Report.strcImageDescription))
+        Assert.True(c.InvokeMethod(mProgram.Child("Numerical Values 1"), "ReportGetInfoGraphical", dir, New Collections.SortedList))
         For Each name As String In {"Control_Panel_Camera_Format", "Numerical_Values_1", "Control_Panel_Numerical_Values_1"}
             Using bmp As New Drawing.Bitmap(IO.Path.Combine(mProgram.Folder, "tmp027", name & ".png"))
                 Assert.True(bmp.Width > 100 And bmp.Height > 100)
@@ -116,12 +98,13 @@ Public Class FilesTests
     ' J-40: the 2D display saves its picture, and its full frame as pixel values peaking on the spot.
     <Fact>
     Public Sub SavesTwoDPictureAndPixelData()
-        Dim display As Object = Child("2D Display 1")
+        Dim display As Object = mProgram.Child("2D Display 1")
         Dim png As String = IO.Path.Combine(mProgram.Folder, "display.png")
         Dim csv As String = IO.Path.Combine(mProgram.Folder, "display.csv")
         c.InvokeMethod(display, "AutomSaveFrameToPictureFile", png, 1)
         Using bmp As New Drawing.Bitmap(png)
             Assert.Equal(CInt(c.GetProperty(display, "Width")), bmp.Width)
+            Assert.Equal(CInt(c.GetProperty(display, "Height")), bmp.Height)
         End Using
         c.InvokeMethod(display, "SavePixelDataToTextFile", csv, 1)
         Dim lines() As String = IO.File.ReadAllLines(csv)

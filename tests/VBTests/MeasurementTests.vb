@@ -15,12 +15,9 @@ Public Class MeasurementTests
         mClient = program.Client
     End Sub
 
-    Private Function Panel() As Object
-        Return mClient.GetProperty(mProgram.MainForm(), "ActiveControlPanel")
-    End Function
-
+    ' The display the control panel has registered under this name, or Nothing.
     Private Function Display(ByVal name As String) As Object
-        Return CType(mClient.GetField(Panel(), "mSControlObject"), SortedList)(name)
+        Return CType(mClient.GetField(mProgram.Panel(), "mSControlObject"), SortedList)(name)
     End Function
 
     ' Nothing, not an empty list: the server hands an empty list on as an event's (sender, e).
@@ -45,24 +42,10 @@ Public Class MeasurementTests
         Throw New Xunit.Sdk.XunitException("No row " & caption)
     End Function
 
-    ' Waits until the results table has shown n more frames (it may skip frame numbers).
-    Private Sub WaitFrames(ByVal n As Integer)
-        Dim last As Double = Row("Frame Number")(0)
-        Dim deadline As DateTime = DateTime.Now.AddSeconds(30)
-        While n > 0
-            If DateTime.Now > deadline Then Throw New TimeoutException("No new frames")
-            Threading.Thread.Sleep(100)
-            If Row("Frame Number")(0) <> last Then
-                last = Row("Frame Number")(0)
-                n -= 1
-            End If
-        End While
-    End Sub
-
-    ' J-24
+    ' J-24: the numeric table shows the spot's centroid and 4-sigma widths.
     <Fact>
     Public Sub NumericTableShowsCentroidAndFourSigmaOfTheSpot()
-        WaitFrames(1)
+        mProgram.WaitFrames(1)
         Dim centroid() As Double = Row("Centroid"), width() As Double = Row("4 Sigma")
         Assert.InRange(centroid(0), X0 - 0.002, X0 + 0.002)
         Assert.InRange(centroid(1), Y0 - 0.002, Y0 + 0.002)
@@ -74,7 +57,7 @@ Public Class MeasurementTests
     ' J-22: a 0.5 mm square on the spot holds erf(37 / 40 / Sqrt(2))^2, about 43 %, of its power.
     <Fact>
     Public Sub RegionOfInterestLimitsTheMeasurement()
-        Dim cp As Object = Panel()
+        Dim cp As Object = mProgram.Panel()
         Dim full As Double = Row("Total Power")(0)
         Enter(mClient.GetProperty(cp, "ROICenterXDoubleTextBox"), X0)
         Enter(mClient.GetProperty(cp, "ROICenterYDoubleTextBox"), Y0)
@@ -83,13 +66,13 @@ Public Class MeasurementTests
         Dim enable As Object = mClient.GetProperty(cp, "ROIEnableCheckBox")
         mClient.SetProperty(enable, "Checked", True)
         Try
-            WaitFrames(2)
+            mProgram.WaitFrames(2)
             Assert.InRange(Row("Total Power")(0) / full, 0.38, 0.48)
             Assert.True(Row("4 Sigma")(0) < 0.6)
         Finally
             mClient.SetProperty(enable, "Checked", False)
         End Try
-        WaitFrames(2)
+        mProgram.WaitFrames(2)
         Assert.InRange(Row("Total Power")(0) / full, 0.99, 1.01)
     End Sub
 
@@ -100,7 +83,7 @@ Public Class MeasurementTests
         Dim box As Object = mClient.GetProperty(Display("Numerical Values 1"), "mTotalPowerTB")
         Enter(box, 5)
         Try
-            WaitFrames(2)
+            mProgram.WaitFrames(2)
             Assert.InRange(Row("Total Power")(0), 4.99, 5.01)
             Dim expected As Double = density * 5 / before
             Assert.InRange(Row("Peak Power Density")(0), 0.99 * expected, 1.01 * expected)
@@ -115,7 +98,7 @@ Public Class MeasurementTests
         Dim rt As Object = Display("Numerical Values 1")
         mClient.SetProperty(rt, "LogData", True)
         Try
-            WaitFrames(3)
+            mProgram.WaitFrames(3)
         Finally
             mClient.SetProperty(rt, "LogData", False)
         End Try
@@ -140,7 +123,7 @@ Public Class MeasurementTests
         Dim names(1) As String
         For k As Integer = 0 To 1
             mClient.SetProperty(rt, "LogData", True)
-            WaitFrames(1)
+            mProgram.WaitFrames(1)
             mClient.SetProperty(rt, "LogData", False)
             names(k) = CStr(mClient.GetField(rt, "mstrLogFileFullPathName")).Replace("\"c, "/"c)
         Next
@@ -152,15 +135,12 @@ Public Class MeasurementTests
     ' J-19: the Add dialog's event opens a numbered window and registers it; closing removes it.
     <Fact>
     Public Sub AddDialogOpensANumberedDisplay()
-        Invoke(Panel(), "AddDlg_AddTopHatFit")
+        Invoke(mProgram.Panel(), "AddDlg_AddTopHatFit")
         Dim fit As Object = Display("1D Top Hat Fit 1")
         Assert.NotNull(fit)
         Assert.Equal("1D Top Hat Fit 1", CType(fit, Windows.Forms.Form).Text)
         ' Its first paints run the staged start-up that enables the window and starts plotting.
-        Dim deadline As DateTime = DateTime.Now.AddSeconds(10)
-        While CInt(mClient.GetField(fit, "mStartupStep")) < 2 And DateTime.Now < deadline
-            Threading.Thread.Sleep(100)
-        End While
+        RunningProgram.WaitUntil(Function() CInt(mClient.GetField(fit, "mStartupStep")) >= 2, 10)
         Assert.True(CType(fit, Windows.Forms.Form).Enabled)
         Assert.True(CBool(mClient.GetField(fit, "mContinuePlotting")))
         Invoke(fit, "Close")
@@ -170,10 +150,10 @@ Public Class MeasurementTests
     ' J-28: the fitted 1/e^2 radius w of the spot is 2 sigma.
     <Fact>
     Public Sub GaussianFitWidthMatchesTheSpot()
-        Invoke(Panel(), "AddDlg_AddGaussianFit")
+        Invoke(mProgram.Panel(), "AddDlg_AddGaussianFit")
         Dim fit As Object = Display("1D Gaussian Fit 1")
         Try
-            WaitFrames(2)
+            mProgram.WaitFrames(2)
             Dim lines() As String = CStr(Invoke(fit, "GetReadoutsString", "")).Split(ChrW(10))
             Dim w As String = Array.Find(lines, Function(l) l.StartsWith("w "))
             Assert.InRange(Val(w.Substring(1)), 0.49 * FourSigma, 0.51 * FourSigma)
@@ -186,7 +166,7 @@ Public Class MeasurementTests
     ' top-hat readouts give the window width and the Gaussian's Max/Min, Exp(0.3^2 / (2 sigma^2)).
     <Fact>
     Public Sub TopHatFitReadsBetweenItsCursors()
-        Invoke(Panel(), "AddDlg_AddTopHatFit")
+        Invoke(mProgram.Panel(), "AddDlg_AddTopHatFit")
         Dim fit As Object = Display("1D Top Hat Fit 1")
         Try
             Dim page As Object = mClient.GetProperty(fit, "mPp")
@@ -196,7 +176,7 @@ Public Class MeasurementTests
             layout("Cursor0X") = X0 - 0.3
             layout("Cursor1X") = X0 + 0.3
             Invoke(fit, "InitUnpack", layout)
-            WaitFrames(2)
+            mProgram.WaitFrames(2)
             Dim lines() As String = CStr(Invoke(fit, "GetReadoutsString", "")).Split(ChrW(10))
             Assert.InRange(Val(Array.Find(lines, Function(l) l.StartsWith("Width")).Substring(5)), 0.59, 0.61)
             Dim sigma As Double = RunningProgram.SpotSigma * RunningProgram.PixelMM
@@ -211,7 +191,7 @@ Public Class MeasurementTests
     ' the profile's first point, so the window runs from the frame's left edge.
     <Fact>
     Public Sub TopHatCursorOutsideTheProfileIsClamped()
-        Invoke(Panel(), "AddDlg_AddTopHatFit")
+        Invoke(mProgram.Panel(), "AddDlg_AddTopHatFit")
         Dim fit As Object = Display("1D Top Hat Fit 1")
         Try
             mClient.SetProperty(mClient.GetProperty(mClient.GetProperty(fit, "mPp"), "WidthHeightCheckBox"), "Checked", True)
@@ -219,7 +199,7 @@ Public Class MeasurementTests
             layout("Cursor0X") = -1000.0
             layout("Cursor1X") = X0
             Invoke(fit, "InitUnpack", layout)
-            WaitFrames(2)
+            mProgram.WaitFrames(2)
             Dim lines() As String = CStr(Invoke(fit, "GetReadoutsString", "")).Split(ChrW(10))
             Dim expected As Double = X0 + 639.5 * RunningProgram.PixelMM
             Assert.InRange(Val(Array.Find(lines, Function(l) l.StartsWith("Width")).Substring(5)), expected - 0.01, expected + 0.01)
@@ -231,7 +211,7 @@ Public Class MeasurementTests
     ' J-27: the horizontal line profile peaks at the spot's column.
     <Fact>
     Public Sub ProfileGraphPeaksAtTheSpot()
-        WaitFrames(1)
+        mProgram.WaitFrames(1)
         Dim data(,) As Double = CType(mClient.GetField(Display("Profile Graph 1"), "mPlotData"), Double(,))
         Dim best As Integer = 0
         For j As Integer = 0 To data.GetUpperBound(1)
@@ -243,7 +223,7 @@ Public Class MeasurementTests
     ' J-30: the 3D surface (80 x 60 cells of 16 pixels) peaks in the cell holding the spot.
     <Fact>
     Public Sub SurfacePeaksAtTheSpot()
-        WaitFrames(1)
+        mProgram.WaitFrames(1)
         Dim surface As CALVATRA.Video.Surface3D = CType(mClient.GetField(Display("3D Display 1"), "m3DData"), CALVATRA.Video.Surface3D)
         Dim bi As Integer = 0, bj As Integer = 0
         For i As Integer = 0 To surface.Z.GetUpperBound(0)
@@ -260,10 +240,10 @@ Public Class MeasurementTests
     ' graphs aligned to the cursors pass through it.
     <Fact>
     Public Sub CursorsAlignToTheCentroid()
-        Dim cp As Object = Panel()
+        Dim cp As Object = mProgram.Panel()
         Invoke(cp, "SetAllTwoDPictureCursorAlignedTo", 2)
         Try
-            WaitFrames(3)
+            mProgram.WaitFrames(3)
             Dim page As Object = mClient.GetProperty(Display("Profile Graph 1"), "mPpBase")
             Assert.InRange(CDbl(mClient.GetProperty(mClient.GetProperty(page, "XDoubleTextBox"), "Value")), X0 - 0.05, X0 + 0.05)
             Assert.InRange(CDbl(mClient.GetProperty(mClient.GetProperty(page, "YDoubleTextBox"), "Value")), Y0 - 0.05, Y0 + 0.05)

@@ -1,5 +1,5 @@
 Public Class PlaybackTests
-    ' J-07/J-09: a video source written as FileSaveVideo writes it (three header lines, the
+    ' J-07: a video source laid out as FileSaveVideo writes it (three header lines, the
     ' BinaryFormatter stream at byte 1024) reopens through FileControlPanel.New(stream, name), after
     ' the header is read as Form1.OpenFile reads it, with the same frames.
     <Fact>

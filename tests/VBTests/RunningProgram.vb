@@ -1,6 +1,3 @@
-Imports System.Diagnostics
-Imports System.IO
-
 ''' <summary>
 ''' Starts the program (bin/valsalio.exe) under Mono the way run.sh does, on the stand-in BeamStar USB
 ''' camera (serial 62001) showing a known test image, and connects the automation client to it. The
@@ -89,6 +86,46 @@ Public Class RunningProgram
     Public Function MainForm() As Object
         Return Client.GetProperty(Client.GetFormField("_ToolBar1"), "Parent")
     End Function
+
+    ''' <summary>The main window's active control panel.</summary>
+    Public Function Panel() As Object
+        Return Client.GetProperty(MainForm(), "ActiveControlPanel")
+    End Function
+
+    ''' <summary>The open MDI child with this caption, or Nothing.</summary>
+    Public Function Child(ByVal title As String) As Object
+        For Each f As Object In Client.GetProperty(MainForm(), "MdiChildren")
+            If Client.GetProperty(f, "Text") = title Then Return f
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>The frame number "Numerical Values 1" shows.</summary>
+    Public Function FrameNumber() As Integer
+        Dim grid As Array = Client.GetField(Child("Numerical Values 1"), "mGrid")
+        Return CInt(Val(Client.GetProperty(grid.GetValue(0, 2), "Text")))
+    End Function
+
+    ''' <summary>Waits until the results table has shown n more frames (it may skip frame numbers).</summary>
+    Public Sub WaitFrames(ByVal n As Integer)
+        Dim label As Object = CType(Client.GetField(Child("Numerical Values 1"), "mGrid"), Array).GetValue(0, 2)
+        Dim last As Integer = CInt(Val(Client.GetProperty(label, "Text")))
+        Dim deadline As DateTime = DateTime.Now.AddSeconds(30)
+        While n > 0
+            If DateTime.Now > deadline Then Throw New TimeoutException("No new frames")
+            Threading.Thread.Sleep(100)
+            Dim shown As Integer = CInt(Val(Client.GetProperty(label, "Text")))
+            If shown <> last Then last = shown : n -= 1
+        End While
+    End Sub
+
+    ''' <summary>Waits up to the given seconds for a condition; the caller asserts afterwards.</summary>
+    Public Shared Sub WaitUntil(ByVal condition As Func(Of Boolean), Optional ByVal seconds As Integer = 30)
+        Dim deadline As DateTime = DateTime.Now.AddSeconds(seconds)
+        While Not condition() AndAlso DateTime.Now < deadline
+            Threading.Thread.Sleep(100)
+        End While
+    End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         ' A program that ended by itself crashed: test.sh reads this mark and runs the tests once more.

@@ -32,21 +32,16 @@ Public Class ToolsProgramTests
 
     ' Calls a parameterless method of the panel (an empty argument list would be taken as an event handler's).
     Private Function Launch(ByVal method As String, ByVal title As String) As Object
-        c.InvokeMethod(c.GetProperty(mProgram.MainForm(), "ActiveControlPanel"), method, Nothing)
-        For Each child As Object In c.GetProperty(mProgram.MainForm(), "MdiChildren")
-            If c.GetProperty(child, "Text") = title Then Return child
-        Next
-        Throw New Xunit.Sdk.XunitException(title & " did not open")
+        c.InvokeMethod(mProgram.Panel(), method, Nothing)
+        Dim window As Object = mProgram.Child(title)
+        Assert.NotNull(window)
+        Return window
     End Function
 
+    ' Waits for a measured value: not empty, not zero, nor the designer's placeholder "+9.999".
     Private Function WaitForText(ByVal label As Object) As String
-        Dim text As String = ""
-        For i As Integer = 1 To 60
-            text = c.GetProperty(label, "Text")
-            If text <> "" AndAlso text <> "0.0" Then Exit For
-            Threading.Thread.Sleep(500)
-        Next
-        Return text
+        RunningProgram.WaitUntil(Function() Array.IndexOf({"", "0.0", "+9.999"}, c.GetProperty(label, "Text")) < 0)
+        Return c.GetProperty(label, "Text")
     End Function
 
     ' J-31: the beam wander window tracks the spot's centroid.
@@ -93,10 +88,7 @@ Public Class ToolsProgramTests
     ' J-43: master alignment to the beam axis reaches the open results table, and back.
     <Fact>
     Public Sub MasterAlignmentReachesTheResultsTable()
-        Dim label As Object = Nothing
-        For Each child As Object In c.GetProperty(mProgram.MainForm(), "MdiChildren")
-            If c.GetProperty(child, "Text") = "Numerical Values 1" Then label = c.GetField(c.GetField(child, "_mPp"), "_AxisAlignedLabel")
-        Next
+        Dim label As Object = c.GetField(c.GetField(mProgram.Child("Numerical Values 1"), "_mPp"), "_AxisAlignedLabel")
         c.SetProperty(mProgram.MainForm(), "MasterAlignment", CALVATRA.AlignmentType.BeamAxis)
         Try
             Assert.Equal("Beam Axis", c.GetProperty(label, "Text"))
@@ -131,47 +123,27 @@ Public Class ToolsDialogTests
         dialog.GetType().GetMethod(handler, Flags).Invoke(dialog, New Object() {Nothing, EventArgs.Empty})
     End Sub
 
-    ' Loads a pass/fail dialog with fresh limits, ticks one check with the range 1.5..2.5 and presses OK,
-    ' as the "..." button beside a display's Pass/Fail box does; returns the limits it wrote.
-    Private Shared Function SetLimits(ByVal dialogType As String, ByVal dataType As String, ByVal check As String, ByVal min As String, ByVal max As String) As Object
-        Dim data As Object = Activator.CreateInstance(Type.GetType("CALVATRA.PassFailData+" & dataType & ", valsalio", True))
-        Using dialog As Windows.Forms.Form = CType(Activator.CreateInstance(Type.GetType("CALVATRA." & dialogType & ", valsalio", True)), Windows.Forms.Form)
-            dialog.GetType().GetProperty(dataType.Replace("PassFailData", "PFData"), Flags).SetValue(dialog, data)
+    ' J-36/J-37/J-38: a pass/fail dialog (numeric, Gaussian or top-hat limits) loaded with fresh limits, one
+    ' check ticked with the range 1.5..2.5 and OK pressed, as the "..." button beside a display's
+    ' Pass/Fail box does, writes that check's limits.
+    <Theory>
+    <InlineData("Numeric", "TotalPower", "TotalPower")>
+    <InlineData("Gaussian", "W", "W")>
+    <InlineData("TopHat", "TopHatFit", "TopHatFitPer")>
+    Public Sub PassFailDialogStoresTheLimits(ByVal kind As String, ByVal control As String, ByVal limit As String)
+        Dim data As Object = Activator.CreateInstance(Type.GetType("CALVATRA.PassFailData+" & kind & "PassFailData, valsalio", True))
+        Using dialog As Windows.Forms.Form = CType(Activator.CreateInstance(Type.GetType("CALVATRA." & kind & "PassFailDialog, valsalio", True)), Windows.Forms.Form)
+            dialog.GetType().GetProperty(kind & "PFData", Flags).SetValue(dialog, data)
             dialog.GetType().GetMethod("OnLoad", Flags).Invoke(dialog, New Object() {EventArgs.Empty})
-            Member(dialog, check).Checked = True
-            Member(dialog, min).Value = 1.5D
-            Member(dialog, max).Value = 2.5D
+            Member(dialog, "CB" & control).Checked = True
+            Member(dialog, "Min" & control).Value = 1.5D
+            Member(dialog, "Max" & control).Value = 2.5D
             Click(dialog, "ok_Click")
             Assert.Equal(Windows.Forms.DialogResult.OK, dialog.DialogResult)
         End Using
-        Return data
-    End Function
-
-    ' J-36: numeric limits for the results table.
-    <Fact>
-    Public Sub NumericPassFailDialogStoresTheLimits()
-        Dim data As Object = SetLimits("NumericPassFailDialog", "NumericPassFailData", "CBTotalPower", "MinTotalPower", "MaxTotalPower")
-        Assert.True(data.bTotalPowerActive)
-        Assert.Equal(1.5, data.dMinTotalPower)
-        Assert.Equal(2.5, data.dMaxTotalPower)
-    End Sub
-
-    ' J-37: Gaussian fit limits.
-    <Fact>
-    Public Sub GaussianPassFailDialogStoresTheLimits()
-        Dim data As Object = SetLimits("GaussianPassFailDialog", "GaussianPassFailData", "CBW", "MinW", "MaxW")
-        Assert.True(data.bWActive)
-        Assert.Equal(1.5, data.dMinW)
-        Assert.Equal(2.5, data.dMaxW)
-    End Sub
-
-    ' J-38: top-hat fit limits.
-    <Fact>
-    Public Sub TopHatPassFailDialogStoresTheLimits()
-        Dim data As Object = SetLimits("TopHatPassFailDialog", "TopHatPassFailData", "CBTopHatFit", "MinTopHatFit", "MaxTopHatFit")
-        Assert.True(data.bTopHatFitPerActive)
-        Assert.Equal(1.5, data.dMinTopHatFitPer)
-        Assert.Equal(2.5, data.dMaxTopHatFitPer)
+        Assert.True(Member(data, "b" & limit & "Active"))
+        Assert.Equal(1.5, Member(data, "dMin" & limit))
+        Assert.Equal(2.5, Member(data, "dMax" & limit))
     End Sub
 
     ' J-41: OK in the options dialog stores the .csv culture choice in the program's settings.

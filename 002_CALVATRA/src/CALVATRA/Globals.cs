@@ -812,47 +812,7 @@ namespace CALVATRA
         /// </summary>
         public static void LogEventToErrorLog(string eventName, object classInstance, string function)
         {
-            string eventString;
-
-            if (LogErrors == true)
-            {
-                eventString = NowString + ", Event: ";
-                try
-                {
-                    eventString = eventString + eventName;
-                }
-                catch
-                {
-                    eventString = eventString + "Nothing";
-                }
-                eventString = eventString + ", Sender: ";
-                try
-                {
-                    eventString = eventString + classInstance.ToString();
-                }
-                catch
-                {
-                    eventString = eventString + "Nothing";
-                }
-                eventString = eventString + ", Function: ";
-                try
-                {
-                    eventString = eventString + function;
-                }
-                catch
-                {
-                    eventString = eventString + "Nothing";
-                }
-                if (LogThreadInfo == true)
-                    eventString = eventString + ", " + ThreadString;
-                if (ErrorLogStream != null && ErrorLogStreamMutex.WaitOne(100) == true)
-                {
-                    ErrorLogStream.WriteLine(eventString);
-                    if (FlushLog == true)
-                        ErrorLogStream.Flush();
-                    ErrorLogStreamMutex.ReleaseMutex();
-                }
-            }
+            LogLineToErrorLog(", Event: ", eventName, classInstance, function);
         }
 
         /// <summary>
@@ -869,7 +829,7 @@ namespace CALVATRA
         /// </summary>
         public static void LogGotMutexToErrorLog(string mutexName, bool got, object classInstance, string function)
         {
-            LogGotToErrorLog("Mutex ", mutexName, got, classInstance, function);
+            LogLineToErrorLog((got ? ", Got " : ", Did not get ") + "Mutex ", mutexName, classInstance, function);
         }
 
         /// <summary>
@@ -878,7 +838,7 @@ namespace CALVATRA
         /// </summary>
         public static void LogGotReaderLockToErrorLog(string lock_, bool got, object classInstance, string function)
         {
-            LogGotToErrorLog("ReaderLock ", lock_, got, classInstance, function);
+            LogLineToErrorLog((got ? ", Got " : ", Did not get ") + "ReaderLock ", lock_, classInstance, function);
         }
 
         /// <summary>
@@ -886,50 +846,51 @@ namespace CALVATRA
         /// </summary>
         public static void LogGotWriterLockToErrorLog(string lock_, bool got, object classInstance, string function)
         {
-            LogGotToErrorLog("WriterLock ", lock_, got, classInstance, function);
+            LogLineToErrorLog((got ? ", Got " : ", Did not get ") + "WriterLock ", lock_, classInstance, function);
         }
 
         /// <summary>
-        /// Shared body of the three Got methods; kind names what was waited for.
+        /// Shared body of the event and Got methods: time, what, name, Sender, Function, then
+        /// ThreadString if LogThreadInfo is set.
         /// </summary>
-        private static void LogGotToErrorLog(string kind, string name, bool got, object classInstance, string function)
+        private static void LogLineToErrorLog(string what, string name, object classInstance, string function)
         {
-            string gotString;
+            string line;
 
             if (LogErrors == true)
             {
-                gotString = NowString + (got ? ", Got " : ", Did not get ") + kind;
+                line = NowString + what;
                 try
                 {
-                    gotString = gotString + name;
+                    line = line + name;
                 }
                 catch
                 {
-                    gotString = gotString + "Nothing";
+                    line = line + "Nothing";
                 }
-                gotString = gotString + ", Sender: ";
+                line = line + ", Sender: ";
                 try
                 {
-                    gotString = gotString + classInstance.ToString();
+                    line = line + classInstance.ToString();
                 }
                 catch
                 {
-                    gotString = gotString + "Nothing";
+                    line = line + "Nothing";
                 }
-                gotString = gotString + ", Function: ";
+                line = line + ", Function: ";
                 try
                 {
-                    gotString = gotString + function;
+                    line = line + function;
                 }
                 catch
                 {
-                    gotString = gotString + "Nothing";
+                    line = line + "Nothing";
                 }
                 if (LogThreadInfo == true)
-                    gotString = gotString + ", " + ThreadString;
+                    line = line + ", " + ThreadString;
                 if (ErrorLogStream != null && ErrorLogStreamMutex.WaitOne(100) == true)
                 {
-                    ErrorLogStream.WriteLine(gotString);
+                    ErrorLogStream.WriteLine(line);
                     if (FlushLog == true)
                         ErrorLogStream.Flush();
                     ErrorLogStreamMutex.ReleaseMutex();

@@ -391,8 +391,7 @@ namespace CALVATRA.Report
                 return (0);
             }
 
-            mswreport.WriteLine(HeaderInfo.strTitle);
-            mswreport.WriteLine(new String('=', ("" + HeaderInfo.strTitle).Length));
+            WriteUnderlined(HeaderInfo.strTitle, '=');
             mswreport.WriteLine("Camera: " + HeaderInfo.strCameraType);
             mswreport.WriteLine("Version: " + HeaderInfo.strVersion);
             mswreport.WriteLine("Date: " + DateTime.Now.ToString());
@@ -415,8 +414,7 @@ namespace CALVATRA.Report
                 return (0);
             }
 
-            mswreport.WriteLine(strSection);
-            mswreport.WriteLine(new String('=', ("" + strSection).Length));
+            WriteUnderlined(strSection, '=');
 
             return 1;
         }
@@ -430,10 +428,15 @@ namespace CALVATRA.Report
                 return (0);
             }
 
-            mswreport.WriteLine(strName);
-            mswreport.WriteLine(new String('-', ("" + strName).Length));
+            WriteUnderlined(strName, '-');
 
             return 1;
+        }
+
+        private void WriteUnderlined(string strText, char chLine)
+        {
+            mswreport.WriteLine(strText);
+            mswreport.WriteLine(new String(chLine, ("" + strText).Length));
         }
 
         public int AddBlankLines(int nLines)

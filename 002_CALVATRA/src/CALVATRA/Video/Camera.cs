@@ -7,6 +7,8 @@
  * the newest frame until mBGRnFrames are summed, when the sum is scaled, clamped and stored as
  * mBackgroundFrame. VideoFormatChangedChecks compares that reference with the current geometry,
  * and the calibration methods rescale mEnergyDensityMultiplier.
+ * The members at the end serve the camera drivers: start-up state, the grab thread and its loop,
+ * frames built from a grabbed image, and the automatic exposure cycle.
  */
 using System;
 using System.Collections;
@@ -1410,5 +1412,330 @@ namespace CALVATRA.Video
 		public virtual void LogCameraInfo()
 		{
 		}
+
+		#region Grabbing shared by the camera drivers
+		/// <summary>
+		/// Serial number given to the last frame NewFrame built.
+		/// </summary>
+		private int mFrameNumber;
+
+		/// <summary>
+		/// Init and the state the camera drivers start from: one SettingStruct per
+		/// CameraProperty, the format mutex, empty ring buffer and discard pool, a ring of 50
+		/// frames and unit scale factors.
+		/// </summary>
+		protected void InitGrabbing()
+		{
+			Init();
+			mSetting = new ArrayList();
+			for ( int i = 0; i < Enum.GetValues( typeof( CameraProperty ) ).Length; i++ )
+			{
+				mSetting.Add( new SettingStruct() );
+			}
+			mVideoFormatMutex = new Mutex();
+			mRawFrame = new SortedList();
+			mRawFrameDiscardPool = new SortedList();
+			mRingBufferSize = 50;
+			mXMagnification = 1.0;
+			mYMagnification = 1.0;
+			mEnergyDensityMultiplier = 1.0;
+		}
+
+		/// <summary>
+		/// The panel that owns the camera, on whose thread OnCreationThread runs calls; null runs
+		/// them on the caller's thread.
+		/// </summary>
+		protected virtual System.Windows.Forms.Control CreationThreadControl
+		{
+			get
+			{
+				return null;
+			}
+		}
+
+		/// <summary>
+		/// Runs the call on the panel's thread when it has one, else here.
+		/// </summary>
+		protected void OnCreationThread( System.Windows.Forms.MethodInvoker call )
+		{
+			System.Windows.Forms.Control control = CreationThreadControl;
+			if ( control != null && control.IsHandleCreated && control.InvokeRequired )
+			{
+				control.BeginInvoke( call );
+			}
+			else
+			{
+				call();
+			}
+		}
+
+		/// <summary>
+		/// Bus event handler: a bus that became invalid means the camera is gone, so the stream
+		/// is stopped.
+		/// </summary>
+		protected void OnBusEvent( object sender, BooleanEventArgs e )
+		{
+			if ( !e.Value && mStreaming )
+			{
+				ThreadPool.QueueUserWorkItem( delegate { Stop(); } );
+			}
+		}
+
+		/// <summary>
+		/// Starts the camera with startCamera and then the grab thread running GrabVideo, inside
+		/// StartStopLock; Started follows.
+		/// </summary>
+		protected void StartGrabThread( System.Windows.Forms.MethodInvoker startCamera )
+		{
+			raise_StartStopLock( this, new BooleanEventArgs( true ) );
+			try
+			{
+				startCamera();
+				mStreaming = true;
+				mAllowGrab = true;
+				mGrabStart = new ThreadStart( GrabVideo );
+				mGrabThread = new Thread( mGrabStart );
+				mGrabThread.Name = "calvatraGrab";
+				mGrabThread.IsBackground = true;
+				mGrabThread.Start();
+			}
+			finally
+			{
+				raise_StartStopLock( this, new BooleanEventArgs( false ) );
+			}
+			raise_Started( this, EventArgs.Empty );
+		}
+
+		/// <summary>
+		/// Ends the grab loop, waits for its thread and stops the camera with stopCamera, inside
+		/// StartStopLock; Stopped follows.
+		/// </summary>
+		protected void StopGrabThread( System.Windows.Forms.MethodInvoker stopCamera )
+		{
+			raise_StartStopLock( this, new BooleanEventArgs( true ) );
+			try
+			{
+				mStreaming = false;
+				if ( mGrabThread != null && mGrabThread != Thread.CurrentThread )
+				{
+					mGrabThread.Join();
+				}
+				mGrabThread = null;
+				stopCamera();
+			}
+			finally
+			{
+				raise_StartStopLock( this, new BooleanEventArgs( false ) );
+			}
+			raise_Stopped( this, EventArgs.Empty );
+		}
+
+		/// <summary>
+		/// Body of the grab thread: GrabImage while streaming. triesAllowed failed grabs in a row
+		/// raise AbnormalStop. In single shot the first frame ends the stream, stopping the camera
+		/// with stopCamera.
+		/// </summary>
+		protected void GrabLoop( int triesAllowed, System.Windows.Forms.MethodInvoker stopCamera )
+		{
+			int failures = 0;
+			while ( mStreaming )
+			{
+				try
+				{
+					GrabImage();
+					failures = 0;
+					if ( mSingleShot && mStreaming )
+					{
+						mStreaming = false;
+						stopCamera();
+						OnCreationThread( delegate { raise_Stopped( this, EventArgs.Empty ); } );
+					}
+				}
+				catch ( Exception e )
+				{
+					if ( Globals.LogErrors && Globals.LogExceptions )
+					{
+						Globals.LogExceptionToErrorLog( e, this, "GrabVideo" );
+					}
+					if ( mStreaming && ++failures >= triesAllowed )
+					{
+						failures = 0;
+						raise_AbnormalStop( this, EventArgs.Empty );
+					}
+				}
+			}
+		}
+
+		/// <summary>
+		/// Writes the camera's gain step for an automatic exposure step size through incr.
+		/// </summary>
+		protected unsafe delegate void GainIncrement( double* incr, AutoExposureStep step );
+
+		/// <summary>
+		/// One cycle of automatic exposure: keeps the brightest pixel between half and 95% of
+		/// fullScale, shutter first, then gain, each by the step its controller has reached,
+		/// larger while the direction holds. New values go to the camera through the indexer.
+		/// </summary>
+		protected unsafe void CycleAutoExposure( double fullScale, GainIncrement setGainIncr )
+		{
+			SettingStruct shutter = (SettingStruct)mSetting[(int)CameraProperty.Shutter];
+			SettingStruct gain = (SettingStruct)mSetting[(int)CameraProperty.Gain];
+			AutoExposureDirection direction;
+			double incr;
+			int next;
+
+			if ( mInterruptAutomaticExposure || ( !shutter.Auto && !gain.Auto ) )
+			{
+				return;
+			}
+			int peak = PixelMaxValue();
+			if ( peak < 0 )
+			{
+				return;
+			}
+			if ( peak >= fullScale * 0.95 )
+			{
+				direction = AutoExposureDirection.Down;
+			}
+			else if ( peak < fullScale * 0.5 )
+			{
+				direction = AutoExposureDirection.Up;
+			}
+			else
+			{
+				return;
+			}
+			mAutoExposureCount++;
+			if ( shutter.Auto )
+			{
+				NextAutoExposStep( direction, ref mnPrevShutterDirection, ref mAutoExposShutterStep );
+				SetShutterIncr( &incr, mAutoExposShutterStep );
+				next = ( direction == AutoExposureDirection.Up ) ? (int)Math.Ceiling( shutter.Value * incr ) : (int)Math.Floor( shutter.Value / incr );
+				next = Math.Max( shutter.Min, Math.Min( shutter.Max, next ) );
+				if ( next != shutter.Value )
+				{
+					WriteAutoSetting( CameraProperty.Shutter, shutter, next );
+					return;
+				}
+			}
+			if ( gain.Auto )
+			{
+				NextAutoExposStep( direction, ref mnPrevGainDirection, ref mAutoExposGainStep );
+				setGainIncr( &incr, mAutoExposGainStep );
+				next = gain.Value;
+				IncrementGainIndB( &next, ( direction == AutoExposureDirection.Up ) ? incr : -incr );
+				next = Math.Max( gain.Min, Math.Min( gain.Max, next ) );
+				if ( next != gain.Value )
+				{
+					WriteAutoSetting( CameraProperty.Gain, gain, next );
+				}
+			}
+		}
+
+		/// <summary>
+		/// A larger step while the direction holds, a smaller one when it turns.
+		/// </summary>
+		private void NextAutoExposStep( AutoExposureDirection direction, ref AutoExposureDirection previous, ref AutoExposureStep step )
+		{
+			if ( direction == previous )
+			{
+				IncreaseAutoExposStep( ref step );
+			}
+			else
+			{
+				DecreaseAutoExposStep( ref step );
+			}
+			previous = direction;
+		}
+
+		private void WriteAutoSetting( CameraProperty index, SettingStruct setting, int value )
+		{
+			SettingStruct changed = (SettingStruct)setting.Clone();
+			changed.Value = value;
+			changed.Auto = true;
+			this[index] = changed;
+		}
+
+		/// <summary>
+		/// Copies the pixels of a grabbed image into a new frame carrying the source's scale and
+		/// settings.
+		/// </summary>
+		protected unsafe SingleVideoFrame NewFrame( byte* data, int width, int height, int rowBytes, bool sixteenBit )
+		{
+			SingleVideoFrame frame = new SingleVideoFrame();
+			int bytes = rowBytes * height;
+			IntPtr pixels = Marshal.AllocHGlobal( bytes );
+			Buffer.MemoryCopy( data, (void*)pixels, bytes, bytes );
+			if ( sixteenBit )
+			{
+				frame.RawPixel16 = (ushort*)pixels;
+			}
+			else
+			{
+				frame.RawPixel8 = (byte*)pixels;
+			}
+			frame.Width = width;
+			frame.Height = height;
+			frame.RawBytesPerRow = rowBytes;
+			frame.PixelWidth = mPixelWidth;
+			frame.PixelHeight = mPixelHeight;
+			frame.XMagnification = mXMagnification;
+			frame.YMagnification = mYMagnification;
+			frame.EnergyDensityMultiplier = mEnergyDensityMultiplier;
+			frame.Background_Frame = mBackgroundFrame;
+			frame.SerialNumber = ++mFrameNumber;
+			frame.TimeStamp = DateTime.Now;
+			frame.Setting = new ArrayList();
+			foreach ( SettingStruct s in mSetting )
+			{
+				frame.Setting.Add( s.Clone() );
+			}
+			frame.ShutterTime = ( (SettingStruct)mSetting[(int)CameraProperty.Shutter] ).Physical;
+			frame.Gain_dB = ( (SettingStruct)mSetting[(int)CameraProperty.Gain] ).Physical;
+			return frame;
+		}
+
+		/// <summary>
+		/// Makes a new frame the current raw frame and passes it on. Frames beyond the ring buffer
+		/// size go to the discard pool, whose oldest are freed once no reader holds them.
+		/// </summary>
+		protected void FrameArrived( SingleVideoFrame frame )
+		{
+			lock ( mRawFrame.SyncRoot )
+			{
+				mRawFrame.Add( frame.SerialNumber, frame );
+				while ( mRawFrame.Count > Math.Max( mRingBufferSize, 2 ) )
+				{
+					SingleVideoFrame old = (SingleVideoFrame)mRawFrame.GetByIndex( 0 );
+					mRawFrame.RemoveAt( 0 );
+					mRawFrameDiscardPool.Add( old.SerialNumber, old );
+				}
+				while ( mRawFrameDiscardPool.Count > 4 )
+				{
+					SingleVideoFrame old = (SingleVideoFrame)mRawFrameDiscardPool.GetByIndex( 0 );
+					mRawFrameDiscardPool.RemoveAt( 0 );
+					old.Lock.AcquireWriterLock( 1000 );
+					old.DeleteUnmanagedHeap();
+					old.Lock.ReleaseWriterLock();
+				}
+			}
+			mCurrentRawVideoFrame = frame;
+			if ( mBGRFlag )
+			{
+				AcquireBackgroundReferenceCycle();
+			}
+			CycleAutoExposure();
+			if ( mAveragingMethod == AveragingMethods.Averaging && mAveragingReset != null )
+			{
+				// the averaging thread raises ImageReady when its block is complete
+				TriggerTheAveragingCycle();
+			}
+			else
+			{
+				TriggerSNRCycle();
+				OnCreationThread( delegate { raise_ImageReady( this, EventArgs.Empty ); } );
+			}
+		}
+		#endregion
 	}
 }

@@ -931,14 +931,8 @@ namespace CALVATRA.Video {
             bool reverse = mdExpandedProfile[0, 0] > mdExpandedProfile[0, n - 1];
             double hg0, hg1, hg2, fit1, fit2;
             for (int round = 0; round < 50; round++) {
-                int iMin = GetIndexOfValue(axis, centroid);
-                int iMax = iMin;
-                AdjustCompSpace(mdExpandedProfile, reverse, &iMin, &iMax, centroid, 3.0 * sigma);
-                if (iMax < iMin) {
-                    int swap = iMin;
-                    iMin = iMax;
-                    iMax = swap;
-                }
+                int iMin, iMax;
+                FitSpan(axis, reverse, centroid, sigma, out iMin, out iMax);
                 double a = amplitude;
                 GetHermiteGaussianTerms(axis, &a, centroid, sigma, iMin, iMax, &hg0, &hg1, &hg2, &fit1, &fit2);
                 double mu = hg1 / (2.0 * hg0);
@@ -953,17 +947,23 @@ namespace CALVATRA.Video {
             }
             // The amplitude of the last round belongs to the previous centre and width; one more
             // projection gives the one of the final fit.
-            int jMin = GetIndexOfValue(axis, centroid);
-            int jMax = jMin;
-            AdjustCompSpace(mdExpandedProfile, reverse, &jMin, &jMax, centroid, 3.0 * sigma);
-            if (jMax < jMin) {
-                int swap = jMin;
-                jMin = jMax;
-                jMax = swap;
-            }
+            int jMin, jMax;
+            FitSpan(axis, reverse, centroid, sigma, out jMin, out jMax);
             double final = amplitude;
             GetHermiteGaussianTerms(axis, &final, centroid, sigma, jMin, jMax, &hg0, &hg1, &hg2, &fit1, &fit2);
             if (!double.IsNaN(final) && !double.IsInfinity(final)) amplitude = final;
+        }
+
+        /// <summary>
+        /// Profile indices, in order, within three sigma of the centroid, over which a fit round
+        /// projects.
+        /// </summary>
+        private unsafe void FitSpan(Axis axis, bool reverse, double centroid, double sigma, out int iMin, out int iMax) {
+            int lo = GetIndexOfValue(axis, centroid);
+            int hi = lo;
+            AdjustCompSpace(mdExpandedProfile, reverse, &lo, &hi, centroid, 3.0 * sigma);
+            iMin = Math.Min(lo, hi);
+            iMax = Math.Max(lo, hi);
         }
 
         /// <summary>

@@ -31,8 +31,6 @@ namespace CALVATRA.Video
     const int PropertyShutter = 12;
     const int PropertyGain = 13;
 
-    int mFrameNumber;
-
     /// <summary>
     /// Lists the cameras on the bus, keyed by serial number (UInteger) with a CameraInfo value. The
     /// shared StaticContext is tied to each bus position in turn to read its serial number.
@@ -86,16 +84,9 @@ namespace CALVATRA.Video
     /// </summary>
     public BC101(uint serialNumber, Control controlCreationThread)
     {
-      Init();
+      InitGrabbing();
       mControlCreationThread = controlCreationThread;
-      mVideoFormatMutex = new Mutex();
-      mRawFrame = new SortedList();
-      mRawFrameDiscardPool = new SortedList();
-      mRingBufferSize = 50;
       mGrabTriesAllowed = 5;
-      mXMagnification = 1.0;
-      mYMagnification = 1.0;
-      mEnergyDensityMultiplier = 1.0;
       mDescription = "BC101";
       mModel = CameraModel.BC101;
       mExternalTriggerAvailable = true;
@@ -124,7 +115,7 @@ namespace CALVATRA.Video
       ApplyVideoFormat();
       EnumerateFrameRates();
       mEnumFrameRate = (int)mFrameRateList.GetKey(mFrameRateList.Count - 1);
-      mFrameRate = 1.875 * (1 << mEnumFrameRate);
+      mFrameRate = FramesPerSecond(mEnumFrameRate);
       ReadSettings();
 
       mHBusEvent = new BooleanEventHandler(OnBusEvent);
@@ -198,10 +189,18 @@ namespace CALVATRA.Video
         bool supported = false;
         Check(Module.flycaptureCheckVideoMode(*mContext, mEnumVideoFormat, rate, &supported), "EnumerateFrameRates");
         if (supported)
-          list.Add(rate, (1.875 * (1 << rate)).ToString() + " fps");
+          list.Add(rate, FramesPerSecond(rate).ToString() + " fps");
       }
       mFrameRateList = list;
       return mFrameRateList;
+    }
+
+    /// <summary>
+    /// Frames per second of the library's rate key: 1.875 doubled key times.
+    /// </summary>
+    static double FramesPerSecond(int key)
+    {
+      return 1.875 * (1 << key);
     }
 
     VideoFormatStruct CurrentVideoFormat()
@@ -229,7 +228,7 @@ namespace CALVATRA.Video
       if (key != mEnumFrameRate && EnumerateFrameRates().ContainsKey(key))
       {
         mEnumFrameRate = key;
-        mFrameRate = 1.875 * (1 << key);
+        mFrameRate = FramesPerSecond(key);
         ReconfigureCapture();
         // the physical shutter time depends on the frame rate
         ReadSettings();
@@ -258,7 +257,7 @@ namespace CALVATRA.Video
         if (!rates.ContainsKey(mEnumFrameRate))
         {
           mEnumFrameRate = (int)rates.GetKey(rates.Count - 1);
-          mFrameRate = 1.875 * (1 << mEnumFrameRate);
+          mFrameRate = FramesPerSecond(mEnumFrameRate);
         }
       }
     }
@@ -420,12 +419,6 @@ namespace CALVATRA.Video
 
     void ReadSettings()
     {
-      if (mSetting == null)
-      {
-        mSetting = new ArrayList();
-        for (int i = 0; i < Enum.GetValues(typeof(CameraProperty)).Length; i++)
-          mSetting.Add(new SettingStruct());
-      }
       ReadSetting(CameraProperty.AutoExposure, PropertyAutoExposure);
       ReadSetting(CameraProperty.DarkLevel, PropertyBrightness);
       ReadSetting(CameraProperty.Gain, PropertyGain);
@@ -471,63 +464,9 @@ namespace CALVATRA.Video
       OnCreationThread(delegate { raise_SettingChanged(this, new CameraPropertyEventArgs(index)); });
     }
 
-    /// <summary>
-    /// Keeps the brightest pixel between half and 95% of full scale: shutter first, then gain,
-    /// each by the step the controller has reached, larger while the direction holds.
-    /// </summary>
     protected override void CycleAutoExposure()
     {
-      SettingStruct shutter = (SettingStruct)mSetting[(int)CameraProperty.Shutter];
-      SettingStruct gain = (SettingStruct)mSetting[(int)CameraProperty.Gain];
-      AutoExposureDirection direction;
-      double incr;
-      int next;
-
-      if (mInterruptAutomaticExposure || (!shutter.Auto && !gain.Auto))
-        return;
-
-      int peak = PixelMaxValue();
-      double full = mNumberOfGreyLevels - 1;
-      if (peak < 0)
-        return;
-      if (peak >= full * 0.95)
-        direction = AutoExposureDirection.Down;
-      else if (peak < full * 0.5)
-        direction = AutoExposureDirection.Up;
-      else
-        return;
-
-      mAutoExposureCount++;
-      if (shutter.Auto)
-      {
-        if (direction == mnPrevShutterDirection)
-          IncreaseAutoExposStep(ref mAutoExposShutterStep);
-        else
-          DecreaseAutoExposStep(ref mAutoExposShutterStep);
-        mnPrevShutterDirection = direction;
-        SetShutterIncr(&incr, mAutoExposShutterStep);
-        next = (direction == AutoExposureDirection.Up) ? (int)Math.Ceiling(shutter.Value * incr) : (int)Math.Floor(shutter.Value / incr);
-        next = Math.Max(shutter.Min, Math.Min(shutter.Max, next));
-        if (next != shutter.Value)
-        {
-          WriteSetting(CameraProperty.Shutter, next, true);
-          return;
-        }
-      }
-      if (gain.Auto)
-      {
-        if (direction == mnPrevGainDirection)
-          IncreaseAutoExposStep(ref mAutoExposGainStep);
-        else
-          DecreaseAutoExposStep(ref mAutoExposGainStep);
-        mnPrevGainDirection = direction;
-        SetGainIncr(&incr, mAutoExposGainStep);
-        next = gain.Value;
-        IncrementGainIndB(&next, (direction == AutoExposureDirection.Up) ? incr : -incr);
-        next = Math.Max(gain.Min, Math.Min(gain.Max, next));
-        if (next != gain.Value)
-          WriteSetting(CameraProperty.Gain, next, true);
-      }
+      CycleAutoExposure(mNumberOfGreyLevels - 1, SetGainIncr);
     }
 
     public override void Start()
@@ -535,26 +474,13 @@ namespace CALVATRA.Video
       if (mStreaming)
         return;
 
-      raise_StartStopLock(this, new BooleanEventArgs(true));
-      try
+      StartGrabThread(delegate
       {
         if (Globals.LogErrors && Globals.LogCameraFunctionCalls)
           Globals.LogFunctionCallToErrorLog("flycaptureStart", this, "Start");
 
         Check(Module.flycaptureStart(*mContext, mEnumVideoFormat, mEnumFrameRate), "Start");
-        mStreaming = true;
-        mAllowGrab = true;
-        mGrabStart = new ThreadStart(GrabVideo);
-        mGrabThread = new Thread(mGrabStart);
-        mGrabThread.Name = "calvatraGrab";
-        mGrabThread.IsBackground = true;
-        mGrabThread.Start();
-      }
-      finally
-      {
-        raise_StartStopLock(this, new BooleanEventArgs(false));
-      }
-      raise_Started(this, EventArgs.Empty);
+      });
     }
 
     /// <summary>
@@ -565,53 +491,12 @@ namespace CALVATRA.Video
       if (!mStreaming)
         return;
 
-      raise_StartStopLock(this, new BooleanEventArgs(true));
-      try
-      {
-        mStreaming = false;
-        if (mGrabThread != null && mGrabThread != Thread.CurrentThread)
-          mGrabThread.Join();
-        mGrabThread = null;
-        Check(Module.flycaptureStop(*mContext), "Stop");
-      }
-      finally
-      {
-        raise_StartStopLock(this, new BooleanEventArgs(false));
-      }
-      raise_Stopped(this, EventArgs.Empty);
+      StopGrabThread(delegate { Check(Module.flycaptureStop(*mContext), "Stop"); });
     }
 
-    /// <summary>
-    /// Grab thread: mGrabTriesAllowed failed grabs in a row raise AbnormalStop. In single shot the
-    /// first frame ends the stream.
-    /// </summary>
     protected override void GrabVideo()
     {
-      int failures = 0;
-      while (mStreaming)
-      {
-        try
-        {
-          GrabImage();
-          failures = 0;
-          if (mSingleShot && mStreaming)
-          {
-            mStreaming = false;
-            Module.flycaptureStop(*mContext);
-            OnCreationThread(delegate { raise_Stopped(this, EventArgs.Empty); });
-          }
-        }
-        catch (Exception e)
-        {
-          if (Globals.LogErrors && Globals.LogExceptions)
-            Globals.LogExceptionToErrorLog(e, this, "GrabVideo");
-          if (mStreaming && ++failures >= mGrabTriesAllowed)
-          {
-            failures = 0;
-            raise_AbnormalStop(this, EventArgs.Empty);
-          }
-        }
-      }
+      GrabLoop(mGrabTriesAllowed, delegate { Module.flycaptureStop(*mContext); });
     }
 
     /// <summary>
@@ -635,88 +520,9 @@ namespace CALVATRA.Video
       FrameArrived(frame);
     }
 
-    /// <summary>
-    /// Copies the pixels into a new frame carrying the source's scale and settings.
-    /// </summary>
-    SingleVideoFrame NewFrame(byte* data, int width, int height, int rowBytes, bool sixteenBit)
+    protected override Control CreationThreadControl
     {
-      SingleVideoFrame frame = new SingleVideoFrame();
-      int bytes = rowBytes * height;
-      IntPtr pixels = Marshal.AllocHGlobal(bytes);
-      Buffer.MemoryCopy(data, (void*)pixels, bytes, bytes);
-      if (sixteenBit)
-        frame.RawPixel16 = (ushort*)pixels;
-      else
-        frame.RawPixel8 = (byte*)pixels;
-      frame.Width = width;
-      frame.Height = height;
-      frame.RawBytesPerRow = rowBytes;
-      frame.PixelWidth = mPixelWidth;
-      frame.PixelHeight = mPixelHeight;
-      frame.XMagnification = mXMagnification;
-      frame.YMagnification = mYMagnification;
-      frame.EnergyDensityMultiplier = mEnergyDensityMultiplier;
-      frame.Background_Frame = mBackgroundFrame;
-      frame.SerialNumber = ++mFrameNumber;
-      frame.TimeStamp = DateTime.Now;
-      frame.Setting = new ArrayList();
-      foreach (SettingStruct s in mSetting)
-        frame.Setting.Add(s.Clone());
-      frame.ShutterTime = ((SettingStruct)mSetting[(int)CameraProperty.Shutter]).Physical;
-      frame.Gain_dB = ((SettingStruct)mSetting[(int)CameraProperty.Gain]).Physical;
-      return frame;
-    }
-
-    /// <summary>
-    /// Frames beyond the ring buffer size go to the discard pool, whose oldest are freed once no
-    /// reader holds them.
-    /// </summary>
-    void FrameArrived(SingleVideoFrame frame)
-    {
-      lock (mRawFrame.SyncRoot)
-      {
-        mRawFrame.Add(frame.SerialNumber, frame);
-        while (mRawFrame.Count > Math.Max(mRingBufferSize, 2))
-        {
-          SingleVideoFrame old = (SingleVideoFrame)mRawFrame.GetByIndex(0);
-          mRawFrame.RemoveAt(0);
-          mRawFrameDiscardPool.Add(old.SerialNumber, old);
-        }
-        while (mRawFrameDiscardPool.Count > 4)
-        {
-          SingleVideoFrame old = (SingleVideoFrame)mRawFrameDiscardPool.GetByIndex(0);
-          mRawFrameDiscardPool.RemoveAt(0);
-          old.Lock.AcquireWriterLock(1000);
-          old.DeleteUnmanagedHeap();
-          old.Lock.ReleaseWriterLock();
-        }
-      }
-      mCurrentRawVideoFrame = frame;
-      if (mBGRFlag)
-        AcquireBackgroundReferenceCycle();
-      CycleAutoExposure();
-      if (mAveragingMethod == AveragingMethods.Averaging && mAveragingReset != null)
-      {
-        // the averaging thread raises ImageReady when its block is complete
-        TriggerTheAveragingCycle();
-      }
-      else
-      {
-        TriggerSNRCycle();
-        OnCreationThread(delegate { raise_ImageReady(this, EventArgs.Empty); });
-      }
-    }
-
-    /// <summary>
-    /// Runs the call on the panel's thread when it has one, else here.
-    /// </summary>
-    void OnCreationThread(MethodInvoker call)
-    {
-      Control control = mControlCreationThread;
-      if (control != null && control.IsHandleCreated && control.InvokeRequired)
-        control.BeginInvoke(call);
-      else
-        call();
+      get { return mControlCreationThread; }
     }
 
     /// <summary>
@@ -732,15 +538,6 @@ namespace CALVATRA.Video
         status = Module.flycaptureStart(*mContext, mEnumVideoFormat, mEnumFrameRate);
       if (status != 0 && Globals.LogErrors)
         Globals.LogFunctionReturnToErrorLog("flycaptureStart", Module.flycaptureErrorToString(status), this, "TryStopStart");
-    }
-
-    /// <summary>
-    /// A bus that became invalid means the camera is gone: the stream is stopped.
-    /// </summary>
-    void OnBusEvent(object sender, BooleanEventArgs e)
-    {
-      if (!e.Value && mStreaming)
-        ThreadPool.QueueUserWorkItem(delegate { Stop(); });
     }
 
     /// <summary>
