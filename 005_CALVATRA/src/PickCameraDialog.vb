@@ -7,8 +7,9 @@ Partial Friend Class PickCameraDialog
     ''' <summary>
     ''' Shows the cameras from a caller-supplied sorted list, sized to fit, and stores the key of
     ''' the chosen entry in Selected for the caller to read after the dialog closes. Items must be
-    ''' set before the form is activated, since the Activated handler reads mItems. Clicking OK and
-    ''' double-clicking the list both go through GetSelection.
+    ''' set before the form is shown, since the Load handler reads mItems (under Mono a dialog shown
+    ''' during the main window's first paint is never activated). Clicking OK and double-clicking the
+    ''' list both go through GetSelection.
     ''' </summary>
     Public Sub New()
         MyBase.New()
@@ -65,7 +66,7 @@ Partial Friend Class PickCameraDialog
         End If
     End Sub
 
-    Private Sub PickCameraOK_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
+    Private Sub PickCameraOK_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim first As Integer = 0
         Dim cameras As Integer
         Dim ix As Integer
