@@ -2,13 +2,8 @@
 ' interest and prints the frame number.
 Module Program
     Sub Main()
-        Dim client As CALVATRAClientHLL
-        Try
-            client = New CALVATRAClientHLL()
-        Catch ex As Exception
-            client = Nothing
-        End Try
-        If client Is Nothing OrElse Not client.LowLevelClient.IsConnected Then
+        Dim client As New CALVATRAClientHLL()
+        If Not client.LowLevelClient.IsConnected Then
             Console.WriteLine("The program is not running on this machine.")
             Return
         End If

@@ -116,8 +116,9 @@ Public Class CALVATRAClientHLL
         mApp = New CALVATRAComClass()
 
         ' A socket failure can arrive either bare or wrapped in TargetInvocationException, so
-        ' both forms are caught. Socket error code 10061 is swallowed and construction
-        ' finishes with an unconnected client. Any other error propagates to the caller.
+        ' both forms are caught. Socket error code 10061, and the RemotingException that Mono
+        ' raises for a refused connection, are swallowed and construction finishes with an
+        ' unconnected client. Any other error propagates to the caller.
         Try
             mApp.Connect("localhost")
         Catch e As System.Reflection.TargetInvocationException
@@ -133,7 +134,7 @@ Public Class CALVATRAClientHLL
                     Throw e
                 End If
 
-            Else
+            ElseIf Not TypeOf cause Is System.Runtime.Remoting.RemotingException Then
                 ' rethrow
                 Throw e
             End If
@@ -1113,6 +1114,9 @@ Public Class CALVATRAClientHLL
             Return
         End If
 
+        ' A value that is not in the list leaves the selection as it was, as on Windows; Mono's
+        ' ComboBox would clear it.
+        If Array.IndexOf(GetComboboxItems(name), val) < 0 Then Return
         mApp.SetProperty(CB, "SelectedItem", val)
     End Sub
 

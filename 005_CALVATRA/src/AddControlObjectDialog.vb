@@ -1,7 +1,7 @@
 ''' <summary>
 ''' A menu form with no result value of its own: each button raises one parameterless event and then
-''' hides the form, so the owner must subscribe to the events it wants and do the actual adding.
-''' Hiding rather than closing leaves the instance undisposed, so the same dialog can be shown
+''' ends the dialog through its result, so the owner must subscribe to the events it wants and do the actual adding.
+''' Ending a modal dialog hides it without disposing it, so the same dialog can be shown
 ''' again.
 ''' </summary>
 Friend Class AddControlObjectDialog
@@ -9,7 +9,7 @@ Friend Class AddControlObjectDialog
 
     ''' <summary>
     ''' The events carry no arguments, so which event fires is the whole message. A button whose
-    ''' event has no subscriber still hides the form but adds nothing.
+    ''' event has no subscriber still ends the dialog but adds nothing.
     ''' </summary>
     Friend Event AddProfileGraph()
     Friend Event AddCameraFormat()
@@ -47,67 +47,67 @@ Friend Class AddControlObjectDialog
     ''' </summary>
     Private Sub BeamMapButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BeamMapButton.Click
         RaiseEvent AddBeamMap()
-        Me.Hide()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub Display3DButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Display3DButton.Click
         RaiseEvent AddCWAX3DGraph()
-        Me.Hide()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub ProfileGraphButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ProfileGraphButton.Click
         RaiseEvent AddProfileGraph()
-        Me.Hide()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub ResultsTableButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ResultsTableButton.Click
         RaiseEvent AddResultsTable()
-        Me.Hide()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub GaussianFitButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles GaussianFitButton.Click
         RaiseEvent AddGaussianFit()
-        Me.Hide()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub TopHatFitButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TopHatFitButton.Click
         RaiseEvent AddTopHatFit()
-        Me.Hide()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub VideoDataControlButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles VideoDataControlButton.Click
         RaiseEvent AddVideoDataControl()
-        Me.Hide()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub NoiseControlButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NoiseControlButton.Click
         RaiseEvent AddNoiseControl()
-        Me.Hide()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub CameraFormatButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CameraFormatButton.Click
         RaiseEvent AddCameraFormat()
-        Me.Hide()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub CameraExposureButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CameraExposureButton.Click
         RaiseEvent AddCameraExposure()
-        Me.Hide()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub BeamWanderButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BeamWanderButton.Click
         RaiseEvent AddBeamWander()
-        Me.Hide()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub MSquareButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MSquareButton.Click
         RaiseEvent AddMSquare()
-        Me.Hide()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub DoublepeakButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DoublepeakButton.Click
         RaiseEvent AddDoublepeak()
-        Me.Hide()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     ''' <summary>
@@ -127,7 +127,7 @@ Friend Class AddControlObjectDialog
     ''' </summary>
     Private Sub RegionOfInterestButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RegionOfInterestButton.Click
         RaiseEvent AddRegionOfInterest()
-        Me.Hide()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
 End Class

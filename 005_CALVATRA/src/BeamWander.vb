@@ -1316,16 +1316,16 @@ InitUnpackErr1:
             bNeedToUpdate = True
         End If
 
-        If bNeedToUpdate = True Then
-            ' Tells AddPeriodStatsToLog that at least one sample arrived since the last summary.
-            ' Without it the summary writes "Empty Data" instead of values.
-            mLogSettings.bNewValueFromLastSummary = True
-        End If
-
         'First value after reset 
         If mbFirstValue Then
             bNeedToUpdate = True
             mbFirstValue = False
+        End If
+
+        If bNeedToUpdate = True Then
+            ' Tells AddPeriodStatsToLog that at least one sample arrived since the last summary.
+            ' Without it the summary writes "Empty Data" instead of values.
+            mLogSettings.bNewValueFromLastSummary = True
         End If
 
         Return bNeedToUpdate

@@ -685,6 +685,9 @@ Partial Friend Class ControlPanel
 
     Private Sub NoiseTabHideButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NoiseTabHideButton.Click
         ' Removes the page and re-enables the dialog button so the tab can be added back.
+        ' A removed selected page leaves the first one selected, as on Windows; Mono would keep the
+        ' old index, past the last page, and fail on it.
+        If TabControl1.SelectedTab Is NoiseTabPage Then TabControl1.SelectedIndex = 0
         If TabControl1.Controls.Contains(NoiseTabPage) Then TabControl1.Controls.Remove(NoiseTabPage)
         mAddDlg.NoiseControlButton.Enabled = True
     End Sub

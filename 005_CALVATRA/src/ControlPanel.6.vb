@@ -488,6 +488,8 @@ Partial Friend Class ControlPanel
     End Sub
     Private Sub VideoTabHideButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles VideoTabHideButton.Click
         'This procedures will hide the video tab page/frame
+        ' (selecting the first page first, as NoiseTabHideButton_Click does)
+        If TabControl1.SelectedTab Is VideoTabPage Then TabControl1.SelectedIndex = 0
         If TabControl1.Controls.Contains(VideoTabPage) Then
             TabControl1.Controls.Remove(VideoTabPage)
         End If
@@ -556,6 +558,8 @@ Partial Friend Class ControlPanel
         ' The ROI is switched off before its page is removed, so hiding the page also disables the
         ' region.
         ROIEnableCheckBox.Checked = False
+        ' (selecting the first page first, as NoiseTabHideButton_Click does)
+        If TabControl1.SelectedTab Is RegionOfInterestTabPage Then TabControl1.SelectedIndex = 0
         If TabControl1.Controls.Contains(RegionOfInterestTabPage) Then
             TabControl1.Controls.Remove(RegionOfInterestTabPage)
         End If

@@ -382,19 +382,22 @@ Partial Friend Class Display
     Protected Sub SaveImageToFile(ByVal filename As String, ByVal format As String)
         'Uses ImageFormat enumerations
         Dim DrawingBitmap As Bitmap = Util.CaptureWindowInside(Me)
-        ' Save the image to the user-specified file.
-        Select Case format
-            Case "bmp"
-                DrawingBitmap.Save(filename, System.Drawing.Imaging.ImageFormat.Bmp)
-            Case "png"
-                DrawingBitmap.Save(filename, System.Drawing.Imaging.ImageFormat.Png)
-            Case "gif"
-                DrawingBitmap.Save(filename, System.Drawing.Imaging.ImageFormat.Gif)
-            Case "jpeg"
-                DrawingBitmap.Save(filename, System.Drawing.Imaging.ImageFormat.Jpeg)
-            Case "tiff"
-                DrawingBitmap.Save(filename, System.Drawing.Imaging.ImageFormat.Tiff)
-        End Select
+        ' Save the image to the user-specified file, through a stream: libgdiplus does not read
+        ' Windows paths itself.
+        Using str As New IO.FileStream(filename, IO.FileMode.Create)
+            Select Case format
+                Case "bmp"
+                    DrawingBitmap.Save(str, System.Drawing.Imaging.ImageFormat.Bmp)
+                Case "png"
+                    DrawingBitmap.Save(str, System.Drawing.Imaging.ImageFormat.Png)
+                Case "gif"
+                    DrawingBitmap.Save(str, System.Drawing.Imaging.ImageFormat.Gif)
+                Case "jpeg"
+                    DrawingBitmap.Save(str, System.Drawing.Imaging.ImageFormat.Jpeg)
+                Case "tiff"
+                    DrawingBitmap.Save(str, System.Drawing.Imaging.ImageFormat.Tiff)
+            End Select
+        End Using
 
     End Sub
 
@@ -405,7 +408,9 @@ Partial Friend Class Display
         Dim DrawingBitmap As Bitmap = Util.CaptureWindowInside(Me)
         ' Save the image to the user-specified file.
         Try
-            DrawingBitmap.Save(filename, format)
+            Using str As New IO.FileStream(filename, IO.FileMode.Create)
+                DrawingBitmap.Save(str, format)
+            End Using
         Catch ex As Exception
             If LogErrors And LogExceptions Then LogExceptionToErrorLog(ex, Me, "SaveImageToFile")
         End Try

@@ -319,6 +319,14 @@ Friend Class Form1
 
     End Sub
 
+    ' Mono answers Nothing for ActiveMdiChild while this window is hidden (HideApp), where Windows
+    ' still gives the active child: the child that was active when it was hidden stands in then.
+    Private mActiveMdiChildWhenHidden As Form
+    Protected Overrides Sub SetVisibleCore(ByVal value As Boolean)
+        If Not value Then mActiveMdiChildWhenHidden = Me.ActiveMdiChild
+        MyBase.SetVisibleCore(value)
+    End Sub
+
     ''' <summary>
     ''' Maps the active MDI child to its control panel: a Display gives its Boss, a ControlPanel
     ''' gives itself, a TwoDDistanceDialog gives its own active panel. Any other child, or no active
@@ -327,15 +335,16 @@ Friend Class Form1
     ''' </summary>
     Private ReadOnly Property ActiveControlPanel() As ControlPanel
         Get
-            If Not IsNothing(Me.ActiveMdiChild) Then
+            Dim activeChild As Form = If(Me.Visible, Me.ActiveMdiChild, mActiveMdiChildWhenHidden)
+            If Not IsNothing(activeChild) Then
                 Dim activeChildCP As ControlPanel = Nothing
-                If Me.ActiveMdiChild.GetType.IsSubclassOf(GetType(Display)) Then
-                    Dim display As Display = CType(Me.ActiveMdiChild, Display)
+                If activeChild.GetType.IsSubclassOf(GetType(Display)) Then
+                    Dim display As Display = CType(activeChild, Display)
                     activeChildCP = display.Boss
-                ElseIf Me.ActiveMdiChild.GetType.IsSubclassOf(GetType(ControlPanel)) Then
-                    activeChildCP = CType(ActiveMdiChild, ControlPanel)
-                ElseIf TypeOf Me.ActiveMdiChild Is TwoDDistanceDialog Then
-                    Dim aTwoDDistanceDialog As TwoDDistanceDialog = CType(Me.ActiveMdiChild, TwoDDistanceDialog)
+                ElseIf activeChild.GetType.IsSubclassOf(GetType(ControlPanel)) Then
+                    activeChildCP = CType(activeChild, ControlPanel)
+                ElseIf TypeOf activeChild Is TwoDDistanceDialog Then
+                    Dim aTwoDDistanceDialog As TwoDDistanceDialog = CType(activeChild, TwoDDistanceDialog)
                     activeChildCP = aTwoDDistanceDialog.GetActiveControlPanel
                 End If
                 Return activeChildCP
@@ -590,7 +599,7 @@ Friend Class Form1
                     ' are passed over. Example: "C:\App\Logs\Err0042.log" loses its folder to give
                     ' "Err0042.log", then "Err" to give "0042.log", then ".log" to give "0042".
                     filename = errLogFiles(i)   'i.e.c:\Program Files\CALVATRA-v1.52\Logs\Err0001.log
-                    Dim slashPos As Integer = filename.LastIndexOf("\"c)   'last occurance of the "\" char
+                    Dim slashPos As Integer = filename.LastIndexOfAny(New Char() {"\"c, "/"c})   'last occurance of a "\" or "/" char
                     If slashPos >= 0 Then
                         filename = filename.Remove(0, slashPos + 1)    'removing path and retaining the filename Err0001.log
                     End If

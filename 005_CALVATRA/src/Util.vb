@@ -220,14 +220,14 @@ Friend Module Util
         End If
 
         Try
-            nLastPosition = strFullPathFileName.LastIndexOf("\"c)
+            nLastPosition = strFullPathFileName.LastIndexOfAny(New Char() {"\"c, "/"c})
         Catch ex As Exception
             GetPathAndFileName = False
             Exit Function
         End Try
 
-        ' Fails when there is no backslash (-1) or when the only one is the first character, e.g.
-        ' "\log.txt" returns False.
+        ' Fails when there is no separator, "\" or "/" (-1), or when the only one is the first
+        ' character, e.g. "\log.txt" returns False.
         If nLastPosition <= 0 Then
             GetPathAndFileName = False
             Exit Function

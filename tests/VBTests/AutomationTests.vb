@@ -81,6 +81,45 @@ Public Class AutomationTests
         Assert.NotEqual(locked, client.GetFrameNumber())
     End Sub
 
+    ' J-53: the shutter, video format and frame rate set through the client reach the camera panel; a
+    ' frame rate that is not in the list leaves the selected one, as on Windows.
+    <Fact>
+    Public Sub SetsCameraFormatAndExposure()
+        Dim client As New CALVATRAClientHLL()
+        Dim formats() As Object = client.VideoFormats, rates() As Object = client.FrameRates
+        Dim rate As String = client.FrameRate, shutter As Double = client.ShutterSpeed
+        Try
+            client.ShutterSpeed = shutter * 2
+            Assert.InRange(client.ShutterSpeed, shutter * 1.98, shutter * 2.02)
+            client.VideoFormat = formats(1)
+            Assert.Equal(formats(1), client.VideoFormat)
+            client.VideoFormat = formats(0)
+            client.FrameRate = rates(rates.Length - 1)
+            Assert.Equal(rates(rates.Length - 1), client.FrameRate)
+            client.FrameRate = "no such rate"
+            Assert.Equal(rates(rates.Length - 1), client.FrameRate)
+        Finally
+            client.VideoFormat = formats(0)
+            client.FrameRate = rate
+            client.ShutterSpeed = shutter
+        End Try
+    End Sub
+
+    ' J-57: HideApp hides the main window and ShowApp brings it back.
+    <Fact>
+    Public Sub ShowAppBringsBackTheHiddenWindow()
+        Dim client As New CALVATRAClientHLL()
+        Dim main As Object = mProgram.MainForm()
+        Try
+            Assert.Equal(0, client.HideApp())
+            Assert.False(mProgram.Client.GetProperty(main, "Visible"))
+            Assert.Equal(0, client.ShowApp())
+            Assert.True(mProgram.Client.GetProperty(main, "Visible"))
+        Finally
+            mProgram.Client.InvokeMethod(main, "Show", Nothing)
+        End Try
+    End Sub
+
     ' J-54: with the numeric display closed the client answers NumericDisplayNotOpen (302); the display is then
     ' added again as the Add dialog does, where it was.
     <Fact>

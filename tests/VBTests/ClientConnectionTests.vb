@@ -1,9 +1,8 @@
 Public Class ClientConnectionTests
-    ' J-48: with no program listening on the automation port the low-level client fails to connect and stays disconnected.
+    ' J-49: with no program listening on the automation port the client is built unconnected.
     <Fact>
-    Public Sub ConnectWithoutServerFailsAndStaysDisconnected()
-        Dim client As New CALVATRAComClass()
-        Assert.ThrowsAny(Of Exception)(Sub() client.Connect("localhost"))
-        Assert.False(client.IsConnected())
+    Public Sub ClientWithoutServerIsBuiltUnconnected()
+        Dim client As New CALVATRAClientHLL()
+        Assert.False(client.LowLevelClient.IsConnected())
     End Sub
 End Class

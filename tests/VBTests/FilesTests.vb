@@ -95,14 +95,30 @@ Public Class FilesTests
         Next
     End Sub
 
+    ' J-40: Save on the 2D display writes the picture named in its save dialog (typed as a user does)
+    ' into the results folder, which the next save starts in.
+    <Fact>
+    Public Sub SaveDialogWritesThePictureAndKeepsItsFolder()
+        Dim display As Object = mProgram.Child("2D Display 1")
+        For Each name As String In {"first.png", "second.png"}
+            Dim saving As Threading.Tasks.Task = Threading.Tasks.Task.Run(Sub() c.InvokeMethod(display, "FileSave", Nothing, EventArgs.Empty))
+            Threading.Thread.Sleep(3000)
+            Process.Start("xdotool", "type --delay 50 " & name).WaitForExit()
+            Process.Start("xdotool", "key Return").WaitForExit()
+            Assert.True(saving.Wait(20000))
+            RunningProgram.WaitUntil(Function() IO.File.Exists(IO.Path.Combine(mProgram.Folder, "Results", name)), 10)
+            Assert.True(IO.File.Exists(IO.Path.Combine(mProgram.Folder, "Results", name)), name)
+        Next
+    End Sub
+
     ' J-40: the 2D display saves its picture, and its full frame as pixel values peaking on the spot.
     <Fact>
     Public Sub SavesTwoDPictureAndPixelData()
         Dim display As Object = mProgram.Child("2D Display 1")
-        Dim png As String = IO.Path.Combine(mProgram.Folder, "display.png")
+        Dim png As String = mProgram.Folder & "\display.png"  ' as a Windows path
         Dim csv As String = IO.Path.Combine(mProgram.Folder, "display.csv")
         c.InvokeMethod(display, "AutomSaveFrameToPictureFile", png, 1)
-        Using bmp As New Drawing.Bitmap(png)
+        Using bmp As New Drawing.Bitmap(IO.Path.Combine(mProgram.Folder, "display.png"))
             Assert.Equal(CInt(c.GetProperty(display, "Width")), bmp.Width)
             Assert.Equal(CInt(c.GetProperty(display, "Height")), bmp.Height)
         End Using

@@ -136,6 +136,46 @@ Public Class LiveVideoTests
         Assert.NotNull(c.GetProperty(page, "Parent"))
     End Sub
 
+    ' J-04: after one of its buttons has ended the Add dialog, the main window takes clicks again: the
+    ' toolbar's Stop button, clicked with the mouse, stops the frames.
+    <Fact>
+    Public Sub MainWindowTakesClicksAfterTheAddDialog()
+        Dim p As Object = mProgram.Panel()
+        Dim dialog As Object = c.GetProperty(p, "mAddDlg")
+        Click(c.GetProperty(p, "NoiseTabHideButton"))
+        Dim shown As Threading.Tasks.Task = Threading.Tasks.Task.Run(Sub() Click(c.GetProperty(p, "AddButton")))
+        RunningProgram.WaitUntil(Function() c.GetProperty(dialog, "Visible"), 10)
+        Click(c.GetProperty(dialog, "NoiseControlButton"))
+        Assert.True(shown.Wait(10000))
+        Dim toolbar As Object = c.GetField(mProgram.MainForm(), "_ToolBar1")
+        Dim stopButton As Drawing.Rectangle = c.GetProperty(c.GetProperty(mProgram.MainForm(), "StopToolBarButton"), "Rectangle")
+        Process.Start("xdotool", "mousemove --window " & CType(c.GetProperty(toolbar, "Handle"), IntPtr).ToInt64() & " " & stopButton.X + 5 & " " & stopButton.Y + 5 & " click 1").WaitForExit()
+        Try
+            Threading.Thread.Sleep(1500)
+            Dim stopped As Integer = mProgram.FrameNumber()
+            Threading.Thread.Sleep(1500)
+            Assert.Equal(stopped, mProgram.FrameNumber())
+        Finally
+            c.InvokeMethod(p, "StartButton_Click")
+        End Try
+    End Sub
+
+    ' J-04: each "Hide Me" button hides its tab while that tab is the selected last one and holds the
+    ' focus, and the program goes on showing frames.
+    <Theory>
+    <InlineData("VideoTabPage", "VideoTabHideButton", "ShowVideoControl")>
+    <InlineData("NoiseTabPage", "NoiseTabHideButton", "AddDlg_AddNoiseControl")>
+    <InlineData("RegionOfInterestTabPage", "ROITabHideButton", "ShowRegionOfInterest")>
+    Public Sub HidingTheSelectedLastTabKeepsTheProgram(ByVal page As String, ByVal button As String, ByVal show As String)
+        Dim p As Object = mProgram.Panel()
+        Click(c.GetProperty(p, button))
+        c.InvokeMethod(p, show, Nothing)
+        c.InvokeMethod(c.GetProperty(p, button), "Focus", Nothing)
+        Click(c.GetProperty(p, button))
+        Assert.Null(c.GetProperty(c.GetProperty(p, page), "Parent"))
+        mProgram.WaitFrames(2)
+    End Sub
+
     ' J-20: the 2D display's picture is lit at the spot and dark in the corner.
     <Fact>
     Public Sub TwoDDisplayShowsTheSpot()

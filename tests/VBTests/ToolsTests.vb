@@ -74,6 +74,28 @@ Public Class ToolsProgramTests
         Assert.EndsWith(",Log Ended", lines(lines.Length - 1))
     End Sub
 
+    ' J-32: a log period holding the one sample taken since the log started (rate 30 s) is summarised
+    ' with values when Clear ends it, not as "Empty Data".
+    <Fact>
+    Public Sub BeamWanderSummarisesAOneRowPeriod()
+        Dim bw As Object = Launch("LaunchBeamWander", "Beam Wander 1")
+        Try
+            WaitForText(c.GetField(bw, "_CentroidXLabel"))
+            c.SetProperty(bw, "RateValue", 30)
+            Dim check As Object = c.GetField(c.GetField(bw, "mPp"), "_LogDataCheckBox")
+            c.SetProperty(check, "Checked", True)
+            Threading.Thread.Sleep(2000)
+            c.InvokeMethod(bw, "Clear", True)
+            c.SetProperty(check, "Checked", False)
+        Finally
+            c.InvokeMethod(bw, "Close", Nothing)
+        End Try
+        Dim logs() As String = IO.Directory.GetFiles(IO.Path.Combine(mProgram.Folder, "Logs"), "WL*.csv")
+        Array.Sort(logs)
+        Dim summary As String = Array.Find(IO.File.ReadAllLines(logs(logs.Length - 1)), Function(l) l.Contains(",Summary"))
+        Assert.DoesNotContain("Empty Data", summary)
+    End Sub
+
     ' J-34: the double peak window measures both beams of the frame (here the one spot twice).
     <Fact>
     Public Sub DoublePeakMeasuresTheBeams()
@@ -98,15 +120,17 @@ Public Class ToolsProgramTests
         Assert.Equal("Default XY", c.GetProperty(label, "Text"))
     End Sub
 
-    ' J-42: starting the error log writes the next Logs\ErrNNNN.log with its diagnostic header.
+    ' J-42: each start of the error log writes the next Logs\ErrNNNN.log with its diagnostic header.
     <Fact>
     Public Sub ErrorLogStartsANumberedLog()
         Dim logs As String = IO.Path.Combine(mProgram.Folder, "Logs")
         Dim before As Integer = If(IO.Directory.Exists(logs), IO.Directory.GetFiles(logs, "Err*.log").Length, 0)
-        c.InvokeMethod(mProgram.MainForm(), "StartErrorLogging", Nothing)
-        c.InvokeMethod(mProgram.MainForm(), "StopErrorLogging", Nothing)
-        Dim log As String = IO.Path.Combine(logs, "Err" & (before + 1).ToString("d4") & ".log")
-        Assert.StartsWith("MachineName: ", IO.File.ReadAllLines(log)(0))
+        For k As Integer = 1 To 2
+            c.InvokeMethod(mProgram.MainForm(), "StartErrorLogging", Nothing)
+            c.InvokeMethod(mProgram.MainForm(), "StopErrorLogging", Nothing)
+            Dim log As String = IO.Path.Combine(logs, "Err" & (before + k).ToString("d4") & ".log")
+            Assert.StartsWith("MachineName: ", IO.File.ReadAllLines(log)(0))
+        Next
     End Sub
 End Class
 
