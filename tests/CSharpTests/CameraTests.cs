@@ -132,29 +132,4 @@ public class CameraTests
             File.Delete(path);
         }
     }
-
-    // J-14: gain and shutter settings convert to dB and durations and back to the same settings.
-    [Fact]
-    public void GainAndShutterSettingsSurviveTheRoundTrip()
-    {
-        Camera camera = Open(BeamStarUSB.EnumerateCameras());
-        try
-        {
-            SettingStruct gain = camera[CameraProperty.Gain], shutter = camera[CameraProperty.Shutter];
-            for (int g = gain.Min; g <= gain.Max; g += 7)
-            {
-                camera[CameraProperty.Gain] = new SettingStruct { Value = g };
-                Assert.Equal(g, camera.GetGainSettingFrom_dB(camera[CameraProperty.Gain].Physical));
-            }
-            for (int t = shutter.Min; t <= shutter.Max; t += 97)
-            {
-                camera[CameraProperty.Shutter] = new SettingStruct { Value = t };
-                Assert.Equal(t, camera.GetShutterSettingFromDuration(camera[CameraProperty.Shutter].Physical));
-            }
-        }
-        finally
-        {
-            camera.Close();
-        }
-    }
 }

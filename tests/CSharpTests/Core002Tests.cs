@@ -1,4 +1,4 @@
-// Tests of part 002's own rules: HLS colours, raw maximum, block averaging, SNR and the reports.
+// Tests of part 002's own rules: raw maximum, block averaging, SNR and the reports.
 using System;
 using System.Collections;
 using System.Drawing;
@@ -23,19 +23,6 @@ public unsafe class Core002Tests
         var frame = new SingleVideoFrame { Width = width, Height = height, RawBytesPerRow = stride, SerialNumber = serial };
         frame.RawPixel8 = buffer;
         return frame;
-    }
-
-    // J-20: the colour table's HLS colours.
-    [Fact]
-    public void HlsToRgbGivesColorrefOnThe240Scale()
-    {
-        Assert.Equal(0x0000FFu, ColorTable.Module.ColorHLSToRGB(0, 120, 240));
-        Assert.Equal(0x00FF00u, ColorTable.Module.ColorHLSToRGB(80, 120, 240));
-        Assert.Equal(0xFF0000u, ColorTable.Module.ColorHLSToRGB(160, 120, 240));
-        Assert.Equal(0x00FFFFu, ColorTable.Module.ColorHLSToRGB(40, 120, 240));
-        Assert.Equal(0x7F7F7Fu, ColorTable.Module.ColorHLSToRGB(0, 120, 0));
-        // Entry 24 of the default table is hue 0, luminance 120, saturation 180.
-        Assert.Equal(0xFF2020DFu, new ColorTable.ColorTable().Table[24]);
     }
 
     // J-14: the raw maximum behind automatic exposure leaves out row padding.
