@@ -21,10 +21,6 @@ namespace CALVATRA.Video {
         /// Colour table of the false-colour bitmaps; built on first use.
         /// </summary>
         private static ColorTable.ColorTable mBitmapColorTable;
-        /// <summary>
-        /// Grey ramp used by GetBitmap for any style other than Normal.
-        /// </summary>
-        private static uint[] mGreyTable;
 
         /// <summary>
         /// Power density in W/mm^2 of one count of signal: the energy-density multiplier divided
@@ -525,16 +521,14 @@ namespace CALVATRA.Video {
         }
 
         /// <summary>
-        /// Location in mm of the peak pixel inside the region.
+        /// Location in mm of the peak pixel inside the region, along X or Y.
         /// </summary>
         public double GetPeakLocation(Axis axis, double leftX, double topY, double rightX, double bottomY) {
             IPoint peak = PointPeakPosition(leftX, topY, rightX, bottomY);
             if (axis == Axis.X) {
                 return ColtoX(peak.I);
-            } else if (axis == Axis.Y) {
-                return RowtoY(peak.J);
             }
-            return 0.0;
+            return RowtoY(peak.J);
         }
 
         /// <summary>
@@ -611,25 +605,14 @@ namespace CALVATRA.Video {
         /// on (xOffCenter, yOffCenter) mm, scaleWidth and scaleHeight picture pixels to a frame
         /// pixel. Averaging takes the mean of the frame pixels under a picture pixel, the other
         /// method the nearest one. The signal is spread over the colour table from zero to full
-        /// scale (32768 counts); the Normal style uses the colour table, any other a grey ramp.
-        /// Outside the frame the picture is black.
+        /// scale (32768 counts). Outside the frame the picture is black.
         /// </summary>
         public Bitmap GetBitmap(int width, int height, double scaleWidth, double scaleHeight, double xOffCenter, double yOffCenter, ScalingMethod method, ColorTableStyle style) {
             short[,] pixels = Pixel;
             double zero = ZeroLevel;
             int rows = pixels.GetLength(0), cols = pixels.GetLength(1);
-            uint[] table;
-            if (style == ColorTableStyle.Normal) {
-                if (mBitmapColorTable == null) mBitmapColorTable = new ColorTable.ColorTable();
-                table = mBitmapColorTable.Table;
-            } else {
-                if (mGreyTable == null) {
-                    uint[] grey = new uint[256];
-                    for (uint g = 0; g < 256; g++) grey[g] = 0xFF000000u | (g << 16) | (g << 8) | g;
-                    mGreyTable = grey;
-                }
-                table = mGreyTable;
-            }
+            if (mBitmapColorTable == null) mBitmapColorTable = new ColorTable.ColorTable();
+            uint[] table = mBitmapColorTable.Table;
             double countsPerEntry = (32768.0 - zero) / table.Length;
             double col0 = (cols - 1) * 0.5 + (xOffCenter - mXOffCenter) / mPixelWidth;
             double row0 = (rows - 1) * 0.5 - (yOffCenter - mYOffCenter) / mPixelHeight;
