@@ -1,5 +1,3 @@
-Option Strict Off
-Option Explicit On
 Partial Class LoggingPortPanel
     Inherits System.Windows.Forms.UserControl
 

@@ -1,6 +1,3 @@
-Option Strict Off
-Option Explicit On
-
 ''' <summary>
 ''' Front end of the serial (RS232) result log. The user picks the port settings and starts or
 ''' stops logging; the owner builds each line in pieces through Message and sends it with
