@@ -1,7 +1,7 @@
 ' Stands in for CWWrapper.CWStat / CWStatClass, the National Instruments Measurement Studio
 ' analysis object whose non-linear fit part 005 uses for the M-squared caustic (MSquare.2.vb).
 ' NonLinearFit is a Levenberg-Marquardt least-squares fit that evaluates the model through the
-' NonLinearFitModelProcedure event.
+' NonLinearFitModelProcedure event; Math.NET Numerics solves its normal equations.
 Namespace CWWrapper
 
     Public Delegate Sub _DCWStatEvents_NonLinearFitModelProcedureEventHandler(ByRef x As Object, ByRef Coefficients As Object, ByRef f As Object)
@@ -46,8 +46,8 @@ Namespace CWWrapper
             Dim p() As Double = CType(Coefficients.Clone(), Double())
             Dim lambda As Double = 0.001
             Dim s As Double = SumOfSquares(x, y, p)
-            Dim jac(n - 1, m - 1) As Double
-            Dim resid(n - 1) As Double
+            Dim jac As Matrix(Of Double) = Matrix(Of Double).Build.Dense(n, m)
+            Dim resid As Vector(Of Double) = Vector(Of Double).Build.Dense(n)
             Dim needJacobian As Boolean = True
 
             For iteration As Integer = 1 To maxIterations
@@ -67,31 +67,12 @@ Namespace CWWrapper
                     needJacobian = False
                 End If
                 ' Normal equations (JtJ + lambda diag(JtJ)) delta = Jt r.
-                Dim a(m - 1, m - 1) As Double
-                Dim g(m - 1) As Double
-                For k As Integer = 0 To m - 1
-                    For l As Integer = 0 To m - 1
-                        Dim sum As Double = 0
-                        For i As Integer = 0 To n - 1
-                            sum += jac(i, k) * jac(i, l)
-                        Next
-                        a(k, l) = sum
-                    Next
-                    Dim gs As Double = 0
-                    For i As Integer = 0 To n - 1
-                        gs += jac(i, k) * resid(i)
-                    Next
-                    g(k) = gs
-                Next
+                Dim a As Matrix(Of Double) = jac.TransposeThisAndMultiply(jac)
                 For k As Integer = 0 To m - 1
                     a(k, k) += lambda * Math.Max(a(k, k), 0.000000000001)
                 Next
-                Dim delta() As Double = Solve(a, g)
-                Dim trial(m - 1) As Double
-                For k As Integer = 0 To m - 1
-                    trial(k) = p(k) + If(delta Is Nothing, 0, delta(k))
-                Next
-                Dim sTrial As Double = If(delta Is Nothing, Double.NaN, SumOfSquares(x, y, trial))
+                Dim trial() As Double = (Vector(Of Double).Build.DenseOfArray(p) + a.Solve(jac.TransposeThisAndMultiply(resid))).ToArray()
+                Dim sTrial As Double = SumOfSquares(x, y, trial)
                 If sTrial < s Then
                     Dim improvement As Double = s - sTrial
                     p = trial
@@ -114,42 +95,6 @@ Namespace CWWrapper
                 fitted(i) = Model(x(i), p)
             Next
             Return fitted
-        End Function
-
-        ' Gaussian elimination with partial pivoting; Nothing when a is singular.
-        Private Shared Function Solve(ByVal a(,) As Double, ByVal b() As Double) As Double()
-            Dim m As Integer = b.Length
-            Dim r(m - 1) As Double
-            Array.Copy(b, r, m)
-            For c As Integer = 0 To m - 1
-                Dim pivot As Integer = c
-                For k As Integer = c + 1 To m - 1
-                    If Math.Abs(a(k, c)) > Math.Abs(a(pivot, c)) Then pivot = k
-                Next
-                If a(pivot, c) = 0 Or Double.IsNaN(a(pivot, c)) Then Return Nothing
-                If pivot <> c Then
-                    For l As Integer = 0 To m - 1
-                        Dim t As Double = a(c, l) : a(c, l) = a(pivot, l) : a(pivot, l) = t
-                    Next
-                    Dim tb As Double = r(c) : r(c) = r(pivot) : r(pivot) = tb
-                End If
-                For k As Integer = c + 1 To m - 1
-                    Dim factor As Double = a(k, c) / a(c, c)
-                    For l As Integer = c To m - 1
-                        a(k, l) -= factor * a(c, l)
-                    Next
-                    r(k) -= factor * r(c)
-                Next
-            Next
-            Dim result(m - 1) As Double
-            For c As Integer = m - 1 To 0 Step -1
-                Dim sum As Double = r(c)
-                For l As Integer = c + 1 To m - 1
-                    sum -= a(c, l) * result(l)
-                Next
-                result(c) = sum / a(c, c)
-            Next
-            Return result
         End Function
     End Class
 
