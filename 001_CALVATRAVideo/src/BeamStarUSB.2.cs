@@ -138,7 +138,7 @@ namespace CALVATRA.Video
 			mControlCreationThread = controlCreationThread;
 			mGrabTriesAllowed = 5;
 			mDescription = "BeamStarUSB";
-			mExternalTriggerAvailable = false;
+			mExternalTriggerAvailable = true;
 
 			uint count = 0;
 			Check(Module.bsusbcaptureBusCameraCount(&count), "BeamStarUSB");

@@ -460,6 +460,28 @@ public partial class BeamStarUSB : Camera
 		return (double)Module.bsusbcaptureShutterSpeed2Ms(*mContext, shutterSetting) * 0.001;
 	}
 
+	public override bool ExternalTrigger
+	{
+		[param: MarshalAs(UnmanagedType.U1)]
+		set
+		{
+			// Turned on, NewTrigger sends the triggered capture; turned off, the free-running
+			// capture of the current format is started again.
+			if (value != mExternalTrigger)
+			{
+				mExternalTrigger = value;
+				if (value)
+				{
+					NewTrigger();
+				}
+				else
+				{
+					ReconfigureCapture();
+				}
+			}
+		}
+	}
+
 	public override bool RisingEdge
 	{
 		[param: MarshalAs(UnmanagedType.U1)]

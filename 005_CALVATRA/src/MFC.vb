@@ -52,7 +52,11 @@ Friend Module MFC
         nError = OPH_NO_ERROR
         nStatus = 0
 
-        Dim strNoBC As Object = "" & vbNewLine
+        Dim strNoBC As Object = "The BC10x camera driver is not installed." & vbNewLine
+
+        nStatus = CheckBC10xDrivers(hWnd, nCameraExists, nDriverExists, nDriverExistsForCamera, nError)
+        If nError <> OPH_NO_ERROR Then nFailed = 1
+        If nFailed <> 0 Then MsgBox(BC10xMessage(strNoBC, nError), MsgBoxStyle.Exclamation, "Camera Drivers")
     End Sub
 
     ' PURPOSE: Handles the re-installation of camera drivers
@@ -71,8 +75,9 @@ Friend Module MFC
         Dim nError As Integer
         Dim nStatus As Integer
 
-        ' nResult is local; the caller's nFailed, passed ByRef, is not assigned in this body and
-        ' keeps whatever value the caller gave it.
+        ' nResult is local, 1 when the checks failed; the caller's nFailed, passed ByRef, is set
+        ' only when they failed for an attached camera, which the caller then does not reopen, and
+        ' otherwise keeps whatever value the caller gave it.
         Dim nResult As Integer = 0
 
         nCameraExists = 0
@@ -81,7 +86,36 @@ Friend Module MFC
         nError = OPH_NO_ERROR
         nStatus = 0
 
-        Dim strNoBC As Object = "" & vbNewLine
+        Dim strNoBC As Object = "The BC10x camera driver is not installed." & vbNewLine
+
+        nStatus = CheckBC10xDrivers(hWnd, nCameraExists, nDriverExists, nDriverExistsForCamera, nError)
+        If nError <> OPH_NO_ERROR Then nResult = 1
+        If nResult <> 0 And nCameraExists <> 0 Then nFailed = 1
+        If nResult <> 0 Then MsgBox(BC10xMessage(strNoBC, nError), MsgBoxStyle.Exclamation, "Camera Drivers")
     End Sub
+
+    ' The checks of both routines above, by their rules: with neither camera nor driver present
+    ' the driver is installed; with the camera present and no driver, or a driver for another
+    ' camera, it is re-installed; either needs administrator rights. nError holds the outcome.
+    Private Function CheckBC10xDrivers(ByVal hWnd As IntPtr, ByRef nCameraExists As Integer, ByRef nDriverExists As Integer, ByRef nDriverExistsForCamera As Integer, ByRef nError As Integer) As Integer
+        Dim nStatus As Integer = GetInfoBC10x(nCameraExists, nDriverExists, nDriverExistsForCamera, nError)
+        If nError <> OPH_NO_ERROR Then Return nStatus
+        If (nCameraExists = 0 And nDriverExists = 0) Or (nCameraExists <> 0 And (nDriverExists = 0 Or nDriverExistsForCamera = 0)) Then
+            If CheckAdmin() = 0 Then
+                nError = OPH_NOT_ADMIN
+            ElseIf nCameraExists = 0 Then
+                nStatus = InstallBC10x(nError)
+            Else
+                nStatus = ReInstallBC10x(hWnd, nError)
+            End If
+        End If
+        Return nStatus
+    End Function
+
+    ' strNoBC's first line followed by the reason nError gives.
+    Private Function BC10xMessage(ByVal strNoBC As Object, ByVal nError As Integer) As Object
+        If nError = OPH_NOT_ADMIN Then Return strNoBC & "Installing it needs administrator rights."
+        Return strNoBC & "Its installation failed."
+    End Function
 
 End Module

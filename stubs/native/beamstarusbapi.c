@@ -3,6 +3,8 @@
  * 001_CALVATRAVideo/src/BeamStarUSBManagedWrapper.cs. One camera with a fixed serial number is
  * on the bus; its frames come from standin_image.c. Gain is kept in tenths of a dB and shutter in
  * tenths of a millisecond, so each conversion pair is an exact inverse on integer settings.
+ * bsusbcaptureSetCameraTrigger puts it into triggered capture, where no frame comes (no trigger
+ * source is attached), and bsusbcaptureStartCustomImage back into free-running capture.
  */
 #include <stdlib.h>
 #include <string.h>
@@ -37,7 +39,7 @@ typedef struct {
 } BSUSBCaptureInfo;
 
 typedef struct {
-    int initialized, streaming;
+    int initialized, streaming, triggered;
     unsigned int posX, posY, width, height, mode;
     float frameRate;
     unsigned int timeoutMs, signaling, frameNumber;
@@ -155,6 +157,7 @@ int bsusbcaptureStartCustomImage(void *ctx, unsigned int posX, unsigned int posY
     c->height = height;
     c->mode = mode;
     c->frameRate = frameRate;
+    c->triggered = 0;
     return OK;
 }
 
@@ -185,7 +188,8 @@ int bsusbcaptureDB2Gain(void *ctx, double dB) { (void)ctx; return (int)lround(dB
 double bsusbcaptureShutterSpeed2Ms(void *ctx, int shutterSpeed) { (void)ctx; return shutterSpeed / 10.0; }
 int bsusbcaptureMs2ShutterSpeed(void *ctx, double ms) { (void)ctx; return (int)lround(ms * 10.0); }
 
-/* Waits for the next frame period, then delivers the frame. */
+/* Waits for the next frame period (forever when triggered, as no trigger source is attached),
+   then delivers the frame. */
 int bsusbcaptureGrabImage(void *ctx, BSUSBCaptureImage *image)
 {
     Context *c = ctx;
@@ -193,6 +197,11 @@ int bsusbcaptureGrabImage(void *ctx, BSUSBCaptureImage *image)
     unsigned char *data;
     if (!c->streaming)
         return ERR_NOT_STARTED;
+    if (c->triggered)
+    {
+        standin_sleep_ms(c->timeoutMs);
+        return ERR_TIMEOUT;
+    }
     if (standin_wait_frame(&c->next, 1000.0 / c->frameRate, c->timeoutMs) != 0)
         return ERR_TIMEOUT;
 
@@ -298,5 +307,6 @@ int bsusbcaptureSetCameraTrigger(void *ctx, unsigned int posX, unsigned int posY
     c->tGain = gain;
     c->tShutter = shutterSpeed;
     c->tFrameRate = frameRate;
+    c->triggered = 1;
     return OK;
 }

@@ -2,7 +2,8 @@
 ''' Starts the program (bin/valsalio.exe) under Mono the way run.sh does, on the stand-in BeamStar USB
 ''' camera (serial 62001) showing a known test image, and connects the automation client to it. The
 ''' program runs from a copy of the program folder without the BC101 capture library, so that one
-''' camera is attached and Startup opens it without asking which.
+''' camera is attached and Startup opens it without asking which; without that library the start-up
+''' driver check says it could not install the BC10x driver, and the fixture answers OK as a user does.
 ''' </summary>
 Public Class RunningProgram
     Implements IDisposable
@@ -36,6 +37,7 @@ Public Class RunningProgram
         ' Mono's Windows Forms has been seen to crash now and then while a window first opens: one more try.
         For attempt As Integer = 1 To 2
             mProcess = Process.Start(info)
+            PressEnterOn("Camera Drivers")
             If ServerStarted() Then Exit For
             If attempt = 2 Then Throw New InvalidOperationException("The program did not start its automation server.")
         Next
@@ -56,6 +58,14 @@ Public Class RunningProgram
                 If DateTime.Now > deadline Then Throw New InvalidOperationException("The program did not start its automation server.", ex)
             End Try
         Loop
+    End Function
+
+    ''' <summary>Presses Enter on the program's message box with this title once it shows (xdotool, on the
+    ''' tests' display); False when none showed within a minute.</summary>
+    Public Shared Function PressEnterOn(ByVal title As String) As Boolean
+        Dim xdotool As Process = Process.Start("bash", "-c ""timeout 60 xdotool search --sync --onlyvisible --name '^" & title & "$' && sleep 0.5 && xdotool key Return""")
+        xdotool.WaitForExit()
+        Return xdotool.ExitCode = 0
     End Function
 
     Private Shared Sub CopyTree(ByVal src As String, ByVal dst As String)
