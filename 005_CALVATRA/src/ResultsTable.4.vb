@@ -36,6 +36,7 @@ Partial Friend Class ResultsTable
         Dim bLogData As Boolean = False           'false if this frame was already logged
         Dim dMin As Double
         Dim WritePending As Boolean = False
+        Dim results As String = Nothing
         Try
             ' The log mutex is taken first, and the layout mutex is tried only after it succeeds.
             ' WaitOne(500, False) returns False after a 500 ms timeout, and then the whole frame
@@ -1464,6 +1465,19 @@ Partial Friend Class ResultsTable
 
                 ' Paired with the SuspendLayout inside the same locked block.
                 Me.ResumeLayout()
+
+                ' The automation clients hear of each new frame once, with the rows the grid now
+                ' shows: a line per row, its cells separated by tabs.
+                If bLogData Then
+                    Dim text As New System.Text.StringBuilder
+                    For r As Integer = 0 To i
+                        For j As Integer = 0 To mGridWidth
+                            text.Append( mGrid( r, j ).Text ).Append( vbTab )
+                        Next
+                        text.AppendLine()
+                    Next
+                    results = text.ToString()
+                End If
             End If
         Catch ex As Exception
             ' Exceptions are recorded only when both flags are on; otherwise they are swallowed
@@ -1477,6 +1491,8 @@ Partial Friend Class ResultsTable
             If DoLayoutUnlock Then Me.mLayoutTableMutex.ReleaseMutex()
             If DoUnlock Then Me.mLogDataMutex.ReleaseMutex()
         End Try
+        ' Raised once the locks are free, since the subscribers are called across the network.
+        If Not IsNothing( results ) Then AutomationServer.OnRemotingEvent( results )
 
         ' Runs after the locks are released, whether or not this frame was drawn. The step moves
         ' from 2 to 3 once, so InitUnpackAfterUpdate is called only on the first Update after

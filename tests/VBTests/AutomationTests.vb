@@ -81,6 +81,30 @@ Public Class AutomationTests
         Assert.NotEqual(locked, client.GetFrameNumber())
     End Sub
 
+    ' J-48: a subscribed client hears once for each frame the numeric display shows, with the rows
+    ' the table shows: the frame number, and the spot's centroid and 4-sigma width among them.
+    <Fact>
+    Public Sub SubscriberHearsTheResultsOfEachFrame()
+        Dim client As New CALVATRAComClass("localhost")
+        Dim heard As New Concurrent.ConcurrentQueue(Of String())
+        Dim handler As CALVATRA.Application.ResultsDataEventHandler = client.SubscribetoResults(Sub(sender, e) heard.Enqueue(e.ResultsData.Split(ChrW(10))))
+        Try
+            mProgram.WaitFrames(3)
+        Finally
+            client.UnsubscribetoResults(handler)
+        End Try
+        Assert.True(heard.Count >= 3)
+        Dim frames As New List(Of String)
+        For Each rows() As String In heard
+            frames.Add(rows(0).Split(ChrW(9))(2))
+        Next
+        Assert.Equal(frames.Count, New HashSet(Of String)(frames).Count)
+        Dim cell As Func(Of String, Integer, Double) = Function(caption, column) Val(Array.Find(heard.Last(), Function(r) r.Split(ChrW(9))(0).Trim() = caption).Split(ChrW(9))(column))
+        Dim x As Double = (RunningProgram.SpotColumn - 639.5) * RunningProgram.PixelMM
+        Assert.InRange(cell("Centroid", 2), x - 0.002, x + 0.002)
+        Assert.InRange(cell("4 Sigma", 2), 0.96 * 4 * RunningProgram.SpotSigma * RunningProgram.PixelMM, 1.01 * 4 * RunningProgram.SpotSigma * RunningProgram.PixelMM)
+    End Sub
+
     ' J-53: the shutter, video format and frame rate set through the client reach the camera panel; a
     ' frame rate that is not in the list leaves the selected one, as on Windows.
     <Fact>
