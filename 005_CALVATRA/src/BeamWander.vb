@@ -1138,7 +1138,8 @@ InitUnpackErr1:
     ''' Limit thread: sleeps for the limit, then finishes a log that has recorded at least one
     ''' frame. It optionally freezes the display, writes the last summary and "Log Ended", closes
     ''' the file, unchecks the box and fills the progress bar. Clear runs after every sleep, logging
-    ''' or not, so the statistics restart at each limit boundary.
+    ''' or not, so the statistics restart at each limit boundary. What touches the window's controls
+    ''' runs on the window's own thread.
     ''' </summary>
     Private Sub LimitReached()
         'Log for Continuous Logging measure
@@ -1154,7 +1155,7 @@ InitUnpackErr1:
                     ' Set before the final Clear below, which then returns early, so the frozen
                     ' display keeps the results of the finished log.
                     mbFreezeAfterLog = True
-                    mPp.FreezeAfterLogFinished()
+                    Invoke(New MethodInvoker(AddressOf mPp.FreezeAfterLogFinished))
                 End If
 
                 If Not IsNothing(mLogSettings.LogDataStream) Then
@@ -1174,20 +1175,20 @@ InitUnpackErr1:
                         If (LogErrors And LogExceptions) Then LogExceptionToErrorLog(ex, Me, "LimitReached")
                     End Try
                 End If
-                mPp.LogDataCheckBox.Checked = False
+                Invoke(New MethodInvoker(Sub() mPp.LogDataCheckBox.Checked = False))
                 mLogSettings.nLogProgressPos = 100
-                mPp.LogProgressBar.Value = mLogSettings.nLogProgressPos
+                Invoke(New MethodInvoker(Sub() mPp.LogProgressBar.Value = mLogSettings.nLogProgressPos))
             End If
 
-            Clear()
+            Invoke(New MethodInvoker(Sub() Clear()))
         Loop
 
     End Sub
 
     ''' <summary>
     ''' Period thread: every period it writes a summary that begins with "Period Ended" and ends
-    ''' with "New Period", then clears. Mean, standard deviation and largest spread in the log
-    ''' therefore describe one period at a time.
+    ''' with "New Period", then clears, on the window's own thread. Mean, standard deviation and
+    ''' largest spread in the log therefore describe one period at a time.
     ''' </summary>
     Private Sub PeriodReached()
         'Log for Continuous Logging measure
@@ -1198,7 +1199,7 @@ InitUnpackErr1:
                 If Not IsNothing(mLogSettings.LogDataStream) Then AddPeriodStatsToLog(False)
             End If
 
-            Clear()
+            Invoke(New MethodInvoker(Sub() Clear()))
         Loop
 
     End Sub

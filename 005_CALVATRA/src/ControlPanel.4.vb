@@ -444,9 +444,13 @@ Partial Friend Class ControlPanel
                             Try
                                 d = CType(c.value, Display)
                                 ' Frozen displays and displays that run their own update thread
-                                ' are skipped here.
+                                ' are skipped here. Update draws on the display's controls, so it
+                                ' runs on the display's own thread while this one keeps the frame
+                                ' locked; the wait ends when CloseCamera stops this thread.
                                 If Not (d.Freeze Or d.IndependentThread) Then
-                                    d.Update(currentFrame)
+                                    Dim r As IAsyncResult = d.BeginInvoke(New Action(Of VideoFrame)(AddressOf d.Update), currentFrame)
+                                    Do Until Not mContinueThread OrElse r.AsyncWaitHandle.WaitOne(100, False) : Loop
+                                    If r.IsCompleted Then d.EndInvoke(r)
                                 End If
                             Catch E As Exception
                                 If LogErrors And LogExceptions Then

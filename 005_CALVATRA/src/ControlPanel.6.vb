@@ -219,7 +219,8 @@ Partial Friend Class ControlPanel
                 ' WorkingSet is in bytes, so two divisions by 1024 give megabytes, and CType
                 ' rounds to the nearest whole number. For example, 157,286,400 bytes gives 150.
                 Dim vTotalMemoryUsage As Integer = CType(Process.GetCurrentProcess.WorkingSet / 1024 / 1024, Integer)
-                TotalUsageLabel.Text = "Total Memory Usage " + vTotalMemoryUsage.ToString() + " MB"
+                ' The label is set on the panel's own thread.
+                BeginInvoke(New Action(Of String)(Sub(t) TotalUsageLabel.Text = t), "Total Memory Usage " + vTotalMemoryUsage.ToString() + " MB")
                 System.Threading.Thread.Sleep(1000)
                 vFailed = 0
             Catch ex As System.Exception

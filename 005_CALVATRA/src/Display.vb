@@ -235,7 +235,8 @@ Partial Friend Class Display
             Try
                 Me.mFrame.Lock.AcquireReaderLock(100)
                 Try
-                    Me.Update(Me.mFrame)
+                    ' Update draws on this window's controls: it runs on the window's own thread.
+                    Me.Invoke(New Action(Of CALVATRA.Video.VideoFrame)(AddressOf Me.Update), Me.mFrame)
                 Finally
                     Me.mFrame.Lock.ReleaseReaderLock()
                 End Try
@@ -273,12 +274,21 @@ Partial Friend Class Display
     ''' <summary>
     ''' Waits half a second, activates the window, copies the caption to the control-panel tab and,
     ''' for independent-thread windows, names mThread after the caption with spaces as underscores,
-    ''' e.g. "Beam Profile" becomes "Beam_Profile".
+    ''' e.g. "Beam Profile" becomes "Beam_Profile". Started on its own thread, it waits there and
+    ''' then runs again on the window's own thread, where the window and the tab are touched.
     ''' </summary>
     Protected Overridable Sub ActivateMe()
 
-        If (LogErrors And LogThreadInfo) Then LogEventToErrorLog("ThreadIsStarting", Me, "ActivateMe")
-        Threading.Thread.Sleep(500)
+        If InvokeRequired Then
+            If (LogErrors And LogThreadInfo) Then LogEventToErrorLog("ThreadIsStarting", Me, "ActivateMe")
+            Threading.Thread.Sleep(500)
+            Try
+                BeginInvoke(New MethodInvoker(AddressOf ActivateMe))
+            Catch ex As InvalidOperationException
+                ' The window was closed during the wait.
+            End Try
+            Return
+        End If
         Me.Activate()
         If Not (mPropertyPage Is Nothing) Then mPropertyPage.Text = Me.Text
         If mIndependentThread Then mThread.Name = Me.Text.Replace(" ", "_")

@@ -1573,8 +1573,9 @@ Friend Class TwoDPicture
     End Sub
 
     ''' <summary>
-    ''' Runs on the thread started in Startup. After the base activation it re-places the default
-    ''' cursor and syncs the cursors check box.
+    ''' Starts on the thread started in Startup, where the base hands it on to the window's own
+    ''' thread. After the base activation it re-places the default cursor and syncs the cursors
+    ''' check box.
     ''' </summary>
     Protected Overrides Sub ActivateMe()
         'Activate Me
@@ -1582,6 +1583,7 @@ Friend Class TwoDPicture
             LogEventToErrorLog("ThreadIsStarting", Me, "ActivateMe")
         End If
         MyBase.ActivateMe()
+        If InvokeRequired Then Return
 
         MoveDefaultCursorTo(mSupervisor.DefaultCursor.X, mSupervisor.DefaultCursor.Y)
         mPp.CursorsCheckBox.Checked = Me.ShowDefaultCursors

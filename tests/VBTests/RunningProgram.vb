@@ -33,30 +33,22 @@ Public Class RunningProgram
         info.EnvironmentVariables("MONO_REGISTRY_PATH") = Path.Combine(Folder, "registry")
         info.EnvironmentVariables("HOME") = Path.Combine(Folder, "home")
         info.EnvironmentVariables("CAMERA_STANDIN_IMAGE") = Path.Combine(Folder, "spot.pgm")
-        ' Mono's Windows Forms has been seen to crash now and then while a window first opens: one more try.
-        For attempt As Integer = 1 To 2
-            mProcess = Process.Start(info)
-            If ServerStarted() Then Exit For
-            If attempt = 2 Then Throw New InvalidOperationException("The program did not start its automation server.")
-        Next
-        Client = New CALVATRAComClass("localhost")
-    End Sub
+        mProcess = Process.Start(info)
 
-    ''' <summary>Waits for the automation server, the last thing Startup creates.</summary>
-    Private Function ServerStarted() As Boolean
+        ' The automation server is the last thing Startup creates.
         Dim deadline As DateTime = DateTime.Now.AddSeconds(120)
         Do
             Threading.Thread.Sleep(1000)
             Try
                 Using tcp As New Net.Sockets.TcpClient("localhost", CALVATRA.Application.Port)
                 End Using
-                Return True
+                Exit Do
             Catch ex As Net.Sockets.SocketException
-                If mProcess.HasExited Then Return False
-                If DateTime.Now > deadline Then Throw New InvalidOperationException("The program did not start its automation server.", ex)
+                If mProcess.HasExited OrElse DateTime.Now > deadline Then Throw New InvalidOperationException("The program did not start its automation server.", ex)
             End Try
         Loop
-    End Function
+        Client = New CALVATRAComClass("localhost")
+    End Sub
 
     Private Shared Sub CopyTree(ByVal src As String, ByVal dst As String)
         Directory.CreateDirectory(dst)
@@ -128,8 +120,6 @@ Public Class RunningProgram
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        ' A program that ended by itself crashed: test.sh reads this mark and runs the tests once more.
-        If mProcess.HasExited Then File.WriteAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "program-crashed.txt"), "exit code " & mProcess.ExitCode)
         Try
             Client.Disconnect()
         Catch
