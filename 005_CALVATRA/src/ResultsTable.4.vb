@@ -1491,8 +1491,9 @@ Partial Friend Class ResultsTable
             If DoLayoutUnlock Then Me.mLayoutTableMutex.ReleaseMutex()
             If DoUnlock Then Me.mLogDataMutex.ReleaseMutex()
         End Try
-        ' Raised once the locks are free, since the subscribers are called across the network.
-        If Not IsNothing( results ) Then AutomationServer.OnRemotingEvent( results )
+        ' Raised on a pool thread, since the subscribers are called across the network and may
+        ' call back into this window.
+        If Not IsNothing( results ) Then Threading.ThreadPool.QueueUserWorkItem( Sub() AutomationServer.OnRemotingEvent( results ) )
 
         ' Runs after the locks are released, whether or not this frame was drawn. The step moves
         ' from 2 to 3 once, so InitUnpackAfterUpdate is called only on the first Update after
