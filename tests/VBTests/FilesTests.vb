@@ -73,10 +73,7 @@ Public Class FilesTests
         c.InvokeMethod(main, "CloseCamera", Nothing)
         ' The panel has released the camera, so the new one does not find it in use.
         RunningProgram.WaitUntil(Function() c.GetField(old, "mClosedAlready"), 10)
-        c.InvokeMethod(main, "OpenCamera", settings, "")
-        RunningProgram.WaitUntil(Function() mProgram.Child("Numerical Values 1") IsNot Nothing)
-        Assert.NotNull(mProgram.Child("Numerical Values 1"))
-        mProgram.WaitFrames(2)
+        mProgram.OpenCamera(settings)
     End Sub
 
     ' J-39: the report's pictures, the Camera Format tab and a display with its tab, are written as

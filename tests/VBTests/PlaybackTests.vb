@@ -1,49 +1,80 @@
+''' <summary>
+''' The recorded buffer (J-09, J-07): saved through the Video tab's Save button and reopened through
+''' Source > Open > File, the path typed into each file dialog as a user does.
+''' </summary>
+<Collection("Program")>
 Public Class PlaybackTests
-    ' J-07: a video source laid out as FileSaveVideo writes it (three header lines, the
-    ' BinaryFormatter stream at byte 1024) reopens through FileControlPanel.New(stream, name), after
-    ' the header is read as Form1.OpenFile reads it, with the same frames.
-    <Fact>
-    Public Sub SavedVideoReopensWithTheSameFrames()
-        Dim source As New CALVATRA.Video.VideoSource
-        source.RawFrame = New SortedList
-        For n As Integer = 7 To 9
-            Dim frame As New CALVATRA.Video.SingleVideoFrame
-            frame.SerialNumber = n
-            frame.TimeStamp = New DateTime(2020, 1, 1).AddMilliseconds(40 * n)
-            source.RawFrame.Add(n, frame)
-        Next
-        Dim path As String = IO.Path.GetTempFileName()
-        Dim str As IO.Stream = IO.File.Open(path, IO.FileMode.Create)
-        Dim sw As New IO.StreamWriter(str)
-        sw.WriteLine("CALVATRA")
-        sw.WriteLine("Raw Video")
-        sw.WriteLine("Version " & source.OORFileVerionNum.ToString("d4"))
-        sw.Flush()
-        str.Position = 1024
-        Dim bf As New Runtime.Serialization.Formatters.Binary.BinaryFormatter
-        bf.Serialize(str, source)
-        sw.Close()
+    Private ReadOnly mProgram As RunningProgram
+    Private ReadOnly c As CALVATRAComClass
 
-        str = IO.File.OpenRead(path)
-        Dim sr As New IO.StreamReader(str)
-        Assert.Equal("CALVATRA", sr.ReadLine())
-        Assert.Equal("Raw Video", sr.ReadLine())
-        Dim version As String = sr.ReadLine()
-        CALVATRA.Globals.OORFileVerNum = CInt(version.Substring(version.IndexOf("0")))
-        Dim panelType As Type = Type.GetType("CALVATRA.FileControlPanel, valsalio", True)
-        Dim panel As Object = Activator.CreateInstance(panelType, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public, Nothing, New Object() {str, path}, Nothing)
-        str.Close()
+    Public Sub New(ByVal program As RunningProgram)
+        mProgram = program
+        c = program.Client
+    End Sub
+
+    ' Runs a handler that shows a file dialog, then types the path into the dialog and presses Enter.
+    Private Shared Sub ThroughDialog(ByVal handler As Action, ByVal title As String, ByVal name As String)
+        Dim shown As Threading.Tasks.Task = Threading.Tasks.Task.Run(handler)
+        Dim window As String = Nothing
+        ' A search fails while windows close (xdotool stops on them); it is tried again.
+        RunningProgram.WaitUntil(Function()
+                                     window = Xdotool("search --onlyvisible --name ""^" & title & "$""")
+                                     Return window IsNot Nothing
+                                 End Function)
+        Xdotool("windowfocus --sync " & window & " sleep 1 type """ & name & """")
+        Xdotool("key Return")
+        Assert.True(shown.Wait(30000), "The " & title & " dialog did not close.")
+    End Sub
+
+    ' Runs xdotool; the first line it writes, or Nothing when it failed.
+    Private Shared Function Xdotool(ByVal args As String) As String
+        Dim info As New ProcessStartInfo("xdotool", args)
+        info.UseShellExecute = False
+        info.RedirectStandardOutput = True
+        Using xdo As Process = Process.Start(info)
+            Dim output As String = xdo.StandardOutput.ReadToEnd()
+            xdo.WaitForExit()
+            Return If(xdo.ExitCode = 0, output.Split(CChar(vbLf))(0), Nothing)
+        End Using
+    End Function
+
+    ' The first and last frame numbers the panel's Video tab shows.
+    Private Function FirstAndLast(ByVal p As Object) As Integer()
+        Return {CInt(c.GetProperty(c.GetProperty(p, "FirstFrameLabel"), "Text")), CInt(c.GetProperty(c.GetProperty(p, "LastFrameLabel"), "Text"))}
+    End Function
+
+    ' J-09/J-07: the stopped camera's buffer, saved and opened again, comes back as a file with the
+    ' same first and last frames, the first with its time stamp. The camera is opened again after.
+    <Fact>
+    Public Sub SavedBufferReopensWithTheSameFrames()
+        Dim main As Object = mProgram.MainForm()
+        Dim p As Object = mProgram.Panel()
+        Dim name As String = IO.Path.Combine(mProgram.Folder, "buffer.oor")
+        c.InvokeMethod(p, "StopButton_Click")
         Try
-            Dim reopened As CALVATRA.Video.VideoSource = panelType.GetProperty("VideoSource", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(panel)
-            Assert.Equal(3, reopened.RawFrame.Count)
-            For n As Integer = 7 To 9
-                Dim frame As CALVATRA.Video.VideoFrame = reopened.RawFrame(n)
-                Assert.Equal(n, frame.SerialNumber)
-                Assert.Equal(New DateTime(2020, 1, 1).AddMilliseconds(40 * n), frame.TimeStamp)
-            Next
+            Threading.Thread.Sleep(1500)
+            c.InvokeMethod(p, "ShowVideoControl", Nothing)
+            Dim frames() As Integer = FirstAndLast(p)
+            c.SetProperty(c.GetProperty(p, "SeekTrackBar"), "Value", frames(0) - frames(1))
+            RunningProgram.WaitUntil(Function() mProgram.FrameNumber() = frames(0), 10)
+            Dim first As CALVATRA.Video.VideoFrame = c.GetField(mProgram.Child("2D Display 1"), "mFrame")
+            Assert.Equal(frames(0), CInt(first.SerialNumber))
+            ThroughDialog(Sub() c.InvokeMethod(c.GetProperty(p, "SaveButton"), "OnClick", EventArgs.Empty), "Save As", name)
+            c.InvokeMethod(c.GetProperty(p, "VideoTabHideButton"), "OnClick", EventArgs.Empty)
+
+            ' Opening a file closes the camera; the file's panel opens a second later.
+            ThroughDialog(Sub() c.InvokeMethod(main, "MenuOpenFile_Click"), "Open", name)
+            RunningProgram.WaitUntil(Function() mProgram.Child("2D Display 1") IsNot Nothing)
+            Assert.EndsWith(" File " & name, c.GetProperty(mProgram.Panel(), "Text"))
+            Assert.Equal(frames, FirstAndLast(mProgram.Panel()))
+            Dim reopened As CALVATRA.Video.VideoFrame = c.GetField(mProgram.Child("2D Display 1"), "mFrame")
+            Assert.Equal(first.SerialNumber, reopened.SerialNumber)
+            Assert.Equal(first.TimeStamp, reopened.TimeStamp)
         Finally
-            CType(panel, IDisposable).Dispose()
-            IO.File.Delete(path)
+            ' Closes the file's panel (or the camera, had the file not opened) and opens the camera again.
+            c.InvokeMethod(main, "CloseCamera", Nothing)
+            RunningProgram.WaitUntil(Function() c.GetField(p, "mClosedAlready"), 10)
+            mProgram.OpenCamera()
         End Try
     End Sub
 End Class

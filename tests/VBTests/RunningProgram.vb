@@ -121,6 +121,19 @@ Public Class RunningProgram
         End While
     End Sub
 
+    ''' <summary>Opens the camera as Startup does, with a settings file or none, and waits for its results table to show frames.</summary>
+    Public Sub OpenCamera(Optional ByVal settings As String = "")
+        Client.InvokeMethod(MainForm(), "OpenCamera", settings, "")
+        WaitUntil(Function() Child("Numerical Values 1") IsNot Nothing)
+        Assert.NotNull(Child("Numerical Values 1"))
+        WaitFrames(2)
+    End Sub
+
+    ''' <summary>Waits up to 30 seconds for the program to end, as a test asked it to.</summary>
+    Public Function Ends() As Boolean
+        Return mProcess.WaitForExit(30000)
+    End Function
+
     ''' <summary>Waits up to the given seconds for a condition; the caller asserts afterwards.</summary>
     Public Shared Sub WaitUntil(ByVal condition As Func(Of Boolean), Optional ByVal seconds As Integer = 30)
         Dim deadline As DateTime = DateTime.Now.AddSeconds(seconds)
