@@ -98,11 +98,7 @@ Public Class FilesTests
     Public Sub SaveDialogWritesThePictureAndKeepsItsFolder()
         Dim display As Object = mProgram.Child("2D Display 1")
         For Each name As String In {"first.png", "second.png"}
-            Dim saving As Threading.Tasks.Task = Threading.Tasks.Task.Run(Sub() c.InvokeMethod(display, "FileSave", Nothing, EventArgs.Empty))
-            Threading.Thread.Sleep(3000)
-            Process.Start("xdotool", "type --delay 50 " & name).WaitForExit()
-            Process.Start("xdotool", "key Return").WaitForExit()
-            Assert.True(saving.Wait(20000))
+            RunningProgram.ThroughDialog(Sub() c.InvokeMethod(display, "FileSave", Nothing, EventArgs.Empty), "Save As", name)
             RunningProgram.WaitUntil(Function() IO.File.Exists(IO.Path.Combine(mProgram.Folder, "Results", name)), 10)
             Assert.True(IO.File.Exists(IO.Path.Combine(mProgram.Folder, "Results", name)), name)
         Next

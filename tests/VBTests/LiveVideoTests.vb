@@ -149,7 +149,7 @@ Public Class LiveVideoTests
         Assert.True(shown.Wait(10000))
         Dim toolbar As Object = c.GetField(mProgram.MainForm(), "_ToolBar1")
         Dim stopButton As Drawing.Rectangle = c.GetProperty(c.GetProperty(mProgram.MainForm(), "StopToolBarButton"), "Rectangle")
-        Process.Start("xdotool", "mousemove --window " & CType(c.GetProperty(toolbar, "Handle"), IntPtr).ToInt64() & " " & stopButton.X + 5 & " " & stopButton.Y + 5 & " click 1").WaitForExit()
+        RunningProgram.Xdotool("mousemove --window " & CType(c.GetProperty(toolbar, "Handle"), IntPtr).ToInt64() & " " & stopButton.X + 5 & " " & stopButton.Y + 5 & " click 1")
         Try
             Threading.Thread.Sleep(1500)
             Dim stopped As Integer = mProgram.FrameNumber()

@@ -12,32 +12,6 @@ Public Class PlaybackTests
         c = program.Client
     End Sub
 
-    ' Runs a handler that shows a file dialog, then types the path into the dialog and presses Enter.
-    Private Shared Sub ThroughDialog(ByVal handler As Action, ByVal title As String, ByVal name As String)
-        Dim shown As Threading.Tasks.Task = Threading.Tasks.Task.Run(handler)
-        Dim window As String = Nothing
-        ' A search fails while windows close (xdotool stops on them); it is tried again.
-        RunningProgram.WaitUntil(Function()
-                                     window = Xdotool("search --onlyvisible --name ""^" & title & "$""")
-                                     Return window IsNot Nothing
-                                 End Function)
-        Xdotool("windowfocus --sync " & window & " sleep 1 type """ & name & """")
-        Xdotool("key Return")
-        Assert.True(shown.Wait(30000), "The " & title & " dialog did not close.")
-    End Sub
-
-    ' Runs xdotool; the first line it writes, or Nothing when it failed.
-    Private Shared Function Xdotool(ByVal args As String) As String
-        Dim info As New ProcessStartInfo("xdotool", args)
-        info.UseShellExecute = False
-        info.RedirectStandardOutput = True
-        Using xdo As Process = Process.Start(info)
-            Dim output As String = xdo.StandardOutput.ReadToEnd()
-            xdo.WaitForExit()
-            Return If(xdo.ExitCode = 0, output.Split(CChar(vbLf))(0), Nothing)
-        End Using
-    End Function
-
     ' The first and last frame numbers the panel's Video tab shows.
     Private Function FirstAndLast(ByVal p As Object) As Integer()
         Return {CInt(c.GetProperty(c.GetProperty(p, "FirstFrameLabel"), "Text")), CInt(c.GetProperty(c.GetProperty(p, "LastFrameLabel"), "Text"))}
@@ -59,11 +33,11 @@ Public Class PlaybackTests
             RunningProgram.WaitUntil(Function() mProgram.FrameNumber() = frames(0), 10)
             Dim first As CALVATRA.Video.VideoFrame = c.GetField(mProgram.Child("2D Display 1"), "mFrame")
             Assert.Equal(frames(0), CInt(first.SerialNumber))
-            ThroughDialog(Sub() c.InvokeMethod(c.GetProperty(p, "SaveButton"), "OnClick", EventArgs.Empty), "Save As", name)
+            RunningProgram.ThroughDialog(Sub() c.InvokeMethod(c.GetProperty(p, "SaveButton"), "OnClick", EventArgs.Empty), "Save As", name)
             c.InvokeMethod(c.GetProperty(p, "VideoTabHideButton"), "OnClick", EventArgs.Empty)
 
             ' Opening a file closes the camera; the file's panel opens a second later.
-            ThroughDialog(Sub() c.InvokeMethod(main, "MenuOpenFile_Click"), "Open", name)
+            RunningProgram.ThroughDialog(Sub() c.InvokeMethod(main, "MenuOpenFile_Click"), "Open", name)
             RunningProgram.WaitUntil(Function() mProgram.Child("2D Display 1") IsNot Nothing)
             Assert.EndsWith(" File " & name, c.GetProperty(mProgram.Panel(), "Text"))
             Assert.Equal(frames, FirstAndLast(mProgram.Panel()))

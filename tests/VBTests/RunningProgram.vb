@@ -60,6 +60,32 @@ Public Class RunningProgram
         Return xdotool.ExitCode = 0
     End Function
 
+    ' Runs a handler that shows a file dialog, then types the path into the dialog and presses Enter.
+    Public Shared Sub ThroughDialog(ByVal handler As Action, ByVal title As String, ByVal name As String)
+        Dim shown As Threading.Tasks.Task = Threading.Tasks.Task.Run(handler)
+        Dim window As String = Nothing
+        ' A search fails while windows close (xdotool stops on them); it is tried again.
+        WaitUntil(Function()
+                                     window = Xdotool("search --onlyvisible --name ""^" & title & "$""")
+                                     Return window IsNot Nothing
+                                 End Function)
+        Xdotool("windowfocus --sync " & window & " sleep 1 type """ & name & """")
+        Xdotool("key Return")
+        Assert.True(shown.Wait(30000), "The " & title & " dialog did not close.")
+    End Sub
+
+    ' Runs xdotool; the first line it writes, or Nothing when it failed.
+    Public Shared Function Xdotool(ByVal args As String) As String
+        Dim info As New ProcessStartInfo("xdotool", args)
+        info.UseShellExecute = False
+        info.RedirectStandardOutput = True
+        Using xdo As Process = Process.Start(info)
+            Dim output As String = xdo.StandardOutput.ReadToEnd()
+            xdo.WaitForExit()
+            Return If(xdo.ExitCode = 0, output.Split(CChar(vbLf))(0), Nothing)
+        End Using
+    End Function
+
     Private Shared Sub CopyTree(ByVal src As String, ByVal dst As String)
         Directory.CreateDirectory(dst)
         For Each f As String In Directory.GetFiles(src)
