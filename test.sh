@@ -3,9 +3,10 @@
 set -u
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
-dotnet test CALVATRA.sln --no-build 2>&1 | tee /tmp/calvatra-test.log
+log=$(mktemp)
+dotnet test CALVATRA.sln --no-build 2>&1 | tee "$log"
 status=${PIPESTATUS[0]}
-passed=$(grep -oE 'Passed: +[0-9]+' /tmp/calvatra-test.log | awk '{s+=$2} END {print s+0}')
-failed=$(grep -oE 'Failed: +[0-9]+' /tmp/calvatra-test.log | awk '{s+=$2} END {print s+0}')
+passed=$(grep -oE 'Passed: +[0-9]+' "$log" | awk '{s+=$2} END {print s+0}')
+failed=$(grep -oE 'Failed: +[0-9]+' "$log" | awk '{s+=$2} END {print s+0}')
 echo "$passed passed, $failed failed"
 exit "$status"
