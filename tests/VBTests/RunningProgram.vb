@@ -66,9 +66,9 @@ Public Class RunningProgram
         Dim window As String = Nothing
         ' A search fails while windows close (xdotool stops on them); it is tried again.
         WaitUntil(Function()
-                                     window = Xdotool("search --onlyvisible --name ""^" & title & "$""")
-                                     Return window IsNot Nothing
-                                 End Function)
+                      window = Xdotool("search --onlyvisible --name ""^" & title & "$""")
+                      Return window IsNot Nothing
+                  End Function)
         Xdotool("windowfocus --sync " & window & " sleep 1 type """ & name & """")
         Xdotool("key Return")
         Assert.True(shown.Wait(30000), "The " & title & " dialog did not close.")
