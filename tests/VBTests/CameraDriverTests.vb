@@ -34,10 +34,7 @@ Public Class CameraDriverTests
         mProgram.WaitFrames(1)
         c.SetProperty(box, "Checked", True)
         Try
-            Threading.Thread.Sleep(1500)
-            Dim stopped As Integer = mProgram.FrameNumber()
-            Threading.Thread.Sleep(1500)
-            Assert.Equal(stopped, mProgram.FrameNumber())
+            mProgram.AssertFramesStopped()
         Finally
             c.SetProperty(box, "Checked", False)
         End Try

@@ -37,10 +37,7 @@ Public Class LiveVideoTests
         Assert.Equal(CentroidX, Results("mAutomCentroidLocationX"), 3)
         Dim p As Object = mProgram.Panel()
         c.InvokeMethod(p, "StopButton_Click")
-        Threading.Thread.Sleep(1500)
-        Dim stopped As Integer = mProgram.FrameNumber()
-        Threading.Thread.Sleep(1500)
-        Assert.Equal(stopped, mProgram.FrameNumber())
+        Dim stopped As Integer = mProgram.AssertFramesStopped()
         c.InvokeMethod(p, "StartButton_Click")
         RunningProgram.WaitUntil(Function() mProgram.FrameNumber() > stopped, 10)
         Assert.True(mProgram.FrameNumber() > stopped)
@@ -151,10 +148,7 @@ Public Class LiveVideoTests
         Dim stopButton As Drawing.Rectangle = c.GetProperty(c.GetProperty(mProgram.MainForm(), "StopToolBarButton"), "Rectangle")
         RunningProgram.Xdotool("mousemove --window " & CType(c.GetProperty(toolbar, "Handle"), IntPtr).ToInt64() & " " & stopButton.X + 5 & " " & stopButton.Y + 5 & " click 1")
         Try
-            Threading.Thread.Sleep(1500)
-            Dim stopped As Integer = mProgram.FrameNumber()
-            Threading.Thread.Sleep(1500)
-            Assert.Equal(stopped, mProgram.FrameNumber())
+            mProgram.AssertFramesStopped()
         Finally
             c.InvokeMethod(p, "StartButton_Click")
         End Try

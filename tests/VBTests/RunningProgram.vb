@@ -160,6 +160,16 @@ Public Class RunningProgram
         Return mProcess.WaitForExit(30000)
     End Function
 
+    ''' <summary>Asserts that the results table shows no new frame for 1.5 s, after 1.5 s for frames already
+    ''' on their way; returns the frame number it stopped at.</summary>
+    Public Function AssertFramesStopped() As Integer
+        Threading.Thread.Sleep(1500)
+        Dim stopped As Integer = FrameNumber()
+        Threading.Thread.Sleep(1500)
+        Assert.Equal(stopped, FrameNumber())
+        Return stopped
+    End Function
+
     ''' <summary>Waits up to the given seconds for a condition; the caller asserts afterwards.</summary>
     Public Shared Sub WaitUntil(ByVal condition As Func(Of Boolean), Optional ByVal seconds As Integer = 30)
         Dim deadline As DateTime = DateTime.Now.AddSeconds(seconds)
