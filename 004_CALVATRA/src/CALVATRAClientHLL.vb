@@ -256,6 +256,9 @@ Public Class CALVATRAClientHLL
     ''' </summary>
     Public Sub RefreshNumericalValues() Implements IClientHLL.RefreshNumericalValues
         mRT = ResultsTable()
+        If IsNothing(mRT) Then
+            Return
+        End If
 
         ' The grid is read through GetField rather than GetProperty, as a two-dimensional
         ' Label array indexed as (row, column).
@@ -1065,7 +1068,7 @@ Public Class CALVATRAClientHLL
 
     ''' <summary>
     ''' Returns the text of the selected item of a named combo box on the control panel. An
-    ''' empty string means the form, panel or combo box was not found.
+    ''' empty string means the form, panel or combo box was not found, or no item is selected.
     ''' </summary>
     Private Function GetCombobox(ByVal name As String) As String
         ' Try to find name
@@ -1087,7 +1090,7 @@ Public Class CALVATRAClientHLL
             Return ""
         End If
 
-        Return mApp.GetProperty(CB, "SelectedItem").ToString
+        Return Convert.ToString(mApp.GetProperty(CB, "SelectedItem"))
     End Function
 
     ''' <summary>
