@@ -57,13 +57,21 @@ Public Class CALVATRAComClass
             Try
                 SyncLock CType(msystemhandlers, ICollection).SyncRoot
                     For Each info As EventInfoParms In msystemhandlers
-                        mApp.RemoveEventHandler(info.obj, info.name, info.handler)
+                        Try
+                            mApp.RemoveEventHandler(info.obj, info.name, info.handler)
+                        Catch ex As Exception
+                        End Try
                     Next
+                    msystemhandlers.Clear()
                 End SyncLock
                 SyncLock CType(mresultshandlers, ICollection).SyncRoot
                     For Each handler As Application.ResultsDataEventHandler In mresultshandlers
-                        Me.UnsubscribetoResults(handler)
+                        Try
+                            Me.UnsubscribetoResults(handler)
+                        Catch ex As Exception
+                        End Try
                     Next
+                    mresultshandlers.Clear()
                 End SyncLock
             Catch ex As Exception
             End Try
@@ -98,6 +106,7 @@ Public Class CALVATRAComClass
             Dim tcpchannel As New Channels.Tcp.TcpChannel(properties, New BinaryClientFormatterSinkProvider, serversink)
             ChannelServices.RegisterChannel(tcpchannel)
         End If
+        Me.Disconnect()
         Dim constructorArgs(0) As Object
         constructorArgs(0) = New UrlAttribute(builder.ToString)
         mApp = CType(Activator.CreateInstance(GetType(Application), Nothing, constructorArgs), Application)
