@@ -35,9 +35,8 @@ Friend Class ColorComparer
         Dim secondColor As Color = CType(y, Color)
         Dim firstColorValue As Integer = firstColor.ToArgb()
         Dim SecondColorValue As Integer = secondColor.ToArgb()
-        ' The Equals test runs before the integer comparison, so colours that Equals treats as the
-        ' same return 0.
-        If firstColor.Equals(secondColor) Then
+        ' Colours with the same ARGB value return 0, whether or not they are named.
+        If firstColorValue = SecondColorValue Then
             Compare = 0
         ElseIf firstColorValue < SecondColorValue Then
             Compare = -1
