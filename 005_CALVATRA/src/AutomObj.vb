@@ -530,6 +530,7 @@ Friend Class AutomationGaussian
 				If m_nMeasurementLimits = GlobAutom.MeasurementLimitsEnum.ROI Then 
 					mPlotData = aper.GetLineProfile(profileAxis, offsetX, offsetY)
 				Else
+					GetOffsets(frame, offsetX, offsetY)
 					mPlotData = frame.GetLineProfile(profileAxis, offsetX, offsetY)
 				End If
 				
