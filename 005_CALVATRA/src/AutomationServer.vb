@@ -101,6 +101,10 @@ Friend Class AutomationServer
     Private Function SafeGetProperty(ByVal obj As Object, ByVal propertyName As String, ByVal parms As Object()) As Object
         'Create the delegate
         Dim pmd As New CALVATRAAutomation.Application.GetPropertyDelegate(AddressOf GetProperty)
+        'Check to see if obj is nothing, then use reflection on the application object.
+        If IsNothing(obj) Then
+            obj = mMainForm
+        End If
         'invoke the method
         Dim rm As Object = Nothing
         Try
@@ -117,6 +121,10 @@ Friend Class AutomationServer
         'Create the delegate
         Dim spd As New  _
            CALVATRAAutomation.Application.SetPropertyDelegate(AddressOf SetProperty)
+        'Check to see if obj is nothing, then use reflection on the application object.
+        If IsNothing(obj) Then
+            obj = mMainForm
+        End If
         'Invoke the method
         Try
             mMainForm.Invoke(spd, obj, propertyName, value)
