@@ -101,9 +101,9 @@ Public Class BeamWanderTabPage
         LimitTimeLabel.Text = "Hours"
         LimitIntegerTextBox.MaxValue = 500
         LimitIntegerTextBox.minValue = 1
-        ' The reset test uses 1 to 100 while the box allows up to 500, so switching to hours with
-        ' 150 in the box gives 6.
-        If LimitIntegerTextBox.Value < 1 Or LimitIntegerTextBox.Value > 100 Then
+        ' The reset test uses the same 1 to 500 range as the box, so a value already valid for
+        ' hours is kept.
+        If LimitIntegerTextBox.Value < 1 Or LimitIntegerTextBox.Value > 500 Then
             LimitIntegerTextBox.Value = 6
         End If
         ' A fresh TimeDuration is built and assigned whole, so mBoss.LimitDuration always gets
@@ -149,7 +149,7 @@ Public Class BeamWanderTabPage
 
     End Sub
     ''' <summary>
-    ''' Hours here uses the same 1 to 500 range for both the box limits and the reset test, unlike
+    ''' Hours here uses the same 1 to 500 range for both the box limits and the reset test, like
     ''' LimitHours.
     ''' </summary>
     Private Sub PeriodHours(ByVal sender As Object, ByVal e As EventArgs)
