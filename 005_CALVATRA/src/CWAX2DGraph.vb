@@ -872,6 +872,7 @@ Friend Class CWAX2DGraph
         Dim axisType As String
         Dim units As String
         Dim ii, jj As Integer
+        Dim sw As IO.StreamWriter = Nothing
         ' Fixed-width column widths, one per column, for up to four columns. The top-hat export
         ' widens the third column to 17 characters to fit its header.
         colWidth = New Integer() {15, 15, 15, 15}
@@ -891,7 +892,7 @@ Friend Class CWAX2DGraph
                 allAxes = mPlotData
                 ' Opened with append set to False, so an existing file is replaced; text is
                 ' written as ASCII.
-                Dim sw As New IO.StreamWriter(filename, False, System.Text.Encoding.ASCII)
+                sw = New IO.StreamWriter(filename, False, System.Text.Encoding.ASCII)
                 mCsvSep = ""
                 If bSaveToCSV Then
                     ' Local culture gives the system list separator, for example a semicolon in
@@ -1120,6 +1121,7 @@ Friend Class CWAX2DGraph
                     LogExceptionToErrorLog(ex, Me, "SaveDataToTextFile 1")
                 End If
             Finally
+                If Not sw Is Nothing Then sw.Close()
                 mRWLock.ReleaseReaderLock()
                 If (Globals.LogErrors And Globals.LogReaderWriterLockWaits) <> 0 _
                 Then LogReleaseReaderLockToErrorLog("mRWLock", Me, "SaveDataToTextFile")
