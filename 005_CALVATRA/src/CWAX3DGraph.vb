@@ -930,6 +930,8 @@ Friend Class CWAX3DGraph
                 fPeakPowerDensity = 100.0 * frame.GetPeakPowerDensity ' Prozentangaben im IPP Aperture PD-Control
                 ptPeakPos = frame.PeakPosition
                 st = frame.Pixel(ptPeakPos.J, ptPeakPos.I)
+                ' A zero pixel value at the peak leaves the z axis and color map as they are.
+                If st <> 0 Then
                 fz0 = fPeakPowerDensity * 32768.0 / st
                 ' The unrounded value is kept for the color map breakpoints; the axis uses the
                 ' rounded one.
@@ -1008,6 +1010,7 @@ Friend Class CWAX3DGraph
                     Next
                     AxCWGraph3D1.Plots.Item(1).ColorMapValues = Val
                     AxCWGraph3D1.Plots.Item(1).ColorMapColors = mColorMapColors
+                End If
                 End If
 
                 ' Mirrors the graph's view center into the page on every frame, except for boxes
