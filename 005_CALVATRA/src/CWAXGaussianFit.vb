@@ -1010,34 +1010,34 @@ Friend Class CWAXGaussianFit
         Dim row As Integer = 0
         Dim csvHeader As String = ""
 
-        ' If nothing is ticked, row stays 0 and output starts at the top row. The search relies on
-        ' the label being present, so it must run after an Update has written the captions.
+        ' If nothing is ticked, row stays 0 and output starts at the top row. If no Update has
+        ' written the label yet, the search stops past the last row and no rows are emitted.
         If (Me.mPp.WCheckBox.Checked) Then
-            While (mGrid(row, 0).Text <> "w")
+            While (row <= mGrid.GetUpperBound(0) AndAlso mGrid(row, 0).Text <> "w")
                 row += 1
             End While
         ElseIf (Me.mPp.W2CheckBox.Checked) Then
-            While (mGrid(row, 0).Text <> "2w")
+            While (row <= mGrid.GetUpperBound(0) AndAlso mGrid(row, 0).Text <> "2w")
                 row += 1
             End While
         ElseIf (Me.mPp.FWHMCheckBox.Checked) Then
-            While (mGrid(row, 0).Text <> "FWHM")
+            While (row <= mGrid.GetUpperBound(0) AndAlso mGrid(row, 0).Text <> "FWHM")
                 row += 1
             End While
         ElseIf (Me.mPp.CorrelationCheckBox.Checked) Then
-            While (mGrid(row, 0).Text <> "Correlation")
+            While (row <= mGrid.GetUpperBound(0) AndAlso mGrid(row, 0).Text <> "Correlation")
                 row += 1
             End While
         ElseIf (Me.mPp.PeakHeightCheckBox.Checked) Then
-            While (mGrid(row, 0).Text <> "Peak Height")
+            While (row <= mGrid.GetUpperBound(0) AndAlso mGrid(row, 0).Text <> "Peak Height")
                 row += 1
             End While
         ElseIf (Me.mPp.PeakToAverageCheckBox.Checked) Then
-            While (mGrid(row, 0).Text <> "Peak to Average")
+            While (row <= mGrid.GetUpperBound(0) AndAlso mGrid(row, 0).Text <> "Peak to Average")
                 row += 1
             End While
         ElseIf (Me.mPp.ModulationCheckBox.Checked) Then
-            While (mGrid(row, 0).Text <> "Modulation")
+            While (row <= mGrid.GetUpperBound(0) AndAlso mGrid(row, 0).Text <> "Modulation")
                 row += 1
             End While
         End If
@@ -1045,7 +1045,7 @@ Friend Class CWAXGaussianFit
         ' Each line is the label padded through CompleteWithBlank to 20, the separator, the value
         ' padded to 10, the separator and the unit, ending with CRLF. Example with "," : a w row
         ' gives the padded "w", a comma, the padded value, a comma, then "mm".
-        While mGrid(row, 0).Text <> ""
+        While row <= mGrid.GetUpperBound(0) AndAlso mGrid(row, 0).Text <> ""
             csvHeader += Util.CompleteWithBlank(mGrid(row, 0).Text, 20, True) + csvSep
             csvHeader += Util.CompleteWithBlank(mGrid(row, 1).Text, 10, True) + csvSep
             csvHeader += mGrid(row, 2).Text + vbCrLf
