@@ -191,7 +191,7 @@ Partial Friend Class CWAXProfileGraph
         Catch exc As System.InvalidOperationException
             If LogErrors And LogExceptions Then LogExceptionToErrorLog(exc, Me, "Update 2")
         Catch exc As System.ApplicationException
-            If LogErrors And LogReaderWriterLockWaits Then LogGotReaderLockToErrorLog("mRWLock", False, Me, "Update")
+            If LogErrors And LogReaderWriterLockWaits Then LogGotWriterLockToErrorLog("mRWLock", False, Me, "Update")
             If LogErrors And LogExceptions Then LogExceptionToErrorLog(exc, Me, "Update 3")
         Catch exc As Exception
             If LogErrors And LogExceptions Then LogExceptionToErrorLog(exc, Me, "Update 4")
