@@ -851,7 +851,7 @@ Friend Class CWAXTopHatFit
                                 ' The jump reaches ClearUnusedRows with i still 0, so every
                                 ' filled row is blanked. The plot arrays below are still
                                 ' built.
-                                If (nIndex > nArrayWidth) Then GoTo ClearUnusedRows
+                                If (nIndex > nArrayWidth) And dRightPos >= dMinX Then GoTo ClearUnusedRows
 
                                 nLeftIndex = nIndex
                                 For nIndex = nLeftIndex To nArrayWidth
@@ -869,7 +869,7 @@ Friend Class CWAXTopHatFit
                                         Exit For
                                     End If
                                 Next nIndex
-                                If (nIndex > nArrayWidth) Then GoTo ClearUnusedRows
+                                If (nIndex > nArrayWidth) And dLeftPos <= dMaxX Then GoTo ClearUnusedRows
 
                                 nLeftIndex = nIndex
                                 For nIndex = nLeftIndex To nArrayWidth
@@ -949,10 +949,10 @@ Friend Class CWAXTopHatFit
                                 mGrid(i, 0).Text = "Top Hat Fit"
                                 mGrid(i, 2).Text = ""
                             End If
-                            ' The numerator sums y over indices 1 to nArrayWidth, that is, the
-                            ' whole profile except its first sample, not just the window.
+                            ' The numerator sums y over indices 0 to nArrayWidth, that is, the
+                            ' whole profile, not just the window.
                             dYSum = 0
-                            For nIndex = 1 To nArrayWidth
+                            For nIndex = 0 To nArrayWidth
                                 dYSum += mPlotData(1, nIndex)
                             Next
                             dFitPercent_numer = dYSum
@@ -1248,8 +1248,8 @@ ClearUnusedRows:
     ''' Finds the row of the first checked statistic in Update's fixed order, then emits rows
     ''' until it reaches a blank label. Each row is the label padded to 20, csvSep, the value
     ''' padded to 10, csvSep, then the units and CRLF. Since Update puts the first checked
-    ''' statistic in row 0, the search normally stops there. Each search relies on its label
-    ''' being in the grid.
+    ''' statistic in row 0, the search normally stops there. Each search stops at the last
+    ''' grid row if its label is not in the grid.
     ''' </summary>
     Protected Overrides Function GetReadoutsString(Optional ByRef csvSep As String = "") As String
 
@@ -1260,39 +1260,39 @@ ClearUnusedRows:
         s = ""
 
         If mPp.FitPercentCheckBox.Checked Then
-            Do While mGrid(i, 0).Text <> "Top Hat Fit"
+            Do While i < mGrid.GetUpperBound(0) And mGrid(i, 0).Text <> "Top Hat Fit"
                 i += 1
             Loop
         ElseIf mPp.WidthHeightCheckBox.Checked Then
-            Do While mGrid(i, 0).Text <> "Width" And mGrid(i, 0).Text <> "Height"
+            Do While i < mGrid.GetUpperBound(0) And mGrid(i, 0).Text <> "Width" And mGrid(i, 0).Text <> "Height"
                 i += 1
             Loop
         ElseIf mPp.MeanCheckBox.Checked Then
-            Do While mGrid(i, 0).Text <> "Mean"
+            Do While i < mGrid.GetUpperBound(0) And mGrid(i, 0).Text <> "Mean"
                 i += 1
             Loop
         ElseIf mPp.MaximumCheckBox.Checked Then
-            Do While mGrid(i, 0).Text <> "Maximum"
+            Do While i < mGrid.GetUpperBound(0) And mGrid(i, 0).Text <> "Maximum"
                 i += 1
             Loop
         ElseIf mPp.MinimumCheckBox.Checked Then
-            Do While mGrid(i, 0).Text <> "Minimum"
+            Do While i < mGrid.GetUpperBound(0) And mGrid(i, 0).Text <> "Minimum"
                 i += 1
             Loop
         ElseIf mPp.MaxOverMinCheckBox.Checked Then
-            Do While mGrid(i, 0).Text <> "Max/Min"
+            Do While i < mGrid.GetUpperBound(0) And mGrid(i, 0).Text <> "Max/Min"
                 i += 1
             Loop
         ElseIf mPp.StdDeviationCheckBox.Checked Then
-            Do While mGrid(i, 0).Text <> "Std Deviation"
+            Do While i < mGrid.GetUpperBound(0) And mGrid(i, 0).Text <> "Std Deviation"
                 i += 1
             Loop
         ElseIf mPp.StdDevOverMeanCheckBox.Checked Then
-            Do While mGrid(i, 0).Text <> "StdDev/Mean"
+            Do While i < mGrid.GetUpperBound(0) And mGrid(i, 0).Text <> "StdDev/Mean"
                 i += 1
             Loop
         ElseIf mPp.InclinationCheckBox.Checked Then
-            Do While mGrid(i, 0).Text <> "Inclination"
+            Do While i < mGrid.GetUpperBound(0) And mGrid(i, 0).Text <> "Inclination"
                 i += 1
             Loop
         End If
