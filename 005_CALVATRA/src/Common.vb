@@ -78,7 +78,7 @@ Module Common
             ' back by its numeric value.
             gl_MasterAlignment = CType([Enum].Parse(GetType(AxisAligned), CStr(AppKey.GetValue("MasterAlignment", AxisAligned.DefaultXY))), AxisAligned)
             gl_EnteringExtTriggerPref = CType([Enum].Parse(GetType(EnteringExtTrigger), CStr(AppKey.GetValue("EnteringExtTrigger", EnteringExtTrigger.SetShutter))), EnteringExtTrigger)
-            Dim strPercentOfPeak As String = CStr(AppKey.GetValue("DefaultSettablePercentOfPeak", "50.0"))
+            Dim strPercentOfPeak As String = CStr(AppKey.GetValue("DefaultSettablePercentOfPeak", "50"))
             gl_dDefaultSettablePercentOfPeak = Convert.ToDouble(strPercentOfPeak)
             AppKey.Close()
         End If
