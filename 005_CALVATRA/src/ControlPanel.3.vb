@@ -529,7 +529,7 @@ Partial Friend Class ControlPanel
             Dim Key As String
             Key = CType(Globals.ExtractSettingFromHashtable(CtrlHt, "Key"), String)
             If Key Is Nothing Then
-                Key = "Object" & mInitUnpackDisplayIndex
+                Key = "Object" & index
             End If
 
             ' SortedList.Add throws when the key is already present. The catch logs it, and the
