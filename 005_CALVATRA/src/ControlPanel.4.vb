@@ -194,9 +194,9 @@ Partial Friend Class ControlPanel
         Dim Nframes As Integer = (StartFrame_ - EndFrame_ + 1)
         Dim interval As TimeSpan = TimeSpan.FromMilliseconds(((Nframes + 1) * total.TotalMilliseconds) / Nframes)
         interval = TimeSpan.FromMilliseconds(100 * interval.TotalMilliseconds / PlayBackSpeed_)
-        ' Subtracting a negative offset moves t0 into the future, so elapsed time dt starts
-        ' negative and grows toward zero as playback nears the starting frame.
-        Dim t0 As DateTime = DateTime.Now.Subtract(index)
+        ' Adding the negative offset backdates t0, so elapsed time dt starts at the selected
+        ' frame's distance back from the starting frame and grows as playback moves back.
+        Dim t0 As DateTime = DateTime.Now.Add(index)
         Dim MaxSleep As Integer = CInt(Math.Round(2 * interval.TotalMilliseconds / Nframes))
         Dim loopthis As Integer
         Dim sleepTime As Integer
@@ -338,23 +338,26 @@ Partial Friend Class ControlPanel
                 Dim str As Stream = mSaveFileDialog.OpenFile()
                 If Not str Is Nothing Then
                     Dim sw As New StreamWriter(str)
-                    ' Three text lines identify the file type and the format version, padded to
-                    ' four digits, such as "Version 0003". They must stay within the first 1024
-                    ' bytes, or the serialized data would overwrite them.
-                    sw.WriteLine("CALVATRA")
-                    sw.WriteLine("Raw Video")
-                    sw.WriteLine("Version " & mVideoSource.OORFileVerionNum.ToString("d4"))
-                    ' The writer is flushed before the stream is repositioned, so the header bytes
-                    ' reach the stream ahead of the seek.
-                    sw.Flush()
-                    ' The serialized object always starts at a fixed offset, whatever the header
-                    ' length, so a reader can seek straight to it.
-                    str.Position = 1024
-                    Dim bf As New BinaryFormatter
-                    bf.Serialize(str, mVideoSource)
-                    ' Closing the writer also closes the underlying file stream, after the
-                    ' BinaryFormatter has written to it.
-                    sw.Close()
+                    Try
+                        ' Three text lines identify the file type and the format version, padded to
+                        ' four digits, such as "Version 0003". They must stay within the first 1024
+                        ' bytes, or the serialized data would overwrite them.
+                        sw.WriteLine("CALVATRA")
+                        sw.WriteLine("Raw Video")
+                        sw.WriteLine("Version " & mVideoSource.OORFileVerionNum.ToString("d4"))
+                        ' The writer is flushed before the stream is repositioned, so the header bytes
+                        ' reach the stream ahead of the seek.
+                        sw.Flush()
+                        ' The serialized object always starts at a fixed offset, whatever the header
+                        ' length, so a reader can seek straight to it.
+                        str.Position = 1024
+                        Dim bf As New BinaryFormatter
+                        bf.Serialize(str, mVideoSource)
+                    Finally
+                        ' Closing the writer also closes the underlying file stream, after the
+                        ' BinaryFormatter has written to it.
+                        sw.Close()
+                    End Try
                 End If
                 If IsSingleFramePanel Then
                     ExternalTriggerCheckBox.Checked = False
@@ -365,12 +368,13 @@ Partial Friend Class ControlPanel
             If LogErrors And LogExceptions Then
                 LogExceptionToErrorLog(IE, Me, "FileSaveVideo 0")
             End If
-            ' File errors are shown to the user. Other failures are only logged.
+            ' File errors are shown to the user. Other failures are logged and shown as well.
             MessageBox.Show(MdiParent, IE.Message, "File Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Catch E As Exception
             If LogErrors And LogExceptions Then
                 LogExceptionToErrorLog(E, Me, "FileSaveVideo 1")
             End If
+            MessageBox.Show(MdiParent, E.Message, "File Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -460,6 +464,7 @@ Partial Friend Class ControlPanel
                             ' Checked between displays so that CloseCamera's Join does not have to
                             ' wait for a full pass.
                             If Not mContinueThread Then
+                                currentFrame.Lock.ReleaseReaderLock()
                                 Exit Do
                             End If
                             Threading.Thread.Sleep(0)   'use a sleep after each to better synchronize multiple display updates
