@@ -62,9 +62,10 @@ Partial Friend Class ControlPanel
         If EnlargedReducedComboBox.SelectedIndex = 0 Then
             ScalingFactorDoubleTextBox.Value = mVideoSource.XMagnification
             If mOpticalScalingFactorMode = OpticalScalingMode.Full Then
-                ' Still in Full mode, the Y handler is fed the X value so the Y magnification, Y
-                ' displays and Y ROI boxes move onto it before the Y controls are hidden.
-                ScalingFactorYDoubleTextBox_ValueChanged(ScalingFactorDoubleTextBox.Value)
+                ' Still in Full mode, the Y handler is fed the X magnification, in the form the Y
+                ' list reads it, so the Y magnification, Y displays and Y ROI boxes move onto it
+                ' before the Y controls are hidden.
+                ScalingFactorYDoubleTextBox_ValueChanged(If(EnlargedReducedYComboBox.SelectedIndex = 0, mVideoSource.XMagnification, 1 / mVideoSource.XMagnification))
                 DisplayOpticalScalingFactorControls(OpticalScalingMode.Simple)
                 ' The mode is switched only after the Y catch-up, so the X handler at the end runs
                 ' under Simple and sets both axes.
@@ -73,7 +74,7 @@ Partial Friend Class ControlPanel
         ElseIf EnlargedReducedComboBox.SelectedIndex = 1 Then
             ScalingFactorDoubleTextBox.Value = 1 / mVideoSource.XMagnification
             If mOpticalScalingFactorMode = OpticalScalingMode.Full Then
-                ScalingFactorYDoubleTextBox_ValueChanged(ScalingFactorDoubleTextBox.Value)
+                ScalingFactorYDoubleTextBox_ValueChanged(If(EnlargedReducedYComboBox.SelectedIndex = 0, mVideoSource.XMagnification, 1 / mVideoSource.XMagnification))
                 DisplayOpticalScalingFactorControls(OpticalScalingMode.Simple)
                 mOpticalScalingFactorMode = OpticalScalingMode.Simple
             End If
