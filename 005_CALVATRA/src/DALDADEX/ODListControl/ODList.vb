@@ -71,6 +71,7 @@ Namespace DALDADEX.ODListControl
                 Return Me._Image
             End Get
             Set(ByVal Value As System.Drawing.Image)
+                If Not IsNothing(Me._Image) AndAlso Not Me._Image Is Value Then Me._Image.Dispose()
                 Me._Image = Value
             End Set
         End Property
@@ -449,7 +450,7 @@ Namespace DALDADEX.ODListControl
             If Me.DesignMode = False AndAlso (m.Msg = &H201 OrElse m.Msg = &H202) Then 'WM_LBUTTONDOWN WM_LBUTTONUP
                 ' LParam packs the client X in its low 16 bits and Y in its high 16 bits, both
                 ' read as signed values.
-                Dim b As Byte() = BitConverter.GetBytes(m.LParam.ToInt32())
+                Dim b As Byte() = BitConverter.GetBytes(m.LParam.ToInt64())
                 Dim X As Int16 = BitConverter.ToInt16(b, 0)
                 Dim Y As Int16 = BitConverter.ToInt16(b, 2)
                 If m.Msg = &H201 Then
