@@ -227,10 +227,9 @@ Friend Class DoublePeak
         Dim x As Double = region.GetPeakLocation(Axis.X)
         Dim y As Double = region.GetPeakLocation(Axis.Y)
         Dim peak As Aperture.DPoint = New DPoint(x, y)
-        region.Center = peak
-
         region.Height = windowsize / 1000.0
         region.Width = windowsize / 1000.0
+        region.Center = peak
 
         Dim x1 As Double = region.GetCentroidLocation(Axis.X, 0.007)
         Dim y1 As Double = region.GetCentroidLocation(Axis.Y, 0.007)
