@@ -125,9 +125,9 @@ Partial Friend Class DoubleTextBox
     End Sub
     Private Sub DoubleTextBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles MyBase.KeyPress
         Dim kcKeyCode As Integer = Asc(e.KeyChar)
-        ' sText holds only the characters before the caret, and the minus and separator checks
-        ' look only at that part.
-        Dim sText As String = Me.Text.Remove(Me.SelectionStart, Me.Text.Length - Me.SelectionStart)
+        ' sText holds the characters outside the selection that the key replaces, and the minus
+        ' and separator checks look at that part.
+        Dim sText As String = Me.Text.Remove(Me.SelectionStart, Me.SelectionLength)
         Select Case kcKeyCode
             ' Keys.D0 is 48, so this range covers the character codes of "0" through "9".
             Case System.Windows.Forms.Keys.D0 To 57
