@@ -236,7 +236,7 @@ Friend Class Form1
                         ' FileMode.Open throws when the file is missing or locked; the exception
                         ' is logged without a message box, and on success OpenFile takes over the
                         ' stream and closes it.
-                        Dim str As Stream = File.Open(args(1), FileMode.Open)
+                        Dim str As Stream = File.Open(args(1), FileMode.Open, FileAccess.Read)
                         OpenFile(str, args(1))
                     Catch exc As Exception
                         If LogErrors = True And LogExceptions = True Then
@@ -313,7 +313,7 @@ Friend Class Form1
         'make sure firewall will allow automation server
         cmd = q & System.Environment.SystemDirectory & "\netsh.exe" & q
         ' netsh runs hidden and synchronously with the same two-minute limit as regasm.
-        cmdline = "firewall set allowedprogram " & q & System.Windows.Forms.Application.ExecutablePath & q & " valsalio.exe DISABLE"
+        cmdline = "firewall set allowedprogram " & q & System.Windows.Forms.Application.ExecutablePath & q & " valsalio.exe ENABLE"
         ' Make synchronous so firewall OK before proceding.
         Shell(cmd & " " & cmdline, AppWinStyle.Hide, True, 120000)
 
@@ -525,7 +525,6 @@ Friend Class Form1
                     bCameraClosed = True
                 End If
                 CType(mSOpenCameras.Item(i), ControlPanel).Close()
-                i = i - 1
             Next
 
         End If
