@@ -187,6 +187,7 @@ Partial Class GaussianFitTabPage
             mBoss.GaussianPFData = passFailSetupForm.GaussianPFData
             RaiseEvent SettingsChanged()
         End If
+        passFailSetupForm.Dispose()
 
     End Sub
 
