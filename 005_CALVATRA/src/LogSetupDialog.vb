@@ -70,7 +70,7 @@ Public Class LogSetupDialog
     End Property
 
     Private Sub BrowseButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BrowseButton.Click
-        Dim LogFileDialog As SaveFileDialog
+        Dim LogFileDialog As SaveFileDialog = Nothing
 
         Try
             LogFileDialog = New SaveFileDialog
@@ -95,6 +95,10 @@ Public Class LogSetupDialog
         Catch ex As Exception
             If LogErrors And LogExceptions Then
                 LogExceptionToErrorLog(ex, Me, "BrowseButton_Click 1")
+            End If
+        Finally
+            If LogFileDialog IsNot Nothing Then
+                LogFileDialog.Dispose()
             End If
         End Try
     End Sub
