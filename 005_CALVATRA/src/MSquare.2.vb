@@ -280,12 +280,17 @@ Module MSquareStats
 
         Public Sub Calculate()
             ' With no samples max_index is -1, so the three arrays come out empty.
-            Dim max_index As Integer = SampleCount - 1
-            Dim wxvalues(max_index) As Double
-            Dim wyvalues(max_index) As Double
-            Dim zvalues(max_index) As Double
+            Dim max_index As Integer
+            Dim wxvalues() As Double
+            Dim wyvalues() As Double
+            Dim zvalues() As Double
             Dim i As Integer
             Dim smp As Sample
+            SyncLock mSSamples.SyncRoot
+            max_index = SampleCount - 1
+            ReDim wxvalues(max_index)
+            ReDim wyvalues(max_index)
+            ReDim zvalues(max_index)
             For i = 0 To max_index
                 ' GetByIndex walks values in key order, so index i lines up with the i-th key
                 ' copied below, keeping z and widths paired.
@@ -294,6 +299,7 @@ Module MSquareStats
                 wyvalues(i) = smp.wy
             Next
             mSSamples.Keys.CopyTo(zvalues, 0)
+            End SyncLock
             mZ = zvalues
             mWx = wxvalues
             mWy = wyvalues
@@ -320,12 +326,16 @@ Module MSquareStats
 
             Try
 
-                ' If the fit throws, the exception is logged when enabled and fitted stays
-                ' Nothing, while the outputs take whatever var holds at that point.
+                ' If the fit throws, the exception is logged when enabled, the outputs are set
+                ' to NaN and Nothing is returned.
                 fitted = mLSfit.NonLinearFit(z, w, var, Err, 1000)
             Catch ex As Exception
 
                 If LogErrors And LogExceptions Then LogExceptionToErrorLog(ex, Me, "MSquare 0")
+                wl = Double.NaN
+                thetal = Double.NaN
+                Zl = Double.NaN
+                Return Nothing
 
             End Try
 
