@@ -1081,7 +1081,7 @@ Friend Class CWAX2DGraph
                             If bSaveToCSV Then
                                 ' "g5" keeps five significant digits, so 0.0123456 is written as
                                 ' 0.012346.
-                                sw.Write(allAxes(ii, jj).ToString("g5") & mCsvSep)
+                                sw.Write(allAxes(ii, jj).ToString("g5", mCsvCulture) & mCsvSep)
                             Else
                                 ' The column widths are indexed by column, so fixed-width text
                                 ' relies on at most four columns.
@@ -1096,7 +1096,7 @@ Friend Class CWAX2DGraph
                         For ii = allAxes.GetLowerBound(0) To allAxes.GetUpperBound(0)
                             'value of x or y or major or minor
                             If bSaveToCSV Then
-                                sw.Write(allAxes(ii, jj).ToString("g5") & mCsvSep)
+                                sw.Write(allAxes(ii, jj).ToString("g5", mCsvCulture) & mCsvSep)
                             Else
                                 sw.Write(CompleteWithBlank(allAxes(ii, jj).ToString("g5"), colWidth(ii), True))
                             End If

@@ -1461,7 +1461,7 @@ Friend Class MSquare
                     If bSaveToCSV Then
                         ' "g5" keeps five significant digits, for example 123.456 becomes
                         ' "123.46".
-                        textOut.Write(values(x)(y).ToString("g5") & mCsvSep)
+                        textOut.Write(values(x)(y).ToString("g5", mCsvCulture) & mCsvSep)
                     Else
                         textOut.Write(Util.CompleteWithBlank(values(x)(y).ToString("g5"), ColumnLength(x), True))
                     End If
