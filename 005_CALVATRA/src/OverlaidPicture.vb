@@ -772,6 +772,7 @@ Friend Class OverlaidPicture
 		g.RotateTransform(CSng(ang))
 		g.DrawEllipse(penEllipse, ulx, uly, actualWidth, actualHeight)
 		g.ResetTransform()
+		penEllipse.Dispose()
 
 	End Sub
 
@@ -822,6 +823,7 @@ Friend Class OverlaidPicture
 		g.DrawLine(penAxes, theLine.P1, theLine.P2)
 
 		g.ResetTransform()
+		penAxes.Dispose()
 
 	End Sub
 
@@ -864,6 +866,7 @@ Friend Class OverlaidPicture
 			theLine.P2.X = CType(P.X - WXLarge, Integer)
 			theLine.P2.Y = CType(P.Y + WXLarge, Integer)
 			g.DrawLine(penBlack3Pxl, theLine.P1, theLine.P2)
+			penBlack3Pxl.Dispose()
 		End If
 
 	End Sub
@@ -908,6 +911,7 @@ Friend Class OverlaidPicture
 			theLine.P2.Y = CType(P.Y + WXLarge, Integer)
 
 			g.DrawLine(penBlack3Pxl, theLine.P1, theLine.P2)
+			penBlack3Pxl.Dispose()
 		End If
 
 	End Sub
@@ -937,6 +941,7 @@ Friend Class OverlaidPicture
 		Dim uly As Integer = CType(P.Y - actualHeight / 2, Integer)
 
 		g.DrawRectangle(penYellow1Pxl, ulx, uly, actualWidth, actualHeight)
+		penYellow1Pxl.Dispose()
 	End Sub
 
 	''' <param name="g"></param>
@@ -945,6 +950,7 @@ Friend Class OverlaidPicture
 		Dim penYellow1Pxl As New System.Drawing.Pen(Color.Yellow, 2)
 		' No stretch conversion is applied here.
 		g.DrawRectangle(penYellow1Pxl, rect)
+		penYellow1Pxl.Dispose()
 	End Sub
 
 	''' <param name="g"></param>
@@ -971,6 +977,7 @@ Friend Class OverlaidPicture
 		Dim drawFont As Font = New Font("Arial", fontSize)
 
 		If Not mbDistanceOn Then
+			drawFont.Dispose()
 			Return
 		End If
 
@@ -980,6 +987,7 @@ Friend Class OverlaidPicture
 				LogGotMutexToErrorLog("mDistancesMutex", True, Me, "DrawP2PDistances")
 			End If
 
+			drawFont.Dispose()
 			Return
 		End If
 
@@ -1006,6 +1014,7 @@ Friend Class OverlaidPicture
 				couple.P2.Y = distanceValue.P2.Y
 
 				g.DrawLine(tmpPen, couple.P1, couple.P2)
+				tmpPen.Dispose()
 
 				Dim drawBrush As New SolidBrush(distanceValue.Color)
 
@@ -1029,11 +1038,14 @@ Friend Class OverlaidPicture
 				End If
 
 				g.DrawString((item + 1).ToString(), drawFont, drawBrush, Xtextpos, Ytextpos)
+				drawBrush.Dispose()
 
 			Catch InvalidCastEx As InvalidCastException
         If LogErrors And LogExceptions Then
           LogExceptionToErrorLog(InvalidCastEx, Me, "DrawP2PDistances 1")
         End If
+				mDistancesMutex.ReleaseMutex()
+				drawFont.Dispose()
 				Return
 			Catch Ex As Exception
         If LogErrors And LogExceptions Then
@@ -1042,11 +1054,14 @@ Friend Class OverlaidPicture
         If ShowDialogOnError Then
           MessageBox.Show(Ex.Message)
         End If
+				mDistancesMutex.ReleaseMutex()
+				drawFont.Dispose()
 				Return
 			End Try
 		Next
 
 		mDistancesMutex.ReleaseMutex()
+		drawFont.Dispose()
 
 	End Sub
 
@@ -1072,6 +1087,7 @@ Friend Class OverlaidPicture
 		couple.P2 = mPreviewLinePoint2
 
 		g.DrawLine(thePen, couple.P1, couple.P2)
+		thePen.Dispose()
 
 	End Sub
 
