@@ -49,11 +49,14 @@ Module P2PDistance
             ' Waits at most 200 ms; on timeout the pair is not added and only an optional log
             ' entry records it.
             If mDistancesMutex.WaitOne(200, False) Then
-                mDistances.Add(nValue, CoupleInfo)
-                ' The counter rises only after Add returns, so it matches Count as long as every
-                ' call gets the mutex.
-                mnNextIndex += 1
-                mDistancesMutex.ReleaseMutex()
+                Try
+                    mDistances.Add(nValue, CoupleInfo)
+                    ' The counter rises only after Add returns, so it matches Count as long as every
+                    ' call gets the mutex.
+                    mnNextIndex += 1
+                Finally
+                    mDistancesMutex.ReleaseMutex()
+                End Try
             ElseIf LogErrors And LogMutexWaits Then
                 LogGotMutexToErrorLog("mDistancesMutex", True, Me, "AddCouple")
             End If
@@ -70,9 +73,12 @@ Module P2PDistance
         Friend Sub RemoveCouple(ByVal nValue As Integer)
             If mDistancesMutex.WaitOne(200, False) Then
                 ' nValue is a position in key order here, not the key passed to AddCouple.
-                mDistances.RemoveAt(nValue)
-                mnNextIndex -= 1
-                mDistancesMutex.ReleaseMutex()
+                Try
+                    mDistances.RemoveAt(nValue)
+                    mnNextIndex -= 1
+                Finally
+                    mDistancesMutex.ReleaseMutex()
+                End Try
             ElseIf LogErrors And LogMutexWaits Then
                 LogGotMutexToErrorLog("mDistancesMutex", True, Me, "RemoveCouple")
             End If
@@ -96,9 +102,12 @@ Module P2PDistance
             If mDistancesMutex.WaitOne(200, False) Then
                 ' On timeout the function reaches its end without a Return, so the caller gets
                 ' Nothing.
-                anObject = mDistances.GetByIndex(nValue)
-                myCouple = CType(anObject, FullCoupleInfo)
-                mDistancesMutex.ReleaseMutex()
+                Try
+                    anObject = mDistances.GetByIndex(nValue)
+                    myCouple = CType(anObject, FullCoupleInfo)
+                Finally
+                    mDistancesMutex.ReleaseMutex()
+                End Try
                 Return myCouple
             ElseIf LogErrors And LogMutexWaits Then
                 LogGotMutexToErrorLog("mDistancesMutex", True, Me, "GetCouple")
@@ -109,8 +118,11 @@ Module P2PDistance
         Friend Sub ReplaceCouple(ByVal nValue As Integer, ByVal CoupleInfo As FullCoupleInfo)
             If mDistancesMutex.WaitOne(200, False) Then
                 ' Replaces the value at that position and leaves its key unchanged.
-                mDistances.SetByIndex(nValue, CoupleInfo)
-                mDistancesMutex.ReleaseMutex()
+                Try
+                    mDistances.SetByIndex(nValue, CoupleInfo)
+                Finally
+                    mDistancesMutex.ReleaseMutex()
+                End Try
             ElseIf LogErrors And LogMutexWaits Then
                 LogGotMutexToErrorLog("mDistancesMutex", True, Me, "ReplaceCouple")
             End If
