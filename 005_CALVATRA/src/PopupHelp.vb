@@ -42,4 +42,8 @@ Partial Public Class PopupHelp
         Me.HelpLabel.Focus()
     End Sub
 
+    Private Sub IsoHelp_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Deactivate
+        Me.Close()
+    End Sub
+
 End Class
