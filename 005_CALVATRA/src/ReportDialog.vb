@@ -82,9 +82,10 @@ Public Class ReportDialog
     End Property
 
     Protected Overrides Sub OnLoad(ByVal e As EventArgs)
+        MyBase.OnLoad(e)
 
         ' Puts the cursor in the notes box so the operator can type a note at once.
-        NotesTextBox.Focus()
+        Me.ActiveControl = NotesTextBox
 
     End Sub
 
