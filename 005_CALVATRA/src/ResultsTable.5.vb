@@ -133,9 +133,11 @@ Partial Friend Class ResultsTable
     Private Sub TotalPowerClicked(ByVal sender As Object, ByVal e As EventArgs)
         'Total power selected update location of textbox and its value
         mTotalPowerTB.Location = mGrid(1, 2).Location
-        ' CDbl throws InvalidCastException when the cell text is empty or not a number in the
-        ' current culture, so a click before the first reading is shown will fail here.
-        mTotalPowerTB.Value = CDbl(mGrid(1, 2).Text)  'cells seem to be a string
+        ' The editor is not shown when the cell text is empty or not a number in the current
+        ' culture, such as before the first reading is shown.
+        Dim cellValue As Double
+        If Not Double.TryParse(mGrid(1, 2).Text, cellValue) Then Return  'cells seem to be a string
+        mTotalPowerTB.Value = cellValue
         mTotalPowerTB.Show()
         mTotalPowerTB.Focus()
     End Sub
