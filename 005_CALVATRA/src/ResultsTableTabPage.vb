@@ -458,7 +458,7 @@ Partial Friend Class ResultsTableTabPage
                 mBoss.Width = 480               ' make it large enough to fit all the beam parameters.
                 If Me.mBoss.MdiParent.DisplayRectangle.Right < (mBoss.Left + mBoss.Width) Then
                     Dim tmpX As Integer
-                    tmpX = mBoss.MdiParent.DisplayRectangle.Right + mBoss.MdiParent.Left
+                    tmpX = mBoss.MdiParent.DisplayRectangle.Right
 
                     ' Moves the window left by how far its new right edge overshoots tmpX. For
                     ' example, with Left 700, tmpX 1000: 700 + 480 − 1000 = 180, so Left becomes
