@@ -138,6 +138,7 @@ Partial Class TopHatFitTabPage
             Me.mBoss.TopHatPFData = TopHatPFDialog.TopHatPFData
             RaiseEvent SettingsChanged()
         End If
+        TopHatPFDialog.Dispose()
     End Sub
 
     ''' <summary>
