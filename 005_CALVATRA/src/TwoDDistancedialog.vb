@@ -167,6 +167,7 @@ Public Class TwoDDistanceDialog
             ColorPictureBox.BackColor = colorpalette.Color
             mParent.SetDistancesDlgColor(colorpalette.Color)
         End If
+        colorpalette.Dispose()
     End Sub
 
     Private Sub TwoDDistanceDialog_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseDown
