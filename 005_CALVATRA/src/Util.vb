@@ -519,10 +519,10 @@ Friend Module Util
         NewPos.Height = InitialPos.Height
 
         ' frm.MdiParent must not be Nothing, because its bounds are read directly.
-        FrameDim.Left = frm.MdiParent.Left
-        FrameDim.Top = frm.MdiParent.Top
-        FrameDim.Width = frm.MdiParent.Width
-        FrameDim.Height = frm.MdiParent.Height
+        FrameDim.Left = 0
+        FrameDim.Top = 0
+        FrameDim.Width = frm.MdiParent.ClientSize.Width
+        FrameDim.Height = frm.MdiParent.ClientSize.Height
 
         ' Each axis is checked on its own, e.g. parent Left 0 and Width 1000 with child Left 800
         ' and Width 300 gives 1100 > 1000, so only NewPos.Left becomes 0.
