@@ -72,6 +72,7 @@ namespace CALVATRA.Video
 				mAccumulator.Initialize();
 			}
 			mFrameCount = 0;
+			mPixelValid = false;
 		}
 
 		public unsafe void GatherFrame(SingleVideoFrame frame)
@@ -80,9 +81,9 @@ namespace CALVATRA.Video
 			int j, f, k, g, row;
 			
 			// A size change discards the earlier sums and restarts the count.
-			if(mAccumulator == null || mAccumulator.GetLength(0) != mHeight || mAccumulator.GetLength(1) != mWidth)
+			if(mAccumulator == null || mAccumulator.GetLength(0) != frame.Height || mAccumulator.GetLength(1) != frame.Width)
 			{
-				mAccumulator = new int[mHeight, mWidth];
+				mAccumulator = new int[frame.Height, frame.Width];
 				mAccumulator.Initialize();
 				mFrameCount = 0;
 			}
@@ -168,6 +169,7 @@ namespace CALVATRA.Video
 					}
 				}
 				mFrameCount++;
+				mPixelValid = false;
 			}
 		}
 
