@@ -458,6 +458,10 @@ namespace CALVATRA.Video
 							}
 							ZeroLevel = RawZeroLevel * 128.0;
 						}
+						else
+						{
+							return;
+						}
 					}
 				}
 				BackgroundSubtracted = true;
