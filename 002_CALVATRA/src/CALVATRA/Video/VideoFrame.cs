@@ -188,6 +188,7 @@ namespace CALVATRA.Video {
             // A stale entry keeps its Surface3D. Existing X, Y and Z arrays are reused when their
             // lengths already match, and replaced with zero-filled arrays only when the requested
             // size differs.
+            try {
             if ((surface.X == null) || (surface.X.GetLength(0) != width)) {
                 double[] xValues = new double[width];
                 xValues.Initialize();
@@ -288,10 +289,9 @@ namespace CALVATRA.Video {
                                         sum = pixels[pixelRow, col * colStep + binCol] + sum;
                                     }
                                 }
-                                // sum / binSize is integer division, so the average is truncated.
-                                // A 2x2 bin summing to 10 gives 2, not 2.5, before the zero level
-                                // is removed.
-                                surface.Z[col, row] = ((sum / binSize) - ZeroLevel) * scale;
+                                // The sum is converted to double before division, so a 2x2 bin
+                                // summing to 10 gives 2.5 before the zero level is removed.
+                                surface.Z[col, row] = (((double)sum / binSize) - ZeroLevel) * scale;
                             }
                         }
                     }
@@ -300,7 +300,9 @@ namespace CALVATRA.Video {
             // Marks the entry fresh and releases the writer lock taken inside the loop, unblocking
             // any readers that waited on this key.
             entry.Age = 0;
+            } finally {
             entry.Lock.ReleaseWriterLock();
+            }
             return surface;
         }
 
@@ -510,12 +512,15 @@ namespace CALVATRA.Video {
             }
             // The peak index comes from the separately cached PeakPosition. It is converted to mm,
             // with column mapping to X and row mapping to Y.
+            try {
             IPoint peak = PeakPosition;
             point.X = ColtoX(peak.I);
             point.Y = RowtoY(peak.J);
             entry.Data = point;
             entry.Age = 0;
+            } finally {
             entry.Lock.ReleaseWriterLock();
+            }
             if (axis == Axis.X) {
                 return point.X;
             } else if (axis == Axis.Y) {
@@ -876,13 +881,18 @@ namespace CALVATRA.Video {
         /// Resets all cached values.  Used externally after a frame of laser image data has been read.
         /// </summary>
         public void FinishWrite() {
-            // Clears the pixel, peak, centroid and background-subtracted flags. The surface and
-            // peak-location cache entries are not aged here; only CheckBackgroundSubtractionValid
-            // raises their Age.
+            // Clears the pixel, peak, centroid and background-subtracted flags, and raises the Age
+            // of every surface and peak-location cache entry.
             mPixelValid = false;
             mPeakPositionValid = false;
             mCentroidPositionValid = false;
             mBackgroundSubtracted = false;
+            lock (mDataCache.SyncRoot) {
+                for (int ix = 0; ix < mDataCache.Count; ix++) {
+                    DataStruct Item = (DataStruct)(mDataCache.GetByIndex(ix));
+                    Item.Age++;
+                }
+            }
         }
 
         /// <summary>
@@ -1004,9 +1014,11 @@ namespace CALVATRA.Video {
             // the subtracted flag, so ZeroLevel falls back to the raw level.
             int ix;
             if (mPixelValid && (mBackgroundSubtracted != mSubtractBackground)) {
-                for (ix = 0; ix < mDataCache.Count; ix++) {
-                    DataStruct Item = (DataStruct)(mDataCache.GetByIndex(ix));
-                    Item.Age++;
+                lock (mDataCache.SyncRoot) {
+                    for (ix = 0; ix < mDataCache.Count; ix++) {
+                        DataStruct Item = (DataStruct)(mDataCache.GetByIndex(ix));
+                        Item.Age++;
+                    }
                 }
                 mPixelValid = false;
                 mBackgroundSubtracted = false;
