@@ -402,8 +402,12 @@ namespace CALVATRA.Video
                     }
                 }
                 // Bitmap uses the unmanaged buffer directly with stride width*4 and does not copy
-                // it, so the buffer must stay allocated while the bitmap is in use.
-                return new Bitmap(width, height, width << 2, PixelFormat.Format32bppRgb, scan0);
+                // it, so a copy is returned and the buffer is freed afterwards.
+                Bitmap buffered = new Bitmap(width, height, width << 2, PixelFormat.Format32bppRgb, scan0);
+                Bitmap bar = new Bitmap(buffered);
+                buffered.Dispose();
+                Marshal.FreeHGlobal(scan0);
+                return bar;
             }
         }
         
