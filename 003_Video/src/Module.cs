@@ -59,7 +59,11 @@ internal partial class Module
     /// The returned char pointer is marshaled as an ANSI string.
     /// </summary>
     [DllImport("pgrflycapture.dll", EntryPoint = "flycaptureErrorToString", CharSet = CharSet.Ansi)]
-    public static extern string flycaptureErrorToString(int error);
+    private static extern IntPtr flycaptureErrorToStringNative(int error);
+    public static string flycaptureErrorToString(int error)
+    {
+        return Marshal.PtrToStringAnsi(flycaptureErrorToStringNative(error));
+    }
     [DllImport("pgrflycapture.dll")]
     [SuppressUnmanagedCodeSecurity]
     public static extern unsafe int flycaptureStartCustomImage(void* context, uint mode, uint left, uint top, uint width, uint height, float bandwidth, int format);

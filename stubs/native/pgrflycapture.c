@@ -62,10 +62,9 @@ typedef struct {
 /* The properties the camera has; only these index the tables. */
 static int present(int p) { return p == PROP_BRIGHTNESS || p == PROP_AUTO_EXPOSURE || p == PROP_SHUTTER || p == PROP_GAIN; }
 
-char *flycaptureErrorToString(int error)
+const char *flycaptureErrorToString(int error)
 {
-    /* the marshaller frees the returned text */
-    return strdup(error >= 0 && error <= ERR_NO_PROPERTY ? messages[error] : "Unknown error");
+    return error >= 0 && error <= ERR_NO_PROPERTY ? messages[error] : "Unknown error";
 }
 
 int flycaptureGetLibraryVersion(void) { return 108; }
