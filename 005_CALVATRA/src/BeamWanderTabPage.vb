@@ -406,6 +406,7 @@ Public Class BeamWanderTabPage
                 LogDisplayNameLabel.Text = ""
             End If
         End If
+        dlg.Dispose()
 
     End Sub
 
@@ -458,6 +459,7 @@ Public Class BeamWanderTabPage
             Me.LabelDistanceToLaser.Text = value.ToString("f2") + "mm"
             LogDataCheckBox.Checked = False
         End If
+        dlg.Dispose()
     End Sub
 
 End Class

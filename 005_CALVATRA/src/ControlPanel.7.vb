@@ -365,8 +365,10 @@ Partial Friend Class ControlPanel
 			If bNeedToRestart Then
 				ReportStart()
 			End If
+			ReportMht.Dispose()
 			Exit Sub
 		End If
+		ReportMht.Dispose()
         sSaveReport = New SaveFileDialog
 		' Only RF_TEXT_NUMBERS offers a .txt file. Every other format is saved as a single-file
 		' .mht web archive.
@@ -442,6 +444,7 @@ Partial Friend Class ControlPanel
         If bNeedToRestart Then
             ReportStart()
         End If
+        sSaveReport.Dispose()
 	End Sub
 	
     ''' <summary>

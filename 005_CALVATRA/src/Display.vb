@@ -375,6 +375,7 @@ Partial Friend Class Display
 
                 End Select
             End If
+            Dlg.Dispose()
         Catch ex As System.IO.IOException
             ' IO errors reach the user; any other error is only logged.
             If LogErrors And LogExceptions Then LogExceptionToErrorLog(ex, Me, "FileSave 0")

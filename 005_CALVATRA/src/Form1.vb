@@ -1617,6 +1617,7 @@ Friend Class Form1
             If aMasterAlignDialog.ShowDialog = DialogResult.OK Then
                 MasterAlignment = aMasterAlignDialog.Alignment
             End If
+            aMasterAlignDialog.Dispose()
         End If
     End Sub
 
@@ -1683,6 +1684,7 @@ Friend Class Form1
     Private Sub AboutMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles AboutMenuItem.Click
         Dim aboutBox As New AboutBox
         aboutBox.ShowDialog()
+        aboutBox.Dispose()
     End Sub
 
     ''' <summary>
@@ -1705,6 +1707,7 @@ Friend Class Form1
                 End If
             End If
         End If
+        optionsDLG.Dispose()
     End Sub
 
     ' 102704: Access BeamStarHelp from the top toolbar.

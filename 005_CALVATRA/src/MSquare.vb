@@ -1329,6 +1329,7 @@ Friend Class MSquare
                         SaveDataToTextFile(fileDlgSave.FileName, True)
                 End Select
             End If
+            fileDlgSave.Dispose()
         Catch excpIO As Global.System.IO.IOException
             If LogErrors And LogExceptions Then
                 LogExceptionToErrorLog(excpIO, Me, "FileSave 0")

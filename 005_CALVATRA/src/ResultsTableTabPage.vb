@@ -327,6 +327,7 @@ Partial Friend Class ResultsTableTabPage
                 LogDisplayNameLabel.Text = ""
             End If
         End If
+        dialog.Dispose()
     End Sub
 
     ''' <summary>
@@ -341,6 +342,7 @@ Partial Friend Class ResultsTableTabPage
         If dialog.ShowDialog = Windows.Forms.DialogResult.OK Then
             mBoss.NumericPFData = dialog.NumericPFData
         End If
+        dialog.Dispose()
     End Sub
 
     ''' <summary>

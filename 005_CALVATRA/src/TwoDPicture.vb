@@ -1659,6 +1659,7 @@ Friend Class TwoDPicture
                         Call Me.SavePixelDataToTextFile(savFileDialog.FileName, savFileDialog.FilterIndex - 6)
                 End Select
             End If
+            savFileDialog.Dispose()
         Catch ex As IO.IOException
             If LogErrors And LogExceptions Then
                 LogExceptionToErrorLog(ex, Me, "FileSave 0")
