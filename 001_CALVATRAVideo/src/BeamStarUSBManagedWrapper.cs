@@ -21,7 +21,11 @@ internal partial class Module
 	/// The native text returned here is marshalled into a managed string as ANSI.
 	/// </summary>
 	[DllImport("BeamStarUSBAPI.dll", EntryPoint = "bsusbcaptureErrorToString", CharSet = CharSet.Ansi)]
-	internal static extern string bsusbcaptureErrorToString(int error);
+	private static extern IntPtr bsusbcaptureErrorToStringNative(int error);
+	internal static string bsusbcaptureErrorToString(int error)
+	{
+		return Marshal.PtrToStringAnsi(bsusbcaptureErrorToStringNative(error));
+	}
 
 	/// <summary>
 	/// SuppressUnmanagedCodeSecurity on this and the following imports skips the runtime's security

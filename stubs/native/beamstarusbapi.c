@@ -7,7 +7,6 @@
  * source is attached), and bsusbcaptureStartCustomImage back into free-running capture.
  */
 #include <stdlib.h>
-#include <string.h>
 #include <math.h>
 #include <time.h>
 #include "standin_image.h"
@@ -60,7 +59,7 @@ int _DllMainCRTStartup(void *h, unsigned int reason, void *reserved) { (void)h; 
 const char *bt(int error) { return error >= 0 && error <= ERR_IMAGE ? messages[error] : "Unknown error"; }
 
 /* the marshaller frees the returned text */
-char *bsusbcaptureErrorToString(int error) { return strdup(bt(error)); }
+const char *bsusbcaptureErrorToString(int error) { return bt(error); }
 
 int bsusbcaptureGetLibraryVersion(void) { return 100; }
 
