@@ -144,8 +144,8 @@ Public Class AutomationTests
         End Try
     End Sub
 
-    ' J-54: with the numeric display closed the client answers NumericDisplayNotOpen (302); the display is then
-    ' added again as the Add dialog does, where it was.
+    ' J-54: with the numeric display closed the client answers NumericDisplayNotOpen (302), also one built
+    ' while it is closed; the display is then added again as the Add dialog does, where it was.
     <Fact>
     Public Sub ReportsNumericDisplayNotOpen()
         Dim client As New CALVATRAClientHLL()
@@ -157,6 +157,7 @@ Public Class AutomationTests
         Try
             Dim value As Double
             Assert.Equal(302, client.GetCentroidLocationX(value))
+            Assert.Equal(302, New CALVATRAClientHLL().GetCentroidLocationX(value))
         Finally
             lo.InvokeMethod(panel, "AddDlg_AddResultsTable", Nothing)
             lo.SetProperty(mProgram.Child("Numerical Values 1"), "Bounds", bounds)
