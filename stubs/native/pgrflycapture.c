@@ -1,6 +1,6 @@
 /*
  * Stands in for pgrflycapture.dll, the FireWire camera's capture library, as imported by
- * 003_Video/src/Module.cs and Module.2.cs. One camera with a fixed serial number is on the bus;
+ * 003_Video/src/Module.cs and Module.Capture.cs. One camera with a fixed serial number is on the bus;
  * its frames come from standin_image.c. Video modes 5/6 are a 640x480 window and 8/9 the full
  * 1024x768 sensor, the first of each pair 8-bit and the second 10 bits in 16-bit words; frame
  * rates 0..4 are 1.875, 3.75, 7.5, 15 and 30 frames per second. Camera registers hold what was
