@@ -1,5 +1,5 @@
 ' Stands in for CWWrapper.CWStat / CWStatClass, the National Instruments Measurement Studio
-' analysis object whose non-linear fit part 005 uses for the M-squared caustic (MSquare.2.vb).
+' analysis object whose non-linear fit part 005 uses for the M-squared caustic (MSquareStats.vb).
 ' NonLinearFit is a Levenberg-Marquardt least-squares fit that evaluates the model through the
 ' NonLinearFitModelProcedure event; Math.NET Numerics solves its normal equations.
 Namespace CWWrapper
