@@ -59,7 +59,7 @@ public class CameraTests
             }
     }
 
-    // J-06: the BeamStar USB camera, found and opened as the panel does, streams the image's pixels.
+    // The BeamStar USB camera, found and opened as the panel does, streams the image's pixels.
     [Fact]
     public void LiveVideoDeliversThePgmPixels()
     {
@@ -82,7 +82,7 @@ public class CameraTests
         }
     }
 
-    // J-12: the BC101's 10-bit format delivers 16-bit pixels.
+    // The BC101's 10-bit format delivers 16-bit pixels.
     [Fact]
     public void TenBitFormatDeliversSixteenBitPixels()
     {
@@ -108,7 +108,7 @@ public class CameraTests
         }
     }
 
-    // J-06 (error path): a grab that fails (no image file) delivers nothing; the stream is restarted
+    // Error path: a grab that fails (no image file) delivers nothing; the stream is restarted
     // after a run of failures and frames come once the image is there.
     [Fact]
     public void FailedGrabsDeliverNothingUntilTheImageReturns()

@@ -25,7 +25,7 @@ public unsafe class Core002Tests
         return frame;
     }
 
-    // J-14: the raw maximum behind automatic exposure leaves out row padding.
+    // The raw maximum behind automatic exposure leaves out row padding.
     [Fact]
     public void RawPixelMaxValueSkipsRowPadding()
     {
@@ -34,7 +34,7 @@ public unsafe class Core002Tests
             Assert.Equal(9, Frame8(p, 3, 2, 4, 1).GetRawPixelMaxValue());
     }
 
-    // J-17: block averaging.
+    // Block averaging.
     [Fact]
     public void BlockAverageIsTheMeanOfTheGatheredFrames()
     {
@@ -65,7 +65,7 @@ public unsafe class Core002Tests
         source.AveragingMethod = AveragingMethods.NoAveraging;
     }
 
-    // J-17: SNR measurement.
+    // SNR measurement.
     [Fact]
     public void SnrAndFixedPatternNoiseOfKnownFrames()
     {
@@ -99,7 +99,7 @@ public unsafe class Core002Tests
     static strcHeaderInfo Header() =>
         new strcHeaderInfo { strTitle = "Performance Report", strCameraType = "BC101", strVersion = "BeamStar 3.05" };
 
-    // J-39: the text report.
+    // The text report.
     [Fact]
     public void TextReportHoldsHeaderAndSections()
     {
@@ -118,7 +118,7 @@ public unsafe class Core002Tests
         File.Delete(file);
     }
 
-    // J-39: the HTML report packed as MHT.
+    // The HTML report packed as MHT.
     [Fact]
     public void MhtReportPacksThePageAndItsImage()
     {

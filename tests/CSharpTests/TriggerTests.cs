@@ -5,7 +5,7 @@ using CALVATRA;
 using CALVATRA.Video;
 using Xunit;
 
-// J-13: the camera panel clears its External Trigger box whenever the camera raises
+// The camera panel clears its External Trigger box whenever the camera raises
 // ExternalTriggerSwitchedTo, so the driver raises it only when the trigger goes off.
 public class TriggerTests
 {

@@ -32,7 +32,7 @@ public class VideoFrameTests
         };
     }
 
-    // J-24: centroid, 4-sigma, ellipse widths, azimuth and ellipticity.
+    // Centroid, 4-sigma, ellipse widths, azimuth and ellipticity.
     [Fact]
     public void MomentsOfARotatedEllipticalSpot()
     {
@@ -47,7 +47,7 @@ public class VideoFrameTests
         Near(2.0, f.GetEllipticity(AxisAligned.MajorMinor, 0), 0.005);
     }
 
-    // J-24/J-28: percent-of-peak and knife-edge widths, peak location and the 1D Gaussian fit.
+    // Percent-of-peak and knife-edge widths, peak location and the 1D Gaussian fit.
     [Fact]
     public void WidthsAndGaussianFitOfARoundSpot()
     {
@@ -66,7 +66,7 @@ public class VideoFrameTests
         Assert.Equal(3, fit.dExpProfile.GetLength(0));
     }
 
-    // J-22/J-25: the threshold and region of total power, scaled by the power calibration.
+    // The threshold and region of total power, scaled by the power calibration.
     [Fact]
     public void PowerThresholdAndRegion()
     {
@@ -83,7 +83,7 @@ public class VideoFrameTests
         Near(3 * power, f.GetTotalPower(0.007, -2, 2, 0.1, -2), 1e-9 * power);
     }
 
-    // J-24: the 2D top hat the results table shows.
+    // The 2D top hat the results table shows.
     [Fact]
     public void TopHatOfAFlatDisc()
     {

@@ -1,5 +1,5 @@
 ''' <summary>
-''' The client library (part 004) against the started program's automation server (J-47 to J-57), on loopback.
+''' The client library (part 004) against the started program's automation server, on loopback.
 ''' Positions are in mm from the frame centre, x to the right and y up.
 ''' </summary>
 <Collection("Program")>
@@ -18,7 +18,7 @@ Public Class AutomationTests
         Return client
     End Function
 
-    ' J-49/J-50/J-54: the centroid and 4-sigma width read through the client match the spot of the test image.
+    ' The centroid and 4-sigma width read through the client match the spot of the test image.
     <Fact>
     Public Sub ReadsCentroidAndFourSigmaOfTheSpot()
         Dim client As CALVATRAClientHLL = ConnectedClient()
@@ -33,7 +33,7 @@ Public Class AutomationTests
         Assert.InRange(client.FourSigmaY, width * 0.97, width * 1.03)
     End Sub
 
-    ' J-51: the automation Gaussian fit finds the 1/e^2 radius w = 2 sigma of the spot.
+    ' The automation Gaussian fit finds the 1/e^2 radius w = 2 sigma of the spot.
     <Fact>
     Public Sub GaussianFitFindsTheSpotRadius()
         Dim client As CALVATRAClientHLL = ConnectedClient()
@@ -41,7 +41,7 @@ Public Class AutomationTests
         Assert.InRange(client.GaussGetReadout(0), w * 0.98, w * 1.02)
     End Sub
 
-    ' J-55: the region of interest set through the client reads back from the camera panel; the old one is put back.
+    ' The region of interest set through the client reads back from the camera panel; the old one is put back.
     <Fact>
     Public Sub SetsAndReadsBackTheRegionOfInterest()
         Dim client As New CALVATRAClientHLL()
@@ -64,7 +64,7 @@ Public Class AutomationTests
         End Try
     End Sub
 
-    ' J-50: a locked frame keeps its number while the camera streams; unlocked, the number moves on.
+    ' A locked frame keeps its number while the camera streams; unlocked, the number moves on.
     <Fact>
     Public Sub LockedFrameKeepsItsNumberUntilUnlocked()
         Dim client As CALVATRAClientHLL = ConnectedClient()
@@ -81,7 +81,7 @@ Public Class AutomationTests
         Assert.NotEqual(locked, client.GetFrameNumber())
     End Sub
 
-    ' J-48: a subscribed client hears once for each frame the numeric display shows, with the rows
+    ' A subscribed client hears once for each frame the numeric display shows, with the rows
     ' the table shows: the frame number, and the spot's centroid and 4-sigma width among them.
     <Fact>
     Public Sub SubscriberHearsTheResultsOfEachFrame()
@@ -105,7 +105,7 @@ Public Class AutomationTests
         Assert.InRange(cell("4 Sigma", 2), 0.96 * 4 * RunningProgram.SpotSigma * RunningProgram.PixelMM, 1.01 * 4 * RunningProgram.SpotSigma * RunningProgram.PixelMM)
     End Sub
 
-    ' J-53: the shutter, video format and frame rate set through the client reach the camera panel; a
+    ' The shutter, video format and frame rate set through the client reach the camera panel; a
     ' frame rate that is not in the list leaves the selected one, as on Windows.
     <Fact>
     Public Sub SetsCameraFormatAndExposure()
@@ -129,7 +129,7 @@ Public Class AutomationTests
         End Try
     End Sub
 
-    ' J-57: HideApp hides the main window and ShowApp brings it back.
+    ' HideApp hides the main window and ShowApp brings it back.
     <Fact>
     Public Sub ShowAppBringsBackTheHiddenWindow()
         Dim client As New CALVATRAClientHLL()
@@ -144,7 +144,7 @@ Public Class AutomationTests
         End Try
     End Sub
 
-    ' J-54: with the numeric display closed the client answers NumericDisplayNotOpen (302), also one built
+    ' With the numeric display closed the client answers NumericDisplayNotOpen (302), also one built
     ' while it is closed; the display is then added again as the Add dialog does, where it was.
     <Fact>
     Public Sub ReportsNumericDisplayNotOpen()

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Camera drivers and trigger on the started program (issue 13): Tools > Refresh Camera Drivers and the
+''' Camera drivers and trigger on the started program: Tools > Refresh Camera Drivers and the
 ''' BeamStar USB camera's external trigger.
 ''' </summary>
 <Collection("Program")>
@@ -12,7 +12,7 @@ Public Class CameraDriverTests
         c = program.Client
     End Sub
 
-    ' J-05: with the camera closed, Refresh Camera Drivers checks the BC10x driver, says it could not
+    ' With the camera closed, Refresh Camera Drivers checks the BC10x driver, says it could not
     ' install it (no BC101 library here), and opens the camera again.
     <Fact>
     Public Sub RefreshCameraDriversReopensTheCamera()
@@ -27,7 +27,7 @@ Public Class CameraDriverTests
         mProgram.WaitFrames(2)
     End Sub
 
-    ' J-13: ticking External Trigger on the camera panel stops the frames (no trigger comes); unticking resumes them.
+    ' Ticking External Trigger on the camera panel stops the frames (no trigger comes); unticking resumes them.
     <Fact>
     Public Sub ExternalTriggerStopsAndResumesFrames()
         Dim box As Object = c.GetProperty(mProgram.Panel(), "ExternalTriggerCheckBox")

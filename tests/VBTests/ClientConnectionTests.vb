@@ -1,5 +1,5 @@
 Public Class ClientConnectionTests
-    ' J-49: with no program listening on the automation port the client is built unconnected.
+    ' With no program listening on the automation port the client is built unconnected.
     <Fact>
     Public Sub ClientWithoutServerIsBuiltUnconnected()
         Dim client As New CALVATRAClientHLL()

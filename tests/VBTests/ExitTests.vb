@@ -1,10 +1,10 @@
 ''' <summary>
-''' Ending the program (J-02, J-57). Each test starts a program of its own, as the shared one of the
+''' Ending the program. Each test starts a program of its own, as the shared one of the
 ''' "Program" collection must live on; test classes outside that collection run one at a time after or
 ''' before it (xunit.runner.json), so two programs never hold the automation port together.
 ''' </summary>
 Public Class ExitTests
-    ' J-02: File > Exit closes the camera, saving its settings to Init\Settings62001.ooi, writes the
+    ' File > Exit closes the camera, saving its settings to Init\Settings62001.ooi, writes the
     ' options to the registry (the master alignment as set before) and ends the program.
     <Fact>
     Public Sub FileExitSavesTheSettingsAndEnds()
@@ -25,7 +25,7 @@ Public Class ExitTests
         End Using
     End Sub
 
-    ' J-57: CloseApp through the client library ends the program.
+    ' CloseApp through the client library ends the program.
     <Fact>
     Public Sub ClientCloseAppEndsTheProgram()
         Using program As New RunningProgram

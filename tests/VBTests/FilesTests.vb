@@ -12,7 +12,7 @@ Public Class FilesTests
         c = program.Client
     End Sub
 
-    ' J-08: after Stop the buffered frames play back: Next steps one frame, Play runs to the newest.
+    ' After Stop the buffered frames play back: Next steps one frame, Play runs to the newest.
     <Fact>
     Public Sub StoppedBufferPlaysBack()
         Dim p As Object = mProgram.Panel()
@@ -37,7 +37,7 @@ Public Class FilesTests
         End Try
     End Sub
 
-    ' J-11: the settings file holds the header, the camera's serial number and one block per display.
+    ' The settings file holds the header, the camera's serial number and one block per display.
     <Fact>
     Public Sub SavesSettingsWithSerialAndDisplays()
         Dim name As String = IO.Path.Combine(mProgram.Folder, "saved.ooi")
@@ -48,7 +48,7 @@ Public Class FilesTests
         Assert.Contains("   Type=CALVATRA.ResultsTable", lines)
     End Sub
 
-    ' J-10: opening the camera with a settings file applies its values and re-creates its displays.
+    ' Opening the camera with a settings file applies its values and re-creates its displays.
     <Fact>
     Public Sub OpensCameraWithSettingsFile()
         Dim main As Object = mProgram.MainForm()
@@ -76,7 +76,7 @@ Public Class FilesTests
         mProgram.OpenCamera(settings)
     End Sub
 
-    ' J-39: the report's pictures, the Camera Format tab and a display with its tab, are written as
+    ' The report's pictures, the Camera Format tab and a display with its tab, are written as
     ' PNG files into the report's folder, named as the program builds it (with backslashes).
     <Fact>
     Public Sub ReportPicturesAreWritten()
@@ -92,7 +92,7 @@ Public Class FilesTests
         Next
     End Sub
 
-    ' J-40: Save on the 2D display writes the picture named in its save dialog (typed as a user does)
+    ' Save on the 2D display writes the picture named in its save dialog (typed as a user does)
     ' into the results folder, which the next save starts in.
     <Fact>
     Public Sub SaveDialogWritesThePictureAndKeepsItsFolder()
@@ -104,7 +104,7 @@ Public Class FilesTests
         Next
     End Sub
 
-    ' J-40: the 2D display saves its picture, and its full frame as pixel values peaking on the spot.
+    ' The 2D display saves its picture, and its full frame as pixel values peaking on the spot.
     <Fact>
     Public Sub SavesTwoDPictureAndPixelData()
         Dim display As Object = mProgram.Child("2D Display 1")

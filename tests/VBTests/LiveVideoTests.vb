@@ -1,5 +1,5 @@
 ''' <summary>
-''' Live video from the stand-in camera (issue 7): frames reach the displays, start/stop, camera format,
+''' Live video from the stand-in camera: frames reach the displays, start/stop, camera format,
 ''' exposure, optical scaling, reference subtraction, averaging, the tabs and the 2D display.
 ''' </summary>
 <Collection("Program")>
@@ -31,7 +31,7 @@ Public Class LiveVideoTests
         c.InvokeMethod(button, "OnClick", EventArgs.Empty)
     End Sub
 
-    ' J-06: frames flow into the numeric table with the spot's centroid; Stop halts them and Start resumes.
+    ' Frames flow into the numeric table with the spot's centroid; Stop halts them and Start resumes.
     <Fact>
     Public Sub StopHaltsAndStartResumesTheStream()
         Assert.Equal(CentroidX, Results("mAutomCentroidLocationX"), 3)
@@ -43,7 +43,7 @@ Public Class LiveVideoTests
         Assert.True(mProgram.FrameNumber() > stopped)
     End Sub
 
-    ' J-12: a smaller video format delivers frames of its size, still showing the spot in place.
+    ' A smaller video format delivers frames of its size, still showing the spot in place.
     <Fact>
     Public Sub SmallerFormatDeliversSmallerFrames()
         Dim combo As Object = c.GetProperty(mProgram.Panel(), "VideoFormatComboBox")
@@ -59,7 +59,7 @@ Public Class LiveVideoTests
         End Try
     End Sub
 
-    ' J-14: a typed gain goes to the camera and comes back; the power density scales by 10^(-dB/20).
+    ' A typed gain goes to the camera and comes back; the power density scales by 10^(-dB/20).
     <Fact>
     Public Sub GainRoundTripsThroughTheCamera()
         Dim before As Double = Results("mAutomPeakPowerDensity")
@@ -72,7 +72,7 @@ Public Class LiveVideoTests
         End Try
     End Sub
 
-    ' J-15: an enlarged beam (factor 2) halves the distances measured on the sensor.
+    ' An enlarged beam (factor 2) halves the distances measured on the sensor.
     <Fact>
     Public Sub OpticalScalingDividesDistances()
         Enter("ScalingFactorDoubleTextBox", "2")
@@ -83,7 +83,7 @@ Public Class LiveVideoTests
         End Try
     End Sub
 
-    ' J-16: a reference taken of the beam itself, once subtracted, leaves no power; unticking restores it.
+    ' A reference taken of the beam itself, once subtracted, leaves no power; unticking restores it.
     <Fact>
     Public Sub SubtractedReferenceRemovesTheBeam()
         Dim p As Object = mProgram.Panel()
@@ -100,7 +100,7 @@ Public Class LiveVideoTests
         Assert.Equal(power, Results("mAutomTotalPower"), 0)
     End Sub
 
-    ' J-17: with averaging on, the displays get one frame per block of 25 camera frames, of the same beam.
+    ' With averaging on, the displays get one frame per block of 25 camera frames, of the same beam.
     <Fact>
     Public Sub AveragingShowsOneFramePerBlock()
         Dim p As Object = mProgram.Panel()
@@ -122,7 +122,7 @@ Public Class LiveVideoTests
         End Try
     End Sub
 
-    ' J-04: a tab hidden with its "Hide Me" button comes back through the Add dialog's button.
+    ' A tab hidden with its "Hide Me" button comes back through the Add dialog's button.
     <Fact>
     Public Sub HiddenTabComesBackThroughAdd()
         Dim p As Object = mProgram.Panel()
@@ -133,7 +133,7 @@ Public Class LiveVideoTests
         Assert.NotNull(c.GetProperty(page, "Parent"))
     End Sub
 
-    ' J-04: after one of its buttons has ended the Add dialog, the main window takes clicks again: the
+    ' After one of its buttons has ended the Add dialog, the main window takes clicks again: the
     ' toolbar's Stop button, clicked with the mouse, stops the frames.
     <Fact>
     Public Sub MainWindowTakesClicksAfterTheAddDialog()
@@ -154,7 +154,7 @@ Public Class LiveVideoTests
         End Try
     End Sub
 
-    ' J-04: each "Hide Me" button hides its tab while that tab is the selected last one and holds the
+    ' Each "Hide Me" button hides its tab while that tab is the selected last one and holds the
     ' focus, and the program goes on showing frames.
     <Theory>
     <InlineData("VideoTabPage", "VideoTabHideButton", "ShowVideoControl")>
@@ -170,7 +170,7 @@ Public Class LiveVideoTests
         mProgram.WaitFrames(2)
     End Sub
 
-    ' J-20: the 2D display's picture is lit at the spot and dark in the corner.
+    ' The 2D display's picture is lit at the spot and dark in the corner.
     <Fact>
     Public Sub TwoDDisplayShowsTheSpot()
         mProgram.WaitFrames(1)

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Displays and measurements (J-19, J-21 to J-30) on the running program's live spot image. The
+''' Displays and measurements on the running program's live spot image. The
 ''' stand-in sensor is 1280 x 960 pixels; positions are in mm from the frame centre, Y upward.
 ''' </summary>
 <Collection("Program")>
@@ -42,7 +42,7 @@ Public Class MeasurementTests
         Throw New Xunit.Sdk.XunitException("No row " & caption)
     End Function
 
-    ' J-24: the numeric table shows the spot's centroid and 4-sigma widths.
+    ' The numeric table shows the spot's centroid and 4-sigma widths.
     <Fact>
     Public Sub NumericTableShowsCentroidAndFourSigmaOfTheSpot()
         mProgram.WaitFrames(1)
@@ -54,7 +54,7 @@ Public Class MeasurementTests
         Assert.InRange(width(1), 0.96 * FourSigma, 1.01 * FourSigma)
     End Sub
 
-    ' J-22: a 0.5 mm square on the spot holds erf(37 / 40 / Sqrt(2))^2, about 43 %, of its power.
+    ' A 0.5 mm square on the spot holds erf(37 / 40 / Sqrt(2))^2, about 43 %, of its power.
     <Fact>
     Public Sub RegionOfInterestLimitsTheMeasurement()
         Dim cp As Object = mProgram.Panel()
@@ -76,7 +76,7 @@ Public Class MeasurementTests
         Assert.InRange(Row("Total Power")(0) / full, 0.99, 1.01)
     End Sub
 
-    ' J-25: typing the known power into the table rescales total power and power density alike.
+    ' Typing the known power into the table rescales total power and power density alike.
     <Fact>
     Public Sub CalibrationRescalesTotalPower()
         Dim before As Double = Row("Total Power")(0), density As Double = Row("Peak Power Density")(0)
@@ -92,7 +92,7 @@ Public Class MeasurementTests
         End Try
     End Sub
 
-    ' J-26: Start Log then Stop writes the three header lines and a row per frame.
+    ' Start Log then Stop writes the three header lines and a row per frame.
     <Fact>
     Public Sub LoggingWritesCsvRows()
         Dim rt As Object = Display("Numerical Values 1")
@@ -116,7 +116,7 @@ Public Class MeasurementTests
         Next
     End Sub
 
-    ' J-26: a new log never overwrites the last one; it takes the next free number.
+    ' A new log never overwrites the last one; it takes the next free number.
     <Fact>
     Public Sub SecondLogTakesTheNextNumber()
         Dim rt As Object = Display("Numerical Values 1")
@@ -132,7 +132,7 @@ Public Class MeasurementTests
         Assert.True(IO.File.ReadAllLines(names(0)).Length > 3)
     End Sub
 
-    ' J-19: the Add dialog's event opens a numbered window and registers it; closing removes it.
+    ' The Add dialog's event opens a numbered window and registers it; closing removes it.
     <Fact>
     Public Sub AddDialogOpensANumberedDisplay()
         Invoke(mProgram.Panel(), "AddDlg_AddTopHatFit")
@@ -147,7 +147,7 @@ Public Class MeasurementTests
         Assert.Null(Display("1D Top Hat Fit 1"))
     End Sub
 
-    ' J-28: the fitted 1/e^2 radius w of the spot is 2 sigma.
+    ' The fitted 1/e^2 radius w of the spot is 2 sigma.
     <Fact>
     Public Sub GaussianFitWidthMatchesTheSpot()
         Invoke(mProgram.Panel(), "AddDlg_AddGaussianFit")
@@ -162,7 +162,7 @@ Public Class MeasurementTests
         End Try
     End Sub
 
-    ' J-29: between graph cursors 0.3 mm either side of the spot, as a saved layout places them, the
+    ' Between graph cursors 0.3 mm either side of the spot, as a saved layout places them, the
     ' top-hat readouts give the window width and the Gaussian's Max/Min, Exp(0.3^2 / (2 sigma^2)).
     <Fact>
     Public Sub TopHatFitReadsBetweenItsCursors()
@@ -187,7 +187,7 @@ Public Class MeasurementTests
         End Try
     End Sub
 
-    ' J-29: a cursor left outside the profile (a layout saved on a wider frame) is pulled back to
+    ' A cursor left outside the profile (a layout saved on a wider frame) is pulled back to
     ' the profile's first point, so the window runs from the frame's left edge.
     <Fact>
     Public Sub TopHatCursorOutsideTheProfileIsClamped()
@@ -208,7 +208,7 @@ Public Class MeasurementTests
         End Try
     End Sub
 
-    ' J-27: the horizontal line profile peaks at the spot's column.
+    ' The horizontal line profile peaks at the spot's column.
     <Fact>
     Public Sub ProfileGraphPeaksAtTheSpot()
         mProgram.WaitFrames(1)
@@ -220,7 +220,7 @@ Public Class MeasurementTests
         Assert.InRange(data(0, best), X0 - 3 * RunningProgram.PixelMM, X0 + 3 * RunningProgram.PixelMM)
     End Sub
 
-    ' J-30: the 3D surface (80 x 60 cells of 16 pixels) peaks in the cell holding the spot.
+    ' The 3D surface (80 x 60 cells of 16 pixels) peaks in the cell holding the spot.
     <Fact>
     Public Sub SurfacePeaksAtTheSpot()
         mProgram.WaitFrames(1)
@@ -236,7 +236,7 @@ Public Class MeasurementTests
         Assert.InRange(surface.Y(bj), Y0 - cell, Y0 + cell)
     End Sub
 
-    ' J-21: aligning the cursors to the centroid moves the shared cursor there, and the profile
+    ' Aligning the cursors to the centroid moves the shared cursor there, and the profile
     ' graphs aligned to the cursors pass through it.
     <Fact>
     Public Sub CursorsAlignToTheCentroid()
@@ -252,7 +252,7 @@ Public Class MeasurementTests
         End Try
     End Sub
 
-    ' J-23: two right clicks on one picture row give a line with no Y distance; closing the
+    ' Two right clicks on one picture row give a line with no Y distance; closing the
     ' dialog removes it.
     <Fact>
     Public Sub TwoRightClicksMeasureADistance()

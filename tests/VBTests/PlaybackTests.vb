@@ -1,5 +1,5 @@
 ''' <summary>
-''' The recorded buffer (J-09, J-07): saved through the Video tab's Save button and reopened through
+''' The recorded buffer: saved through the Video tab's Save button and reopened through
 ''' Source > Open > File, the path typed into each file dialog as a user does.
 ''' </summary>
 <Collection("Program")>
@@ -17,7 +17,7 @@ Public Class PlaybackTests
         Return {CInt(c.GetProperty(c.GetProperty(p, "FirstFrameLabel"), "Text")), CInt(c.GetProperty(c.GetProperty(p, "LastFrameLabel"), "Text"))}
     End Function
 
-    ' J-09/J-07: the stopped camera's buffer, saved and opened again, comes back as a file with the
+    ' The stopped camera's buffer, saved and opened again, comes back as a file with the
     ' same first and last frames, the first with its time stamp. The camera is opened again after.
     <Fact>
     Public Sub SavedBufferReopensWithTheSameFrames()

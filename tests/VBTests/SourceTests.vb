@@ -1,5 +1,5 @@
 ''' <summary>
-''' Closing the source (J-03) and the master alignment through the client library (J-56), on the started program.
+''' Closing the source and the master alignment through the client library, on the started program.
 ''' </summary>
 <Collection("Program")>
 Public Class SourceTests
@@ -11,7 +11,7 @@ Public Class SourceTests
         c = program.Client
     End Sub
 
-    ' J-03: Source > Close closes the camera panel with its displays and disables Close; the camera is opened again after.
+    ' Source > Close closes the camera panel with its displays and disables Close; the camera is opened again after.
     <Fact>
     Public Sub SourceCloseClosesTheCamera()
         Dim main As Object = mProgram.MainForm()
@@ -27,7 +27,7 @@ Public Class SourceTests
         End Try
     End Sub
 
-    ' J-56: the master alignment set through the client library reads back and reaches the main window.
+    ' The master alignment set through the client library reads back and reaches the main window.
     <Fact>
     Public Sub ClientSetsTheMasterAlignment()
         Dim client As New CALVATRAClientHLL()

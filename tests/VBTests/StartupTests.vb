@@ -5,7 +5,7 @@ Public Class StartupTests
         mProgram = program
     End Sub
 
-    ' J-01/J-06/J-47: the program starts, opens the default camera with its default displays and hosts the automation server.
+    ' The program starts, opens the default camera with its default displays and hosts the automation server.
     <Fact>
     Public Sub StartsWithTheDefaultCameraAndDisplays()
         Assert.NotNull(mProgram.Panel())

@@ -1,5 +1,5 @@
 Public Class MSquareFitTests
-    ' J-33: widths on a caustic of known waist (0.5 mm), full divergence (2 mrad) and waist position
+    ' Widths on a caustic of known waist (0.5 mm), full divergence (2 mrad) and waist position
     ' (600 mm) come back from MSquareStats.MSquare.Calculate, and M² = pi W theta / (4 lambda).
     <Fact>
     Public Sub CalculateRecoversTheCausticItWasGiven()
@@ -44,7 +44,7 @@ Public Class ToolsProgramTests
         Return c.GetProperty(label, "Text")
     End Function
 
-    ' J-31: the beam wander window tracks the spot's centroid.
+    ' The beam wander window tracks the spot's centroid.
     <Fact>
     Public Sub BeamWanderShowsTheSpotCentroid()
         Dim bw As Object = Launch("LaunchBeamWander", "Beam Wander 1")
@@ -55,7 +55,7 @@ Public Class ToolsProgramTests
         End Try
     End Sub
 
-    ' J-32: the Log check box writes WL<serial>_0001.csv with the samples and ends it with "Log Ended".
+    ' The Log check box writes WL<serial>_0001.csv with the samples and ends it with "Log Ended".
     <Fact>
     Public Sub BeamWanderLogWritesSamplesAndEnds()
         Dim bw As Object = Launch("LaunchBeamWander", "Beam Wander 1")
@@ -74,7 +74,7 @@ Public Class ToolsProgramTests
         Assert.EndsWith(",Log Ended", lines(lines.Length - 1))
     End Sub
 
-    ' J-32: a log period holding the one sample taken since the log started (rate 30 s) is summarised
+    ' A log period holding the one sample taken since the log started (rate 30 s) is summarised
     ' with values when Clear ends it, not as "Empty Data".
     <Fact>
     Public Sub BeamWanderSummarisesAOneRowPeriod()
@@ -96,7 +96,7 @@ Public Class ToolsProgramTests
         Assert.DoesNotContain("Empty Data", summary)
     End Sub
 
-    ' J-34: the double peak window measures both beams of the frame (here the one spot twice).
+    ' The double peak window measures both beams of the frame (here the one spot twice).
     <Fact>
     Public Sub DoublePeakMeasuresTheBeams()
         Dim dp As Object = Launch("LaunchDoublepeak", "Double Peak")
@@ -107,7 +107,7 @@ Public Class ToolsProgramTests
         End Try
     End Sub
 
-    ' J-43: master alignment to the beam axis reaches the open results table, and back.
+    ' Master alignment to the beam axis reaches the open results table, and back.
     <Fact>
     Public Sub MasterAlignmentReachesTheResultsTable()
         Dim label As Object = c.GetField(c.GetField(mProgram.Child("Numerical Values 1"), "_mPp"), "_AxisAlignedLabel")
@@ -120,7 +120,7 @@ Public Class ToolsProgramTests
         Assert.Equal("Default XY", c.GetProperty(label, "Text"))
     End Sub
 
-    ' J-42: each start of the error log writes the next Logs\ErrNNNN.log with its diagnostic header.
+    ' Each start of the error log writes the next Logs\ErrNNNN.log with its diagnostic header.
     <Fact>
     Public Sub ErrorLogStartsANumberedLog()
         Dim logs As String = IO.Path.Combine(mProgram.Folder, "Logs")
@@ -147,7 +147,7 @@ Public Class ToolsDialogTests
         dialog.GetType().GetMethod(handler, Flags).Invoke(dialog, New Object() {Nothing, EventArgs.Empty})
     End Sub
 
-    ' J-36/J-37/J-38: a pass/fail dialog (numeric, Gaussian or top-hat limits) loaded with fresh limits, one
+    ' A pass/fail dialog (numeric, Gaussian or top-hat limits) loaded with fresh limits, one
     ' check ticked with the range 1.5..2.5 and OK pressed, as the "..." button beside a display's
     ' Pass/Fail box does, writes that check's limits.
     <Theory>
@@ -170,7 +170,7 @@ Public Class ToolsDialogTests
         Assert.Equal(2.5, Member(data, "dMax" & limit))
     End Sub
 
-    ' J-41: OK in the options dialog stores the .csv culture choice in the program's settings.
+    ' OK in the options dialog stores the .csv culture choice in the program's settings.
     <Fact>
     Public Sub OptionsDialogStoresTheCsvCulture()
         Dim setting As Reflection.FieldInfo = Type.GetType("CALVATRA.Common, valsalio", True).GetField("gl_bCsvLocalCulture", Flags)
@@ -186,7 +186,7 @@ Public Class ToolsDialogTests
         End Try
     End Sub
 
-    ' J-45: the about box names the program's version.
+    ' The about box names the program's version.
     <Fact>
     Public Sub AboutBoxShowsTheVersion()
         Using about As New CALVATRA.AboutBox
