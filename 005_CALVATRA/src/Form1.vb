@@ -458,10 +458,9 @@ Friend Class Form1
             If LogErrors = True And LogExceptions = True Then
                 LogExceptionToErrorLog(CType(exc, Exception), Me, "OpenCamera 0")
             End If
-            ' 091005: Bandaid for SPR #690 and #762.
-            ' 101005: Corrected SPR #762: The bandaid implemented in the other OpenCamera routine did not solve the problem of 
+            ' 101005: The bandaid implemented in the other OpenCamera routine did not solve the problem of 
             ' not being able to re-open the camera if the camera window is closed due to a camera error. Refer to the comments 
-            ' marked 101005 in the "Closing" event handler in the CameraControlPanel class for the solution to SPR #762
+            ' marked 101005 in the "Closing" event handler in the CameraControlPanel class for the solution
             RefreshCameraDriversMenuItem.Enabled = True
 
             Try
@@ -480,7 +479,6 @@ Friend Class Form1
             If LogErrors = True And LogExceptions = True Then
                 LogExceptionToErrorLog(exc, Me, "OpenCamera 2")
             End If
-            ' 091005: Continuation of bandaid for SPR #690 and #762.
             RefreshCameraDriversMenuItem.Enabled = True
             Exit Try
         End Try
@@ -1700,7 +1698,6 @@ Friend Class Form1
         End If
         If optionsDLG.ShowDialog = DialogResult.OK Then
             MasterAlignment = optionsDLG.Alignment
-            ' 072305: Feature 498
             If optionsDLG.UpdateDefaultPercOfPeak = True Then
                 If Not IsNothing(cp) Then
                     cp.SetAllResultsTablesDefaultPercOfPeak(gl_dDefaultSettablePercentOfPeak)
@@ -1984,7 +1981,7 @@ Friend Class Form1
                 ' AxisAligned.DefaultXY, and the getter then returns LocalXY.
                 gl_bMasterControl = Value = AlignmentType.BeamAxis Or Value = AlignmentType.DefaultXY
 
-                ' 082205: Feature 381: The scheme to incorporate feature 381 handles only two cases (beam axis
+                ' 082205: The scheme handles only two cases (beam axis
                 ' and XY alignment) merged with a third independent tagging variable (master or local control).
                 If Value = AlignmentType.BeamAxis Or Value = AlignmentType.LocalBeamAxis Then
                     gl_MasterAlignment = AxisAligned.MajorMinor
