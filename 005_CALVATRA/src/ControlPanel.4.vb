@@ -384,8 +384,7 @@ Partial Friend Class ControlPanel
     ''' </summary>
     Friend Sub RemoveControlObject(ByVal d As Display)
         Dim i As Integer
-        Dim int As Object = d
-        i = mSControlObject.IndexOfValue(int)
+        i = mSControlObject.IndexOfValue(d)
         If i > -1 Then
             mSControlObject.RemoveAt(i)
         End If

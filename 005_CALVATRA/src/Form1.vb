@@ -456,7 +456,7 @@ Friend Class Form1
             RefreshCameraDriversMenuItem.Enabled = False
         Catch exc As FormToCloseException
             If LogErrors = True And LogExceptions = True Then
-                LogExceptionToErrorLog(CType(exc, Exception), Me, "OpenCamera 0")
+                LogExceptionToErrorLog(exc, Me, "OpenCamera 0")
             End If
             ' 101005: The bandaid implemented in the other OpenCamera routine did not solve the problem of 
             ' not being able to re-open the camera if the camera window is closed due to a camera error. Refer to the comments 
