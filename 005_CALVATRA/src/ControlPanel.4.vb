@@ -40,9 +40,9 @@ Partial Friend Class ControlPanel
         Dim startFrame As VideoFrame = CType(mVideoSource.RawFrame.Item(StartFrame_), VideoFrame)
         Dim endFrame As VideoFrame = CType(mVideoSource.RawFrame.Item(EndFrame_), VideoFrame)
 
-        Dim StartFrameTimeStap As DateTime = startFrame.TimeStamp
-        Dim total As TimeSpan = endFrame.TimeStamp.Subtract(StartFrameTimeStap)
-        Dim index As TimeSpan = thisFrame_.TimeStamp.Subtract(StartFrameTimeStap)
+        Dim StartFrameTimeStamp As DateTime = startFrame.TimeStamp
+        Dim total As TimeSpan = endFrame.TimeStamp.Subtract(StartFrameTimeStamp)
+        Dim index As TimeSpan = thisFrame_.TimeStamp.Subtract(StartFrameTimeStamp)
         Dim Nframes As Integer = (EndFrame_ - StartFrame_ + 1)
         ' One full pass lasts N+1 frame slots. This stretches the recorded span by one average
         ' frame gap, so the wrap back to the start is not instant. Example: frames 0..9 recorded
@@ -84,7 +84,7 @@ Partial Friend Class ControlPanel
                     loopthis += 1
                     Continue While
                 End If
-                index = thisFrame_.TimeStamp.Subtract(StartFrameTimeStap)
+                index = thisFrame_.TimeStamp.Subtract(StartFrameTimeStamp)
                 Dim dt As TimeSpan = DateTime.Now.Subtract(t0)
 
                 ' PlaybackSpeed is re-read on every candidate frame, so a change made from the UI
@@ -184,13 +184,13 @@ Partial Friend Class ControlPanel
         Dim thisFrame_ As VideoFrame = CType(mVideoSource.RawFrame.Item(thisFrameNumber_), VideoFrame)
         Dim startFrame As VideoFrame = CType(mVideoSource.RawFrame.Item(StartFrame_), VideoFrame)
         Dim endFrame As VideoFrame = CType(mVideoSource.RawFrame.Item(EndFrame_), VideoFrame)
-        Dim StartFrameTimeStap As DateTime = startFrame.TimeStamp
+        Dim StartFrameTimeStamp As DateTime = startFrame.TimeStamp
         ' Subtracted in this order so that the span is positive even though playback runs toward
         ' earlier timestamps.
-        Dim total As TimeSpan = StartFrameTimeStap.Subtract(endFrame.TimeStamp)
+        Dim total As TimeSpan = StartFrameTimeStamp.Subtract(endFrame.TimeStamp)
         ' Negative for any frame before the starting one. For example, with the start at 900 ms
         ' and the selected frame at 600 ms, it is -300 ms.
-        Dim index As TimeSpan = thisFrame_.TimeStamp.Subtract(StartFrameTimeStap)
+        Dim index As TimeSpan = thisFrame_.TimeStamp.Subtract(StartFrameTimeStamp)
         Dim Nframes As Integer = (StartFrame_ - EndFrame_ + 1)
         Dim interval As TimeSpan = TimeSpan.FromMilliseconds(((Nframes + 1) * total.TotalMilliseconds) / Nframes)
         interval = TimeSpan.FromMilliseconds(100 * interval.TotalMilliseconds / PlayBackSpeed_)
@@ -220,7 +220,7 @@ Partial Friend Class ControlPanel
                     loopthis -= 1
                     Continue While
                 End If
-                index = thisFrame_.TimeStamp.Subtract(StartFrameTimeStap)
+                index = thisFrame_.TimeStamp.Subtract(StartFrameTimeStamp)
                 Dim dt As TimeSpan = DateTime.Now.Subtract(t0)
                 Dim newPlaybackSpeed As Integer = PlaybackSpeed
                 If newPlaybackSpeed <> PlayBackSpeed_ Then

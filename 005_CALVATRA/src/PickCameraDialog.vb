@@ -66,7 +66,7 @@ Partial Friend Class PickCameraDialog
         End If
     End Sub
 
-    Private Sub PickCameraOK_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub PickCameraDialog_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim first As Integer = 0
         Dim cameras As Integer
         Dim ix As Integer
