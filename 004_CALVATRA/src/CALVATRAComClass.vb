@@ -84,7 +84,7 @@ Public Class CALVATRAComClass
         Dim builder As New UriBuilder
         With builder
             .Host = host
-            .Port = 15113
+            .Port = Application.Port
             .Scheme = "tcp"
             .Path = "CALVATRAAutomationServer"
         End With

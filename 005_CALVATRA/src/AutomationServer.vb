@@ -25,7 +25,7 @@ Friend Class AutomationServer
           Runtime.Serialization.Formatters.TypeFilterLevel.Full
         'create prop bag
         props = New Collections.Hashtable()
-        props("port") = 15113
+        props("port") = CALVATRAAutomation.Application.Port
         'create channel
         RemotingConfiguration.ApplicationName = "CALVATRAAutomationServer"
         ChannelServices.RegisterChannel(New TcpChannel(props, New BinaryClientFormatterSinkProvider, provider))
