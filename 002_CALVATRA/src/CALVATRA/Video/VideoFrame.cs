@@ -887,6 +887,14 @@ namespace CALVATRA.Video {
             mPeakPositionValid = false;
             mCentroidPositionValid = false;
             mBackgroundSubtracted = false;
+            AgeCachedData();
+        }
+
+        /// <summary>
+        /// Raises the Age of every surface and peak-location cache entry, so each is recomputed on
+        /// its next request.
+        /// </summary>
+        private void AgeCachedData() {
             lock (mDataCache.SyncRoot) {
                 for (int ix = 0; ix < mDataCache.Count; ix++) {
                     DataStruct Item = (DataStruct)(mDataCache.GetByIndex(ix));
@@ -1012,14 +1020,8 @@ namespace CALVATRA.Video {
             // Runs only when the pixels are marked valid and the subtracted state differs from the
             // requested one. It then raises every entry's Age, marks the pixels invalid and clears
             // the subtracted flag, so ZeroLevel falls back to the raw level.
-            int ix;
             if (mPixelValid && (mBackgroundSubtracted != mSubtractBackground)) {
-                lock (mDataCache.SyncRoot) {
-                    for (ix = 0; ix < mDataCache.Count; ix++) {
-                        DataStruct Item = (DataStruct)(mDataCache.GetByIndex(ix));
-                        Item.Age++;
-                    }
-                }
+                AgeCachedData();
                 mPixelValid = false;
                 mBackgroundSubtracted = false;
             }
