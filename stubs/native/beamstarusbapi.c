@@ -56,10 +56,7 @@ void delete(void *p) { free(p); }
 
 int _DllMainCRTStartup(void *h, unsigned int reason, void *reserved) { (void)h; (void)reason; (void)reserved; return 1; }
 
-const char *bt(int error) { return error >= 0 && error <= ERR_IMAGE ? messages[error] : "Unknown error"; }
-
-/* the marshaller frees the returned text */
-const char *bsusbcaptureErrorToString(int error) { return bt(error); }
+const char *bsusbcaptureErrorToString(int error) { return error >= 0 && error <= ERR_IMAGE ? messages[error] : "Unknown error"; }
 
 int bsusbcaptureGetLibraryVersion(void) { return 100; }
 
