@@ -974,10 +974,7 @@ Friend Class OverlaidPicture
 		End If
 		fontSize = CInt(fontHeightSize)
 
-		Dim drawFont As Font = New Font("Arial", fontSize)
-
 		If Not mbDistanceOn Then
-			drawFont.Dispose()
 			Return
 		End If
 
@@ -987,10 +984,10 @@ Friend Class OverlaidPicture
 				LogGotMutexToErrorLog("mDistancesMutex", True, Me, "DrawP2PDistances")
 			End If
 
-			drawFont.Dispose()
 			Return
 		End If
 
+		Dim drawFont As Font = New Font("Arial", fontSize)
 
 		' SortedList orders entries by key, so the labels 1, 2, 3 follow ascending key order, not
 		' the order in which couples were added.
