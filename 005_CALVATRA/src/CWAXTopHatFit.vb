@@ -839,7 +839,8 @@ Friend Class CWAXTopHatFit
                             ' Descending x. The left index is the first sample with x ≤ right,
                             ' and the right index extends while x ≥ left. Because index order
                             ' runs against x, nLeftIndex is still the lower array index. If no
-                            ' sample has x ≤ right, the For leaves nIndex at nArrayWidth + 1.
+                            ' sample has x ≤ right, the For leaves nIndex at nArrayWidth + 1; the
+                            ' clamp below then moves the cursors onto the data for the next pass.
                             If bUnsorted Then
                                 dMaxX = mPlotData(0, 0)
                                 dMinX = mPlotData(0, nArrayWidth)
@@ -848,11 +849,6 @@ Friend Class CWAXTopHatFit
                                         Exit For
                                     End If
                                 Next nIndex
-                                ' The jump reaches ClearUnusedRows with i still 0, so every
-                                ' filled row is blanked. The plot arrays below are still
-                                ' built.
-                                If (nIndex > nArrayWidth) And dRightPos >= dMinX Then GoTo ClearUnusedRows
-
                                 nLeftIndex = nIndex
                                 For nIndex = nLeftIndex To nArrayWidth
                                     If mPlotData(0, nIndex) < dLeftPos Then Exit For
@@ -869,8 +865,6 @@ Friend Class CWAXTopHatFit
                                         Exit For
                                     End If
                                 Next nIndex
-                                If (nIndex > nArrayWidth) And dLeftPos <= dMaxX Then GoTo ClearUnusedRows
-
                                 nLeftIndex = nIndex
                                 For nIndex = nLeftIndex To nArrayWidth
                                     If mPlotData(0, nIndex) > dRightPos Then Exit For
