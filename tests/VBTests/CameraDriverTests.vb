@@ -17,9 +17,7 @@ Public Class CameraDriverTests
     <Fact>
     Public Sub RefreshCameraDriversReopensTheCamera()
         Dim main As Object = mProgram.MainForm()
-        Dim old As Object = mProgram.Panel()
-        c.InvokeMethod(main, "CloseCamera", Nothing)
-        RunningProgram.WaitUntil(Function() c.GetField(old, "mClosedAlready"), 10)
+        mProgram.CloseCamera()
         Dim refresh As Threading.Tasks.Task = Threading.Tasks.Task.Run(Sub() c.InvokeMethod(main, "RefreshCameraDriversMenuItem_Click", Nothing, EventArgs.Empty))
         Assert.True(RunningProgram.PressEnterOn("Camera Drivers"))
         Assert.True(refresh.Wait(30000))

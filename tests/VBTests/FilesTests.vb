@@ -51,7 +51,6 @@ Public Class FilesTests
     ' Opening the camera with a settings file applies its values and re-creates its displays.
     <Fact>
     Public Sub OpensCameraWithSettingsFile()
-        Dim main As Object = mProgram.MainForm()
         Dim saved As String = IO.Path.Combine(mProgram.Folder, "before.ooi")
         Dim changed As String = IO.Path.Combine(mProgram.Folder, "changed.ooi")
         c.InvokeMethod(mProgram.Panel(), "SaveConfigurationSettings", saved)
@@ -59,20 +58,17 @@ Public Class FilesTests
         Assert.Contains("PlaybackSpeed=100", text)
         IO.File.WriteAllText(changed, text.Replace("PlaybackSpeed=100", "PlaybackSpeed=55"))
         Try
-            Reopen(main, changed)
+            Reopen(changed)
             Assert.Equal("55", c.GetProperty(c.GetProperty(mProgram.Panel(), "PlaybackSpeedLabel"), "Text"))
         Finally
-            Reopen(main, saved)
+            Reopen(saved)
         End Try
         Assert.Equal("100", c.GetProperty(c.GetProperty(mProgram.Panel(), "PlaybackSpeedLabel"), "Text"))
     End Sub
 
     ' Closes the camera, opens it with the settings file and waits for its results table to show frames.
-    Private Sub Reopen(ByVal main As Object, ByVal settings As String)
-        Dim old As Object = mProgram.Panel()
-        c.InvokeMethod(main, "CloseCamera", Nothing)
-        ' The panel has released the camera, so the new one does not find it in use.
-        RunningProgram.WaitUntil(Function() c.GetField(old, "mClosedAlready"), 10)
+    Private Sub Reopen(ByVal settings As String)
+        mProgram.CloseCamera()
         mProgram.OpenCamera(settings)
     End Sub
 

@@ -147,6 +147,14 @@ Public Class RunningProgram
         End While
     End Sub
 
+    ''' <summary>Closes the open panel through Form1.CloseCamera and waits until it has released its source,
+    ''' so that a camera opened next does not find it in use.</summary>
+    Public Sub CloseCamera()
+        Dim old As Object = Panel()
+        Client.InvokeMethod(MainForm(), "CloseCamera", Nothing)
+        WaitUntil(Function() Client.GetField(old, "mClosedAlready"), 10)
+    End Sub
+
     ''' <summary>Opens the camera as Startup does, with a settings file or none, and waits for its results table to show frames.</summary>
     Public Sub OpenCamera(Optional ByVal settings As String = "")
         Client.InvokeMethod(MainForm(), "OpenCamera", settings, "")
