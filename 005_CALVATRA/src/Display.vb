@@ -437,7 +437,9 @@ Partial Friend Class Display
             If LogErrors And LogExceptions Then LogExceptionToErrorLog(ex, Me, "Display_Load")
         End Try
         ' Asks for the first paint: under Mono a window that its graph covers gets none otherwise.
-        Me.Invalidate()
+        ' Refresh paints at once, from the message queue in turn; a bare Invalidate waits until the
+        ' queue is empty, which the displays' frame updates can put off for many seconds.
+        Me.BeginInvoke(New MethodInvoker(AddressOf Me.Refresh))
     End Sub
 
     Private Sub Display_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
@@ -455,7 +457,7 @@ Partial Friend Class Display
                     If LogErrors And LogExceptions Then LogExceptionToErrorLog(ex, Me, "Display_Paint 0")
                 End Try
                 ' Asks for the next paint, which under Mono disabling the window does not bring.
-                Me.Invalidate()
+                Me.BeginInvoke(New MethodInvoker(AddressOf Me.Refresh))
             ElseIf mStartupStep = 1 Then
                 mStartupStep = 2
                 Try
