@@ -729,7 +729,7 @@ Partial Class ControlPanel
             ' is captured.
             Me.Focus()
             Me.Activate() ' to the front, as Focus does under Windows (see Util.CaptureWindowInside)
-            System.Windows.Forms.Application.DoEvents()
+            Util.DoEventsWithDisplaysFrozen(Me.MdiParent)
             Me.TabControl1.Refresh()
             tmp = Util.CaptureWindow(Me.TabControl1.SelectedTab.Handle)
             Dim strFileName As String = "Control_Panel " & Me.TabControl1.SelectedTab.Text

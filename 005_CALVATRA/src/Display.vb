@@ -557,7 +557,7 @@ Partial Friend Class Display
                 mPropertyPage.Refresh()
                 mSupervisor.Focus()  ' separates keyboard focus from 'FindControl' with image of window open in ReportDocument
                 mSupervisor.Activate() ' to the front, as Focus does under Windows (see Util.CaptureWindowInside)
-                System.Windows.Forms.Application.DoEvents()
+                Util.DoEventsWithDisplaysFrozen(Me.MdiParent)
                 mSupervisor.Refresh()
 
                 'Now snap control panel page that is selected in "mSupervisor"

@@ -122,7 +122,7 @@ Friend Module Util
         frm.Activate()
         ' Lets a dialog that has just closed over the form leave the screen first (under Mono
         ' the X server only hears of it from the message loop).
-        System.Windows.Forms.Application.DoEvents()
+        DoEventsWithDisplaysFrozen(frm.MdiParent)
         frm.Refresh()
 
         Dim bmp As Bitmap = _
@@ -136,6 +136,29 @@ Friend Module Util
         Return bmp
 
     End Function
+
+    ''' <summary>
+    ''' Application.DoEvents with the open displays frozen meanwhile: under Mono it returns only
+    ''' once the message queue is empty, and their frame updates would keep it filled for as long
+    ''' as frames come faster than the windows paint.
+    ''' </summary>
+    Public Sub DoEventsWithDisplaysFrozen(ByVal mdiParent As Form)
+        Dim frozen As New List(Of Display)
+        For Each child As Form In mdiParent.MdiChildren
+            Dim d As Display = TryCast(child, Display)
+            If d IsNot Nothing AndAlso Not d.Freeze Then
+                d.Freeze = True
+                frozen.Add(d)
+            End If
+        Next
+        Try
+            System.Windows.Forms.Application.DoEvents()
+        Finally
+            For Each d As Display In frozen
+                d.Freeze = False
+            Next
+        End Try
+    End Sub
 
     'PURPOSE: Returns the Bitmap image of the window with the given handle. 
     Public Function CaptureWindow(ByVal handle As IntPtr) As Bitmap
