@@ -1,4 +1,5 @@
-// Tests of part 002's own rules: raw maximum, block averaging, SNR and the reports.
+// Tests of part 002's own rules: raw maximum, block averaging, SNR, the reports, the error log
+// and the settings table.
 using System;
 using System.Collections;
 using System.Drawing;
@@ -147,5 +148,42 @@ public unsafe class Core002Tests
         Assert.Contains("Content-Location: file:///Image_1.png", parts[2]);
         Assert.Equal(png, body(parts[2]));
         File.Delete(file);
+    }
+
+    class UnprintableException : Exception
+    {
+        public override string ToString() { throw new InvalidOperationException(); }
+    }
+
+    // An exception that cannot be printed is logged as "Nothing" and the logging call returns.
+    [Fact]
+    public void ErrorLogEntryOfAnUnprintableExceptionEnds()
+    {
+        var text = new MemoryStream();
+        CALVATRA.Globals.ErrorLogStream = new StreamWriter(text);
+        CALVATRA.Globals.LogErrors = true;
+        try
+        {
+            var logging = System.Threading.Tasks.Task.Run(() => CALVATRA.Globals.LogExceptionToErrorLog(new UnprintableException(), this, "Test"));
+            Assert.True(logging.Wait(10000));
+            CALVATRA.Globals.ErrorLogStream.Flush();
+            Assert.Contains("Exception: Nothing, Sender: Core002Tests, Function: Test", Encoding.UTF8.GetString(text.ToArray()));
+        }
+        finally
+        {
+            CALVATRA.Globals.LogErrors = false;
+            CALVATRA.Globals.ErrorLogStream = null;
+        }
+    }
+
+    // The three-argument extract hands the setting back and takes it out of the table.
+    [Fact]
+    public void ExtractedSettingIsHandedBack()
+    {
+        var table = new Hashtable { { "Zoom", 400.0 } };
+        object value = null;
+        CALVATRA.Globals.ExtractSettingFromHashtable(table, "Zoom", ref value);
+        Assert.Equal(400.0, value);
+        Assert.False(table.Contains("Zoom"));
     }
 }

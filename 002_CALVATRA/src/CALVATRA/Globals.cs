@@ -188,9 +188,9 @@ namespace CALVATRA
                         else
                             exceptionString = exceptionString + "Nothing";
                         all.Add(exceptionString);
-                        tex = tex.InnerException;
                     }
                     catch { }
+                    tex = tex.InnerException;
                 }
                 // Takes the enumerator before locking. The do/while writes each collected line in
                 // order, exactly like a foreach over the list.
@@ -977,14 +977,15 @@ namespace CALVATRA
         }
 
         /// <summary>
-        /// Removes the entry for key from tbl when present and returns nothing; a missing key
-        /// leaves tbl unchanged. Hashtable throws ArgumentNullException for a null key.
+        /// Removes the entry for key from tbl when present and hands its value back through value;
+        /// a missing key leaves tbl and value unchanged. Hashtable throws ArgumentNullException for
+        /// a null key.
         /// </summary>
-        public static void ExtractSettingFromHashtable(Hashtable tbl, string key, object value)
+        public static void ExtractSettingFromHashtable(Hashtable tbl, string key, ref object value)
         {
             if (tbl.Contains(key))
             {
-                object val = tbl[key];
+                value = tbl[key];
                 tbl.Remove(key);
             }
         }
