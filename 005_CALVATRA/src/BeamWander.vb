@@ -756,7 +756,7 @@ InitUnpackErr1:
                             mPp.LogDisplayNameLabel.Text = mLogSettings.LogBWFilePrefixStr & "0001"
                         End If
 
-                        Dim LogDataFileStream As Stream = File.Create(strNewFilePath)
+                        Dim LogDataFileStream As Stream = File.Create(mLogSettings.strLogFileFullPathName)
                         mLogSettings.LogDataStream = New StreamWriter(LogDataFileStream)
                         Dim writer As StreamWriter = mLogSettings.LogDataStream
                         mLogSettings.LogDataStream.AutoFlush = True
