@@ -178,9 +178,9 @@ Partial Friend Class Display
     ' Functions
     Protected Sub Cycle()
         ' Loops until mContinueThread is cleared or mCamera is Nothing. Each pass reads the
-        ' camera's current frame, holds its reader lock (1000 ms timeout) across Update, then
-        ' blocks on mPaused; since ImageReady sets it only briefly, the loop usually runs about
-        ' one pass per image.
+        ' camera's current frame, holds its reader lock (1000 ms timeout) across Update (a failed
+        ' pass is logged and the lock still released), then blocks on mPaused; since ImageReady
+        ' sets it only briefly, the loop usually runs about one pass per image.
         Dim frame As CALVATRA.Video.VideoFrame
         If LogErrors And LogThreadInfo Then
             LogEventToErrorLog("ThreadIsStarting", Me, "Cycle")
@@ -188,9 +188,16 @@ Partial Friend Class Display
         Do While (mContinueThread And Not (IsNothing(mCamera)))
             frame = mCamera.CurrentReadFrame
             If Not (IsNothing(frame)) Then
-                frame.Lock.AcquireReaderLock(1000)
-                Me.Update(frame)
-                frame.Lock.ReleaseReaderLock()
+                Try
+                    frame.Lock.AcquireReaderLock(1000)
+                    Try
+                        Me.Update(frame)
+                    Finally
+                        frame.Lock.ReleaseReaderLock()
+                    End Try
+                Catch ex As Exception
+                    If LogErrors And LogExceptions Then LogExceptionToErrorLog(ex, Me, "Cycle")
+                End Try
             End If
             mPaused.WaitOne()
         Loop
