@@ -394,11 +394,13 @@ Friend Class TwoDPicture
                 Dim zoomValue As Double = CDbl(ExtractSettingFromHashtable(mInitTable, "Zoom"))
                 ' A saved zoom that needs stretch mode (above 200%, or above 100% for the OOI
                 ' model) cannot be applied yet, because stretch scrolling needs mFrame. The
-                ' display opens at 100%, and the saved value waits in mdInitZoomValue.
+                ' display opens at 100%, and the saved value waits in mdInitZoomValue for the
+                ' timer's tick.
                 If (zoomValue > 200) Or ((zoomValue > 100) And (Me.mVideoSource.Model = CameraModel.OOI)) Then
                     mbInitStretchFromOOI = True
                     Me.Zoom = 100
                     mdInitZoomValue = zoomValue
+                    TwoDTimer.Enabled = True
                 Else
                     Me.Zoom = zoomValue
                 End If
@@ -722,6 +724,8 @@ Friend Class TwoDPicture
                 ' mFrame, not from frame.
                 MyBase.Update(frame)
                 Dim newBMP As Drawing.Bitmap
+                ' The picture shown so far is disposed once the new one has replaced it.
+                Dim oldImage As Drawing.Image = PictureBoxVideo.Image
                 If mStretchZoomModeOn = False Then
                     ' Normal mode: one bitmap at box size, scaled in each axis by box size over
                     ' frame size.
@@ -746,10 +750,12 @@ Friend Class TwoDPicture
                     ' Bitmap.Clone throws when the rectangle reaches outside the bitmap. The Catch
                     ' below logs it, and the previous image stays.
                     CroppedBitmap = newBMP.Clone(mStretchOriginRect, pxFormat)
+                    newBMP.Dispose()
 
                     PictureBoxVideo.Image = CroppedBitmap
 
                 End If
+                If Not IsNothing(oldImage) Then oldImage.Dispose()
 
                 ' The box receives the same timestamp.
                 mLastUpdated = Now
@@ -1963,7 +1969,7 @@ Friend Class TwoDPicture
 
                                 ' Written as a Double mean, unlike the integer values of the raw
                                 ' branch.
-                                file.Write(sum / areaUp / boxInc)
+                                file.Write((sum / areaUp / boxInc).ToString(ls))
                             Next
                             file.WriteLine()
                         Next
@@ -3822,7 +3828,7 @@ Friend Class TwoDPicture
             If Not IsNothing(mFrame) Then
                 TwoDTimer.Enabled = False
                 If mbInitStretchFromOOI Then
-                    mbInitStretchFromOOI = True
+                    mbInitStretchFromOOI = False
                     InitStretchFromOOI()
                 End If
             End If

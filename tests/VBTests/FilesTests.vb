@@ -66,6 +66,32 @@ Public Class FilesTests
         Assert.Equal("100", c.GetProperty(c.GetProperty(mProgram.Panel(), "PlaybackSpeedLabel"), "Text"))
     End Sub
 
+    ' A zoom above 200 % in the settings file is applied once the 2D display has a frame; a later
+    ' change of the video format keeps the zoom chosen since.
+    <Fact>
+    Public Sub SavedStretchZoomIsAppliedOnce()
+        Dim saved As String = IO.Path.Combine(mProgram.Folder, "before.ooi")
+        Dim zoomed As String = IO.Path.Combine(mProgram.Folder, "zoomed.ooi")
+        c.InvokeMethod(mProgram.Panel(), "SaveConfigurationSettings", saved)
+        IO.File.WriteAllText(zoomed, Text.RegularExpressions.Regex.Replace(IO.File.ReadAllText(saved), "Zoom=[^\r\n]*", "Zoom=400"))
+        Dim zoom As Func(Of Double) = Function() CDbl(c.GetProperty(mProgram.Child("2D Display 1"), "Zoom"))
+        Try
+            Reopen(zoomed)
+            RunningProgram.WaitUntil(Function() zoom() = 400, 10)
+            Assert.Equal(400.0, zoom())
+            c.SetProperty(mProgram.Child("2D Display 1"), "Zoom", 300.0)
+            Dim width As Func(Of Integer) = Function() CInt(c.GetProperty(c.GetField(mProgram.Child("2D Display 1"), "mFrame"), "Width"))
+            For Each format As Integer In {1, 0}
+                c.SetProperty(c.GetProperty(mProgram.Panel(), "VideoFormatComboBox"), "SelectedIndex", format)
+                RunningProgram.WaitUntil(Function() width() = 1280 >> format, 10)
+            Next
+            Threading.Thread.Sleep(1000)
+            Assert.Equal(300.0, zoom())
+        Finally
+            Reopen(saved)
+        End Try
+    End Sub
+
     ' Closes the camera, opens it with the settings file and waits for its results table to show frames.
     Private Sub Reopen(ByVal settings As String)
         mProgram.CloseCamera()
@@ -126,5 +152,31 @@ Public Class FilesTests
         Next
         Assert.Equal(RunningProgram.SpotColumn, sumColumn / n, 0)
         Assert.Equal(RunningProgram.SpotRow, sumRow / n, 0)
+    End Sub
+End Class
+
+''' <summary>
+''' Pixel data under a culture whose decimal mark is a comma, with the CSV numbers set to en-US in the
+''' options; the test starts a program of its own, as the ExitTests do.
+''' </summary>
+Public Class CsvCultureTests
+    ' The viewed area's block averages are written with the CSV culture's decimal point, so every
+    ' row has one cell per column label.
+    <Fact>
+    Public Sub ViewedAreaAveragesKeepTheirColumns()
+        Using program As New RunningProgram("de_DE.UTF-8")
+            RunningProgram.WaitUntil(Function() program.Child("Numerical Values 1") IsNot Nothing)
+            program.WaitFrames(2)
+            Dim display As Object = program.Child("2D Display 1")
+            program.Client.InvokeMethod(program.Client.GetProperty(program.Client.GetField(display, "mPp"), "InterpolationRadioButton"), "OnClick", EventArgs.Empty)
+            Dim csv As String = Path.Combine(program.Folder, "area.csv")
+            program.Client.InvokeMethod(display, "SavePixelDataToTextFile", csv, 0)
+            Dim lines() As String = File.ReadAllLines(csv)
+            Dim columns As Integer = lines(5).Split(","c).Length
+            Assert.Contains(lines, Function(line) line.Contains("."))
+            For y As Integer = 6 To lines.Length - 2
+                Assert.Equal(columns, lines(y).Split(","c).Length)
+            Next
+        End Using
     End Sub
 End Class

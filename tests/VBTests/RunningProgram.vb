@@ -17,6 +17,12 @@ Public Class RunningProgram
     Private ReadOnly mProcess As Process
 
     Public Sub New()
+        Me.New(Nothing)
+    End Sub
+
+    ''' <summary>Starts the program under the given culture (LANG), as a user there runs it, with the
+    ''' Options' CSV culture set to en-US (CsvLocalCulture 0 in the user's registry).</summary>
+    Friend Sub New(ByVal culture As String)
         Dim bin As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", ".."))
         Folder = Path.Combine(Path.GetTempPath(), "valsalio-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Folder)
@@ -34,6 +40,12 @@ Public Class RunningProgram
         info.EnvironmentVariables("MONO_REGISTRY_PATH") = Path.Combine(Folder, "registry")
         info.EnvironmentVariables("HOME") = Path.Combine(Folder, "home")
         info.EnvironmentVariables("CAMERA_STANDIN_IMAGE") = Path.Combine(Folder, "spot.pgm")
+        If culture IsNot Nothing Then
+            Dim key As String = Path.Combine(Folder, "home", ".mono", "registry", "CurrentUser", "software", "mivelin optronics", "beamstar")
+            Directory.CreateDirectory(key)
+            File.WriteAllText(Path.Combine(key, "values.xml"), "<values><value name=""CsvLocalCulture"" type=""int"">0</value></values>")
+            info.EnvironmentVariables("LANG") = culture
+        End If
         mProcess = Process.Start(info)
         PressEnterOn("Camera Drivers")
 
